@@ -1,0 +1,26 @@
+Partial Class ShortCut
+    Inherits System.Windows.Forms.Control
+
+    'UserControl overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.Container
+
+    Private Sub InitializeComponent()
+        '
+        'ShortCut
+        '
+        Me.SuspendLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
