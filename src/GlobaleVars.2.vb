@@ -40,7 +40,7 @@ Module EvvaTro
             cLogLevel.LogDBKONFIG = True
             cLogLevel.LogPDAKONFIG = True
             cLogLevel.LogEXTRAS = True
-            g_App.Path = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+            g_App.Path = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
             g_App.KonfigFile = g_App.Path & "\KonfigPDA.ini"
             g_App.LogFile = g_App.Path & "\PDA.log"

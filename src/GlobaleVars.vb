@@ -172,6 +172,17 @@ Module GlobaleVars
         Dim L9 As String
     End Structure
 
+    ''' <summary>
+    ''' Status of a table as stationsdetails.TischStatus and the server's 798/779 replies hold it.
+    ''' </summary>
+    Enum TischStatus
+        frei = 0
+        abgerechnet = 1
+        offen = 2
+        klingeltGericht = 3
+        klingeltRechnung = 4
+    End Enum
+
     Structure GKServer
         Dim Port As Int32
         Dim Name As String

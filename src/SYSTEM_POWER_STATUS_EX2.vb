@@ -2,6 +2,7 @@
 ''' Fields follow the order and widths of the Windows CE SYSTEM_POWER_STATUS_EX2 structure. The
 ''' Reserved bytes keep the UInt32 fields at their native offsets, so do not reorder or resize them.
 ''' </summary>
+<System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)>
 Public Class SYSTEM_POWER_STATUS_EX2
     Public ACLineStatus As Byte
     Public BatteryFlag As Byte

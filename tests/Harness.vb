@@ -1,0 +1,125 @@
+Imports System.Reflection
+
+''' <summary>
+''' Starts the program through EvvaTro.Main in the test's folder (the program folder) and runs the
+''' test body while frmMain is up; answers the message boxes and dialogs it opens on the way.
+''' </summary>
+Friend Module Harness
+    Friend ReadOnly AppDir As String = Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
+    Friend ReadOnly Messages As New List(Of String)
+    Private _handlers As New List(Of Func(Of Form, Boolean))
+    Private ReadOnly _seen As New HashSet(Of Form)
+    Private WithEvents _timer As New Timer With {.Interval = 50}
+
+    ''' <summary>A fresh program folder: empty database from the shipped schema, settings as given.</summary>
+    Friend Sub FreshFolder(Optional ByVal konfig As String = Nothing)
+        For Each f As String In {"GKMobile.sdf", "PDA.log", "KonfigPDA.ini", "pvgkmobile.liz"}
+            File.Delete(Path.Combine(AppDir, f))
+        Next
+        Dim p As Process = Process.Start(New ProcessStartInfo("sh", "-c 'sqlite3 GKMobile.sdf < ../../../../src/GKMobile.sql'") With {.WorkingDirectory = AppDir, .UseShellExecute = False})
+        p.WaitForExit()
+        If konfig IsNot Nothing Then File.WriteAllText(Path.Combine(AppDir, "KonfigPDA.ini"), konfig)
+    End Sub
+
+    ''' <summary>Settings that point the program at a server on this machine.</summary>
+    Friend Function Konfig(ByVal port As Integer) As String
+        Return "SERVER{#}127.0.0.1{#}" & vbCrLf & "PORT{#}" & port & "{#}" & vbCrLf & "AAPWLAN{#}TestNetz{#}" & vbCrLf
+    End Function
+
+    ''' <summary>
+    ''' Runs EvvaTro.Main as a fresh start (module state as at process start); body runs once frmMain
+    ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
+    ''' </summary>
+    Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
+            m.TypeInitializer.Invoke(Nothing, Nothing)
+        Next
+        Messages.Clear()
+        _seen.Clear()
+        Dim ran As Boolean = False
+        Dim err As Exception = Nothing
+        OnForm(Function(f) AnswerMessage(f, "synchronisiert", DialogResult.No))
+        OnForm(Function(f)
+                   If Not TypeOf f Is frmMain OrElse ran Then Return False
+                   ran = True
+                   Try
+                       body(CType(f, frmMain))
+                   Catch ex As Exception
+                       err = ex
+                   End Try
+                   If Not f.IsDisposed Then f.Close()
+                   Return True
+               End Function)
+        _timer.Start()
+        Try
+            EvvaTro.Main()
+        Finally
+            _timer.Stop()
+            _handlers.Clear()
+        End Try
+        If err IsNot Nothing Then Throw New Exception("test body failed", err)
+        Assert.True(ran, "frmMain was not reached")
+    End Sub
+
+    ''' <summary>Registers a handler for forms that show from now on; True means it dealt with the form.</summary>
+    Friend Sub OnForm(ByVal handler As Func(Of Form, Boolean))
+        _handlers.Add(handler)
+    End Sub
+
+    ''' <summary>Closes a message box whose text contains the given words with the given answer.</summary>
+    Friend Function AnswerMessage(ByVal f As Form, ByVal words As String, ByVal answer As DialogResult) As Boolean
+        If Not IsMessage(f) OrElse Not MessageText(f).Contains(words) Then Return False
+        f.DialogResult = answer
+        Return True
+    End Function
+
+    Friend Function IsMessage(ByVal f As Form) As Boolean
+        Return f.GetType().Name = "MessageBoxForm"
+    End Function
+
+    Friend Function MessageText(ByVal f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+    End Function
+
+    ''' <summary>Pumps the message loop until the condition holds or the seconds run out.</summary>
+    Friend Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Double = 10) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until condition()
+            If Now > until Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Shows a modal dialog and runs body while it is up; body closes it or it is closed after.</summary>
+    Friend Function WhileShown(Of T As Form)(ByVal open As Action, ByVal body As Action(Of T)) As T
+        Dim shown As T = Nothing
+        OnForm(Function(f)
+                   If Not TypeOf f Is T OrElse shown IsNot Nothing Then Return False
+                   shown = CType(f, T)
+                   body(shown)
+                   If Not shown.IsDisposed AndAlso shown.Visible Then shown.Close()
+                   Return True
+               End Function)
+        open()
+        Return shown
+    End Function
+
+    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse _seen.Contains(f) Then Continue For
+            If IsMessage(f) Then Messages.Add(MessageText(f))
+            For Each h In _handlers.ToList()
+                If h(f) Then
+                    _seen.Add(f)
+                    Exit For
+                End If
+            Next
+            If IsMessage(f) AndAlso Not _seen.Contains(f) Then
+                _seen.Add(f)
+                f.DialogResult = DialogResult.OK
+            End If
+        Next
+    End Sub
+End Module
