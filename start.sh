@@ -4,8 +4,8 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 port=${PORT:-13000}
-dotnet build stubs/PdaServer/PdaServer.vbproj -c Release -nologo -v q -clp:ErrorsOnly
-dotnet build src/ZenvaVio.vbproj -c Release -nologo -v q -clp:ErrorsOnly
+dotnet build stubs/PdaServer/PdaServer.vbproj -c Release -nologo -v q "-clp:ErrorsOnly;NoSummary"
+dotnet build src/ZenvaVio.vbproj -c Release -nologo -v q "-clp:ErrorsOnly;NoSummary"
 app=src/bin/Release/net48
 # First start: settings that point the program at the stand-in on this machine.
 [ -f $app/KonfigPDA.ini ] || printf 'SERVER{#}127.0.0.1{#}\r\nPORT{#}%s{#}\r\nAAPWLAN{#}ZenvaVio{#}\r\n' "$port" > $app/KonfigPDA.ini

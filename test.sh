@@ -2,8 +2,8 @@
 # Builds the program, its stand-ins and the tests, then runs the tests under mono and Xvfb.
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build stubs/PdaServer/PdaServer.vbproj -c Release -nologo -v q -clp:ErrorsOnly
-dotnet build tests/ZenvaVio.Tests.vbproj -c Release -nologo -v q -clp:ErrorsOnly
+dotnet build stubs/PdaServer/PdaServer.vbproj -c Release -nologo -v q "-clp:ErrorsOnly;NoSummary"
+dotnet build tests/ZenvaVio.Tests.vbproj -c Release -nologo -v q "-clp:ErrorsOnly;NoSummary"
 export MONO_IOMAP=all LANG=de_DE.UTF-8
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 set +e

@@ -123,3 +123,45 @@ Friend Module Harness
         Next
     End Sub
 End Module
+
+''' <summary>The PDA server stand-in, started on a free port of this machine; its log lines are kept.</summary>
+Friend Class PdaServer
+    Implements IDisposable
+    Friend ReadOnly Port As Integer
+    Private ReadOnly _log As New List(Of String)
+    Private ReadOnly _p As Process
+
+    Friend Sub New()
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim exe As String = Path.Combine(AppDir, "../../../../stubs/PdaServer/bin/Release/net48/PdaServer.exe")
+        _p = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & Port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler _p.OutputDataReceived, Sub(s, e)
+                                              If e.Data Is Nothing Then Return
+                                              SyncLock _log
+                                                  _log.Add(e.Data)
+                                              End SyncLock
+                                          End Sub
+        _p.BeginOutputReadLine()
+        Assert.True(WaitFor(Function() Lines().Any(Function(x) x.Contains("listening"))), "server stand-in did not start")
+    End Sub
+
+    ''' <summary>The log lines so far: "<- " a request received, "-> " a reply sent.</summary>
+    Friend Function Lines() As List(Of String)
+        SyncLock _log
+            Return _log.ToList()
+        End SyncLock
+    End Function
+
+    ''' <summary>Waits until the server has received a request that starts with the given text.</summary>
+    Friend Function Received(ByVal start As String, Optional ByVal seconds As Double = 15) As Boolean
+        Return WaitFor(Function() Lines().Any(Function(x) x.Contains("<- " & start)), seconds)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not _p.HasExited Then _p.Kill()
+        _p.WaitForExit()
+    End Sub
+End Class
