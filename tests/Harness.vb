@@ -106,20 +106,52 @@ Friend Module Harness
         Return shown
     End Function
 
+    ''' <summary>A tap on a control: raises its Click as the device's touch would.</summary>
+    Friend Sub Tap(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Syncs with the server through frmMain's sync picture and "Verbindung herstellen".</summary>
+    Friend Sub Sync(ByVal main As frmMain)
+        Dim result As DialogResult = DialogResult.None
+        WhileShown(Of frmSync)(Sub() Tap(main.pBSynchron),
+                               Sub(f)
+                                   f.cmdConnect.PerformClick()
+                                   WaitFor(Function() f.DialogResult <> DialogResult.None OrElse f.cmdOK.Visible, 20)
+                                   If f.DialogResult = DialogResult.None Then f.cmdOK.PerformClick()
+                                   result = f.DialogResult
+                               End Sub)
+        Assert.Equal(DialogResult.OK, result)
+    End Sub
+
+    ''' <summary>Types the PIN on frmMain's pad and presses OK; body runs while the station screen is up.</summary>
+    Friend Sub Login(ByVal main As frmMain, ByVal pin As String, ByVal body As Action(Of frmStation))
+        main.cmdClear.PerformClick()
+        For Each c As Char In pin
+            CType(main.ButtonPanel.Controls("cmd" & c), Button).PerformClick()
+        Next
+        WhileShown(Of frmStation)(Sub() main.cmdEnter.PerformClick(), body)
+    End Sub
+
+    ' Each handler runs with a timer of its own, since a timer does not tick again while its own
+    ' Tick runs: the dialogs that the handler opens are driven by the new one.
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f.Visible OrElse _seen.Contains(f) Then Continue For
+            If Not f.Visible OrElse Not _seen.Add(f) Then Continue For
             If IsMessage(f) Then Messages.Add(MessageText(f))
-            For Each h In _handlers.ToList()
-                If h(f) Then
-                    _seen.Add(f)
-                    Exit For
-                End If
-            Next
-            If IsMessage(f) AndAlso Not _seen.Contains(f) Then
-                _seen.Add(f)
-                f.DialogResult = DialogResult.OK
-            End If
+            Dim handled As Boolean = False
+            Dim nested As New Timer With {.Interval = 50}
+            AddHandler nested.Tick, AddressOf Tick
+            nested.Start()
+            Try
+                For Each h In _handlers.ToList()
+                    handled = h(f)
+                    If handled Then Exit For
+                Next
+            Finally
+                nested.Dispose()
+            End Try
+            If IsMessage(f) AndAlso Not handled Then f.DialogResult = DialogResult.OK
         Next
     End Sub
 End Module
