@@ -7,7 +7,7 @@ dotnet build tests/ZenvaVio.Tests.vbproj -c Release -nologo -v q "-clp:ErrorsOnl
 export MONO_IOMAP=all LANG=de_DE.UTF-8
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 set +e
-xvfb-run -a mono "$runner" tests/bin/Release/net48/ZenvaVio.Tests.dll -parallel none -noshadow | tee /tmp/zenvavio-tests.log
+xvfb-run -a -n $((100 + RANDOM % 800)) mono "$runner" tests/bin/Release/net48/ZenvaVio.Tests.dll -parallel none -noshadow | tee /tmp/zenvavio-tests.log
 rc=${PIPESTATUS[0]}
 set -e
 grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*, Skipped: [0-9]*' /tmp/zenvavio-tests.log | tail -1 |

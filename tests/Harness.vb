@@ -10,6 +10,9 @@ Friend Module Harness
     Private _handlers As New List(Of Func(Of Form, Boolean))
     Private ReadOnly _seen As New HashSet(Of Form)
     Private WithEvents _timer As New Timer With {.Interval = 50}
+    Private _deadline As Date = Date.MaxValue
+    Private _stuck As String
+    Private ReadOnly _shownRaised As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
 
     ''' <summary>A fresh program folder: empty database from the shipped schema, settings as given.</summary>
     Friend Sub FreshFolder(Optional ByVal konfig As String = Nothing)
@@ -29,11 +32,15 @@ Friend Module Harness
     ''' <summary>
     ''' Runs EvvaTro.Main as a fresh start (module state as at process start); body runs once frmMain
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
+    ''' Without a body, the program may end before frmMain shows.
     ''' </summary>
-    Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+    Friend Sub RunProgram(Optional ByVal body As Action(Of frmMain) = Nothing)
+        ' The station screen the module makes as it starts: its timers tick until stopped.
+        StopStation(fStation)
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
+        Dim station As frmStation = fStation
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
@@ -43,22 +50,33 @@ Friend Module Harness
                    If Not TypeOf f Is frmMain OrElse ran Then Return False
                    ran = True
                    Try
-                       body(CType(f, frmMain))
+                       If body IsNot Nothing Then body(CType(f, frmMain))
                    Catch ex As Exception
                        err = ex
                    End Try
                    If Not f.IsDisposed Then f.Close()
                    Return True
                End Function)
+        _deadline = Now.AddSeconds(120)
+        _stuck = Nothing
         _timer.Start()
         Try
             EvvaTro.Main()
         Finally
             _timer.Stop()
             _handlers.Clear()
+            StopStation(station)
         End Try
+        If _stuck IsNot Nothing Then Throw New Exception("timed out with " & _stuck & " open", err)
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
-        Assert.True(ran, "frmMain was not reached")
+        Assert.True(ran OrElse body Is Nothing, "frmMain was not reached: " & String.Join(" | ", Messages))
+    End Sub
+
+    Private Sub StopStation(ByVal station As frmStation)
+        If station Is Nothing Then Return
+        station.TimerSynchron.Stop()
+        station.OldOrderTimer.Stop()
+        station.Dispose()
     End Sub
 
     ''' <summary>Registers a handler for forms that show from now on; True means it dealt with the form.</summary>
@@ -95,14 +113,26 @@ Friend Module Harness
     ''' <summary>Shows a modal dialog and runs body while it is up; body closes it or it is closed after.</summary>
     Friend Function WhileShown(Of T As Form)(ByVal open As Action, ByVal body As Action(Of T)) As T
         Dim shown As T = Nothing
-        OnForm(Function(f)
-                   If Not TypeOf f Is T OrElse shown IsNot Nothing Then Return False
-                   shown = CType(f, T)
-                   body(shown)
-                   If Not shown.IsDisposed AndAlso shown.Visible Then shown.Close()
-                   Return True
-               End Function)
-        open()
+        Dim err As Exception = Nothing
+        Dim handler As Func(Of Form, Boolean) =
+            Function(f)
+                If Not TypeOf f Is T OrElse shown IsNot Nothing Then Return False
+                shown = CType(f, T)
+                Try
+                    body(shown)
+                Catch ex As Exception
+                    err = ex
+                End Try
+                If Not shown.IsDisposed AndAlso shown.Visible Then shown.Close()
+                Return True
+            End Function
+        OnForm(handler)
+        Try
+            open()
+        Finally
+            _handlers.Remove(handler)
+        End Try
+        If err IsNot Nothing Then Throw New Exception(GetType(T).Name & ": " & err.Message, err)
         Return shown
     End Function
 
@@ -136,8 +166,17 @@ Friend Module Harness
     ' Each handler runs with a timer of its own, since a timer does not tick again while its own
     ' Tick runs: the dialogs that the handler opens are driven by the new one.
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
+        If Now > _deadline Then
+            ' A dialog nobody answers: close everything so that the run ends and the test fails.
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+                If _stuck Is Nothing Then _stuck = f.GetType().Name
+                f.Close()
+            Next
+            Return
+        End If
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f.Visible OrElse Not _seen.Add(f) Then Continue For
+            ' A form is offered once its Load is over and it has shown (frmMain logs in from Load in demo mode).
+            If Not f.Visible OrElse Not CBool(_shownRaised.GetValue(f)) OrElse Not _seen.Add(f) Then Continue For
             If IsMessage(f) Then Messages.Add(MessageText(f))
             Dim handled As Boolean = False
             Dim nested As New Timer With {.Interval = 50}
