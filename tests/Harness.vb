@@ -31,17 +31,23 @@ Friend Module Harness
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
     ''' </summary>
     Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        ' Station forms whose timers (not components of the form) are stopped after the run: the
+        ' one of the runtime's own first type initialisation (else Nothing) and this run's.
+        Dim stations As New List(Of frmStation) From {GlobaleVars.fStation}
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
+        stations.Add(GlobaleVars.fStation)
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
         Dim err As Exception = Nothing
+        Dim wlan As WLANControl = Nothing
         OnForm(Function(f) AnswerMessage(f, "synchronisiert", DialogResult.No))
         OnForm(Function(f)
                    If Not TypeOf f Is frmMain OrElse ran Then Return False
                    ran = True
+                   wlan = GlobaleVars.WLAN
                    Try
                        body(CType(f, frmMain))
                    Catch ex As Exception
@@ -56,6 +62,11 @@ Friend Module Harness
         Finally
             _timer.Stop()
             _handlers.Clear()
+            ' The process end would stop these timers; here they would tick into the next run.
+            For Each s As frmStation In stations.Where(Function(x) x IsNot Nothing)
+                s.TimerSynchron.Dispose() : s.OldOrderTimer.Dispose()
+            Next
+            If wlan IsNot Nothing Then wlan.Stopp() : wlan.CheckTimer.Dispose()
         End Try
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
         Assert.True(ran, "frmMain was not reached")
