@@ -756,7 +756,17 @@ Public Class frmSync
 #End Region
 
 #Region "TCP-Event-Routinen"
+    ''' <summary>
+    ''' A lost or failed connection ends the dialog with No (the callers' "no connection" result),
+    ''' unless the sync is already complete (its own Close) or the dialog is already ending.
+    ''' </summary>
     Private Sub _TCP_Connected(ByVal sender As Object, ByVal _connected As Boolean) Handles _TCP.Connected
+        If Not _connected Then
+            If Me.cmdOK.Visible Or Me.DialogResult <> Windows.Forms.DialogResult.None Then Exit Sub
+            Call Status("Keine Verbindung zur Hauptkasse möglich ... ")
+            Me.DialogResult = Windows.Forms.DialogResult.No
+            Exit Sub
+        End If
         Call Status("Verbindung zur Hauptkasse erfolgreich hergestellt ... ")
         If cLogLevel.LogDBKONFIG Then
             Call Protokoll("Verbindung zur Hauptkasse erfolgreich hergestellt ... ", False, 0)
