@@ -45,10 +45,12 @@ Friend Module Harness
         _seen.Clear()
         Dim ran As Boolean = False
         Dim err As Exception = Nothing
+        Dim wlan As WLANControl = Nothing
         OnForm(Function(f) AnswerMessage(f, "synchronisiert", DialogResult.No))
         OnForm(Function(f)
                    If Not TypeOf f Is frmMain OrElse ran Then Return False
                    ran = True
+                   wlan = GlobaleVars.WLAN
                    Try
                        If body IsNot Nothing Then body(CType(f, frmMain))
                    Catch ex As Exception
@@ -66,6 +68,8 @@ Friend Module Harness
             _timer.Stop()
             _handlers.Clear()
             StopStation(station)
+            ' The WLAN check's timer would tick into the next run too.
+            If wlan IsNot Nothing Then wlan.Stopp() : wlan.CheckTimer.Dispose()
         End Try
         If _stuck IsNot Nothing Then Throw New Exception("timed out with " & _stuck & " open", err)
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
