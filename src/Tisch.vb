@@ -108,6 +108,7 @@ Public Class Tisch
 
         End Get
         Set(ByVal Value As String)
+            _szRGB = Value
             _HRGB = Split(Value, "{#}", -1, CompareMethod.Text)
             Me.BackColor = Color.FromArgb(_HRGB(0), _HRGB(1), _HRGB(2))
         End Set
@@ -158,6 +159,31 @@ Public Class Tisch
             Return
         End If
         RaiseEvent TischClick(Me, TischName, Me.Bediener)
+    End Sub
+    ''' <summary>
+    ''' Draws the table (Form 1 round, else square) in its colour with its name; the status shows as
+    ''' an icon in the lower right corner: billed TB16, orders open TU16, ringing pin_yellow, which
+    ''' the waiter taps to reset the status.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim r As New Rectangle(_Links, _Oben, _Breite, _Hoehe)
+        If _Form = 1 Then
+            e.Graphics.FillEllipse(cBrush, r) : e.Graphics.DrawEllipse(pen, r)
+        Else
+            e.Graphics.FillRectangle(cBrush, r) : e.Graphics.DrawRectangle(pen, r)
+        End If
+        e.Graphics.DrawString(_Name, TextFont, textBrush, TextPosX, TextPosY)
+        If _Icon IsNot Nothing Then _Icon.Dispose()
+        _Icon = Nothing
+        Select Case _Status
+            Case GlobaleVars.TischStatus.abgerechnet : _Icon = My.Resources.TB16
+            Case GlobaleVars.TischStatus.offen : _Icon = My.Resources.TU16
+            Case GlobaleVars.TischStatus.klingeltGericht, GlobaleVars.TischStatus.klingeltRechnung : _Icon = My.Resources.pin_yellow
+        End Select
+        If _Icon Is Nothing Then Return
+        _IconX = _Links + _Breite - _Icon.Width : _IconY = _Oben + _Hoehe - _Icon.Height
+        _IconRectangle = New Rectangle(_IconX, _IconY, _Icon.Width, _Icon.Height)
+        e.Graphics.DrawIcon(_Icon, _IconX, _IconY)
     End Sub
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
         Try
