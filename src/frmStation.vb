@@ -533,6 +533,8 @@ Public Class frmStation
         Dim st As clsStation = Nothing
         ' Code InitLayout: Sender.Tag enthält die Pointer auf das darunter liegende Label.lblStation, welches das ForeColor hat
 
+        ' A station label stands for the picture in its Tag.
+        If TypeOf sender Is Label Then sender = CType(sender, Label).Tag
         Try
             ' Disabling the strip blocks further station clicks while the tables load. Through
             ' EnabledChanged it also switches the strip to the wait color. Finally enables it
@@ -1014,6 +1016,8 @@ Public Class frmStation
 
                     Case "798"
                         TCP_TischStatus.Close()
+                        ' The server has answered with the status: a ringing table can now be reset.
+                        pBSynchron.Tag = GlobaleVars.g_Kasse.StationID
                         ' SaveTischStatus reads this frame's payload from _szDataStream. It must
                         ' run before the loop splits off the next frame, which overwrites it.
                         SaveTischStatus(False)
