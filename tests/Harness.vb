@@ -35,12 +35,12 @@ Friend Module Harness
     ''' Without a body, the program may end before frmMain shows.
     ''' </summary>
     Friend Sub RunProgram(Optional ByVal body As Action(Of frmMain) = Nothing)
-        ' The station screen the module makes as it starts: its timers tick until stopped.
-        StopStation(fStation)
+        ' GlobaleVars makes a frmStation of its own at start; its timers tick even if it never shows.
+        Dim made As New List(Of Form) From {GlobaleVars.fStation}
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
-        Dim station As frmStation = fStation
+        made.Add(GlobaleVars.fStation)
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
@@ -67,20 +67,18 @@ Friend Module Harness
         Finally
             _timer.Stop()
             _handlers.Clear()
-            StopStation(station)
-            ' The WLAN check's timer would tick into the next run too.
+            ' Timers outside a form's components (frmStation's) and the WLAN check's would tick on
+            ' into the next test.
+            For Each f As Form In _seen.Concat(made).Where(Function(x) x IsNot Nothing)
+                For Each t In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(Timer))
+                    CType(t.GetValue(f), Timer)?.Stop()
+                Next
+            Next
             If wlan IsNot Nothing Then wlan.Stopp() : wlan.CheckTimer.Dispose()
         End Try
         If _stuck IsNot Nothing Then Throw New Exception("timed out with " & _stuck & " open", err)
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
         Assert.True(ran OrElse body Is Nothing, "frmMain was not reached: " & String.Join(" | ", Messages))
-    End Sub
-
-    Private Sub StopStation(ByVal station As frmStation)
-        If station Is Nothing Then Return
-        station.TimerSynchron.Stop()
-        station.OldOrderTimer.Stop()
-        station.Dispose()
     End Sub
 
     ''' <summary>Registers a handler for forms that show from now on; True means it dealt with the form.</summary>
@@ -148,6 +146,8 @@ Friend Module Harness
     ''' <summary>Syncs with the server through frmMain's sync picture and "Verbindung herstellen".</summary>
     Friend Sub Sync(ByVal main As frmMain)
         Dim result As DialogResult = DialogResult.None
+        ' frmSync offers the connection only once the check every 5 s has found the server.
+        Assert.True(WaitFor(Function() WLAN.PDAServer_KomplettOkay, 30), "server not reachable")
         WhileShown(Of frmSync)(Sub() Tap(main.pBSynchron),
                                Sub(f)
                                    f.cmdConnect.PerformClick()
@@ -167,6 +167,12 @@ Friend Module Harness
         WhileShown(Of frmStation)(Sub() main.cmdEnter.PerformClick(), body)
     End Sub
 
+    ''' <summary>Taps a table on the station screen; body runs while its order screen is up.</summary>
+    Friend Sub OpenTable(ByVal station As frmStation, ByVal tisch As String, ByVal body As Action(Of frmKasse))
+        _seen.RemoveWhere(Function(f) TypeOf f Is frmKasse) ' the station screen shows the same frmKasse each time
+        WhileShown(Of frmKasse)(Sub() Tap(station.pTische.Controls(tisch)), body)
+    End Sub
+
     ' Each handler runs with a timer of its own, since a timer does not tick again while its own
     ' Tick runs: the dialogs that the handler opens are driven by the new one.
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
@@ -178,6 +184,7 @@ Friend Module Harness
             Next
             Return
         End If
+        If InProgramDoEvents() Then Return
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             ' A form is offered once its Load is over and it has shown (frmMain logs in from Load in demo mode).
             If Not f.Visible OrElse Not CBool(_shownRaised.GetValue(f)) OrElse Not _seen.Add(f) Then Continue For
@@ -197,6 +204,19 @@ Friend Module Harness
             If IsMessage(f) AndAlso Not handled Then f.DialogResult = DialogResult.OK
         Next
     End Sub
+
+    ' True while the program pumps messages in the middle of its own work (Application.DoEvents in a
+    ' form's Load, or while it stores a reply): a test body run there would stall that work.
+    Private Function InProgramDoEvents() As Boolean
+        Dim st As New StackTrace()
+        For i As Integer = 0 To st.FrameCount - 2
+            Dim m As MethodBase = st.GetFrame(i).GetMethod()
+            If m.DeclaringType IsNot GetType(Application) Then Continue For
+            If m.Name = "DoEvents" Then Return st.GetFrame(i + 1).GetMethod().DeclaringType.Assembly Is GetType(frmMain).Assembly
+            If m.Name = "RunLoop" Then Return False
+        Next
+        Return False
+    End Function
 End Module
 
 ''' <summary>The PDA server stand-in, started on a free port of this machine; its log lines are kept.</summary>
