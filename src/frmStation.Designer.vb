@@ -28,7 +28,7 @@ Partial Class frmStation
         Me.pBClose = New System.Windows.Forms.PictureBox()
         Me.pStation = New System.Windows.Forms.Panel()
         Me.OldOrderTimer = New System.Windows.Forms.Timer()
-        Me.TimerSynchron = New System.Windows.Forms.Timer()
+        Me.TimerSynchron = New System.Windows.Forms.Timer(Me.components)
         Me.TCP_TischStatus = New ZenvaVio.clsTCP(Me.components)
         Me.clsSB = New ZenvaVio.clsSendOrder(Me.components)
         Me.Tcp_StatusReset = New ZenvaVio.clsTCP(Me.components)

@@ -31,6 +31,8 @@ Friend Module Harness
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
     ''' </summary>
     Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        ' The last start's unused station screen would keep its timer ticking into this one.
+        If GlobaleVars.fStation IsNot Nothing Then GlobaleVars.fStation.Dispose()
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
