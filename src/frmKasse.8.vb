@@ -82,6 +82,7 @@ Partial Public Class frmKasse
                         End If
 
                         ' Bestellung zurückholen und merken, da nach dem storno Nummer, Name und Anzahl weg sind
+                        Dim nPDAID As Long = 0          ' lokale ID der bestätigten Bestellung
                         Try
                             ' Errors in this block are swallowed, so the confirmation and the
                             ' local deletes below still run, with szIDs left empty.
@@ -90,6 +91,9 @@ Partial Public Class frmKasse
                             If DT.Rows.Count > 0 Then
                                 szIDs = vbCrLf & DT.Rows(0)(2).ToString & " * " & DT.Rows(0)(0).ToString
                             End If
+                            For Each dr As DataRow In DB.ExecSQL("SELECT ID, SOrderID FROM bestellung WHERE InStorno = 1;", "KASSE.TCP_Storno.ReceiveData ").Rows
+                                If CLng(dr("SOrderID")) = _IDOkay Then nPDAID = CLng(dr("ID"))
+                            Next
                             nResult = DB.ExecSQLNonQuery("DELETE FROM Bestellung WHERE SORDERID = " & _IDOkay & ";", "KASSE.TCP_Storno.ReceiveData ")
                             If cLogLevel.LogEXTRAS Then
                                 Protokoll(nResult & " DS aus Bestellungen aufgrund des Stornos gelöscht")
@@ -103,15 +107,14 @@ Partial Public Class frmKasse
                         ArtI = 64
                         Antwort = "Storno korrekt erstellt" & szIDs
 
-                        If g_Kasse.ShowInfos Then
+                        If WLAN.ShowInfos Then
                             MsgBox(Antwort, ArtI, " Storno ")
                         End If
 
-                        ' These deletes use SelOrder as it is when the reply arrives, so the
-                        ' cancelled item must still be the selected order. Both match on its
-                        ' PDAID, the side dishes by BeilageZurOrderID and the order by ID.
+                        ' Both deletes match the local ID of the confirmed order, the side dishes
+                        ' by BeilageZurOrderID and the order by ID.
                         nResult = DB.ExecSQLNonQuery("DELETE FROM bestellungbeilagen WHERE Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "' AND StationID = " & g_Kasse.StationID &
-                                                         " AND BeilageZurOrderID = '" & SelOrder.PDAID & "';", "KASSE.TCP_Storno.ReceiveData ")
+                                                         " AND BeilageZurOrderID = '" & nPDAID & "';", "KASSE.TCP_Storno.ReceiveData ")
                         If cLogLevel.LogEXTRAS Then
                             Protokoll(nResult & " DS aus Beilagen aufgrund des Stornos gelöscht")
                         End If
@@ -119,7 +122,7 @@ Partial Public Class frmKasse
                         ' nun noch die Ursprungsbestellung löschen
                         nResult = 0
                         nResult = DB.ExecSQLNonQuery("DELETE FROM bestellung WHERE Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "' AND StationID = " & g_Kasse.StationID &
-                                                         " AND ID = " & SelOrder.PDAID, "KASSE.TCP_Storno.ReceiveData ")
+                                                         " AND ID = " & nPDAID, "KASSE.TCP_Storno.ReceiveData ")
                         If cLogLevel.LogEXTRAS Then
                             Protokoll(nResult & " DS aus Bestellungen aufgrund des Stornos gelöscht")
                         End If
