@@ -323,6 +323,9 @@ Module GlobaleVars
             ' even when WLAN is Nothing. The WLAN defaults and the whole file below are applied
             ' only when WLAN exists.
             Server.Port = 13000
+            'Neue DEF
+            g_Kasse.OOInterval = 15
+            g_Kasse.OOTimer = 300000
             '##################################################################################################
             If Not WLAN Is Nothing Then
                 WLAN.StationHeight = 2
@@ -347,10 +350,6 @@ Module GlobaleVars
                         ' known key there throws, and the Catch ends reading for the rest of the
                         ' file. Unknown keys and empty lines match no Case and change nothing.
                         sl = Split(strZeile, "{#}")
-
-                        'Neue DEF
-                        g_Kasse.OOInterval = 15
-                        g_Kasse.OOTimer = 300000
 
                         ' Values are converted implicitly from text. SaveKonfig writes Booleans as
                         ' "True"/"False", and these convert back here. A value that does not
@@ -501,6 +500,8 @@ Module GlobaleVars
             Protokoll("SAVEKONFIG zähle die Gäste " & g_Kasse.CountGuest, False, 3)
             s.WriteLine("USESFOLGE" & sSplit & g_Kasse.UseSFolge & sSplit)
             s.WriteLine("PRINTSUMPLU" & sSplit & g_Kasse.PrintSumPlu & sSplit)
+            s.WriteLine("OLDORDERTIMER" & sSplit & g_Kasse.OOTimer & sSplit)
+            s.WriteLine("OLDORDERINTERVAL" & sSplit & g_Kasse.OOInterval & sSplit)
             s.WriteLine("SERVER" & sSplit & Server.Name & sSplit)
             ' The lines after this use WLAN without a check. WLAN must be set before calling;
             ' otherwise the Catch logs the error and the file keeps only the lines written so far.
