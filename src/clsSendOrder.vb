@@ -354,6 +354,10 @@ Public Class clsSendOrder
             With TCP_SendOrder
                 If .IsConnected() Then
                     Try
+                        ' Marked "gerade Senden" until the reply confirms them; PruefeOldOrders
+                        ' reports rows left so.
+                        DB.ExecSQLNonQuery("UPDATE bestellung SET IsSending = 2 WHERE IsSending = 1;", _cSO & ".SendeBestellungen ")
+                        DB.ExecSQLNonQuery("UPDATE bestellungbeilagen SET IsSending = 2 WHERE IsSending = 1;", _cSO & ".SendeBestellungen ")
                         .Send(g_Out.Mess, "U")
 
                         If cLogLevel.LogORDERS Then Protokoll("clsSendOrder.SendeBestellungen  1: Bestellungen an den PDA-Server gesendet " & g_Out.Mess & "   " & Now, False, 0)

@@ -10,6 +10,7 @@ Public Class frmOldOrders
 
             'Steuerelemente der Form initialisieren
             lblHead.Text = "Überfällige Bestellungen"
+            pBClose.Image = My.Resources.cmdClose_Text
             StationPanel.BackColor = Color.FromArgb(75, 91, 151)
 
             ' The minute count is read from g_Kasse.OOInterval at load time.
@@ -24,6 +25,21 @@ Public Class frmOldOrders
             ' A failure while setting the texts is only shown to the user; the form still opens.
             MsgBox(ex.Message)
         End Try
+    End Sub
+
+    ''' <summary>The overdue orders as PruefeOldOrders lists them, shown by the details link.</summary>
+    Friend Details As String = ""
+
+    Private Sub LinkLabel1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LinkLabel1.Click
+        MsgBox(Details, MsgBoxStyle.Information, lblHead.Text)
+    End Sub
+
+    ''' <summary>Deletes the orders PruefeOldOrders found overdue, with their side dishes.</summary>
+    Private Sub cmdDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDelete.Click
+        Dim wo As String = "FROM bestellung WHERE IsSending = 2 AND Datediff(mi, Datum, GETDATE()) > " & g_Kasse.OOInterval
+        DB.ExecSQLNonQuery("DELETE FROM bestellungbeilagen WHERE BeilageZurOrderID IN (SELECT ID " & wo & ");", "frmOldOrders.cmdDelete")
+        DB.ExecSQLNonQuery("DELETE " & wo & ";", "frmOldOrders.cmdDelete")
+        Me.Close()
     End Sub
 
     ''' <summary>

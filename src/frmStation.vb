@@ -880,6 +880,7 @@ Public Class frmStation
     End Sub
 
     Private Sub OldOrderTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles OldOrderTimer.Tick
+        PruefeOldOrders()
     End Sub
 
     ''' <summary>
@@ -913,6 +914,7 @@ Public Class frmStation
             OldOrderTimer.Enabled = False
 
             fOOrd = New frmOldOrders
+            fOOrd.Details = dTCntrl
             fOOrd.ShowDialog()
 
             OldOrderTimer.Enabled = True
