@@ -31,9 +31,12 @@ Friend Module Harness
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
     ''' </summary>
     Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        ' GlobaleVars makes a frmStation of its own at start; its timers tick even if it never shows.
+        Dim made As New List(Of Form) From {GlobaleVars.fStation}
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
+        made.Add(GlobaleVars.fStation)
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
@@ -56,6 +59,12 @@ Friend Module Harness
         Finally
             _timer.Stop()
             _handlers.Clear()
+            ' Timers outside a form's components (frmStation's) would tick on into the next test.
+            For Each f As Form In _seen.Concat(made).Where(Function(x) x IsNot Nothing)
+                For Each t In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(Timer))
+                    CType(t.GetValue(f), Timer)?.Stop()
+                Next
+            Next
         End Try
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
         Assert.True(ran, "frmMain was not reached")
@@ -94,15 +103,20 @@ Friend Module Harness
 
     ''' <summary>Shows a modal dialog and runs body while it is up; body closes it or it is closed after.</summary>
     Friend Function WhileShown(Of T As Form)(ByVal open As Action, ByVal body As Action(Of T)) As T
-        Dim shown As T = Nothing
+        Dim shown As T = Nothing, err As Exception = Nothing
         OnForm(Function(f)
                    If Not TypeOf f Is T OrElse shown IsNot Nothing Then Return False
                    shown = CType(f, T)
-                   body(shown)
+                   Try ' the program's own Catch around the dialog would swallow a failure
+                       body(shown)
+                   Catch ex As Exception
+                       err = ex
+                   End Try
                    If Not shown.IsDisposed AndAlso shown.Visible Then shown.Close()
                    Return True
                End Function)
         open()
+        If err IsNot Nothing Then Throw New Exception("failed while " & GetType(T).Name & " was up", err)
         Return shown
     End Function
 
@@ -133,9 +147,16 @@ Friend Module Harness
         WhileShown(Of frmStation)(Sub() main.cmdEnter.PerformClick(), body)
     End Sub
 
+    ''' <summary>Taps a table on the station screen; body runs while its order screen is up.</summary>
+    Friend Sub OpenTable(ByVal station As frmStation, ByVal tisch As String, ByVal body As Action(Of frmKasse))
+        _seen.RemoveWhere(Function(f) TypeOf f Is frmKasse) ' the station screen shows the same frmKasse each time
+        WhileShown(Of frmKasse)(Sub() Tap(station.pTische.Controls(tisch)), body)
+    End Sub
+
     ' Each handler runs with a timer of its own, since a timer does not tick again while its own
     ' Tick runs: the dialogs that the handler opens are driven by the new one.
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
+        If InProgramDoEvents() Then Return
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible OrElse Not _seen.Add(f) Then Continue For
             If IsMessage(f) Then Messages.Add(MessageText(f))
@@ -154,6 +175,19 @@ Friend Module Harness
             If IsMessage(f) AndAlso Not handled Then f.DialogResult = DialogResult.OK
         Next
     End Sub
+
+    ' True while the program pumps messages in the middle of its own work (Application.DoEvents in a
+    ' form's Load, or while it stores a reply): a test body run there would stall that work.
+    Private Function InProgramDoEvents() As Boolean
+        Dim st As New StackTrace()
+        For i As Integer = 0 To st.FrameCount - 2
+            Dim m As MethodBase = st.GetFrame(i).GetMethod()
+            If m.DeclaringType IsNot GetType(Application) Then Continue For
+            If m.Name = "DoEvents" Then Return st.GetFrame(i + 1).GetMethod().DeclaringType.Assembly Is GetType(frmMain).Assembly
+            If m.Name = "RunLoop" Then Return False
+        Next
+        Return False
+    End Function
 End Module
 
 ''' <summary>The PDA server stand-in, started on a free port of this machine; its log lines are kept.</summary>
