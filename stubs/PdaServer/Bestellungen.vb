@@ -72,7 +72,8 @@ Public Module Bestellungen
             ' price, a percent discount (RabattArt 0) takes that many percent off.
             Dim preis = g.Preis, cp = Betrag(f(If(side, 14, 9)))
             If preis < 0 Then preis = cp
-            If Zahl(f(If(side, 12, 17))) <> 0 Then
+            Dim rabatt = f(If(side, 12, 17)) ' InRabatt, a bit column: the handheld sends "True"/"False"
+            If rabatt = "True" OrElse Zahl(rabatt) <> 0 Then
                 preis = If(Zahl(f(If(side, 13, 18))) = 1, cp, Math.Round(preis * (100 - cp) / 100, 2))
             End If
             Dim a As New Auftrag With {.M = m, .LID = If(side, f(10), f(15)), .Station = Zahl(f(0)), .Tisch = f(1),
