@@ -163,9 +163,7 @@ Public Class frmKasseTotal
             End With
             If _Testausschriften Then Protokoll(_cT & " Setzen Spaltenbreiten dauert" & "  " & CStr(Environment.TickCount - t1) & "  ms ", False, 4)
 
-            Using fntP As Font = New Font("Tahoma", WLAN.TabFontSize, FontStyle.Regular)
-                tbAbrechnung.Font = fntP
-            End Using
+            tbAbrechnung.Font = New Font("Tahoma", WLAN.TabFontSize, FontStyle.Regular)
             ' Large tab fonts get short captions; for example, "Bestellungen ..." becomes
             ' "Bestell..".
             If WLAN.TabFontSize > 10 Then
@@ -818,7 +816,7 @@ Public Class frmKasseTotal
             ' "652{#}M1{#}7{#}3{#}12{#}B{#}O{#}BON{#}1".
             strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & strKZ & "{#}" & CStr(szBonArt) & "{#}" & CStr(szPrinter) & "{#}" & CStr(g_cash.nGuests)
 
-            dTR = DB.ExecSQL("SELECT SOrderID, Beilage FROM bestellung WHERE InRechnung = 1 AND StationID = " & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".Abrechnung ")
+            dTR = DB.ExecSQL("SELECT SOrderID, Beilage, ID FROM bestellung WHERE InRechnung = 1 AND StationID = " & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".Abrechnung ")
 
             ' One line per billed item, holding only its server order ID and "{#}". Side dishes
             ' are not listed; their local rows are deleted together with their item.
@@ -828,7 +826,7 @@ Public Class frmKasseTotal
                 nAnz = nAnz + 1
 
                 If Len(mdr(1)) > 0 Then                                                             ' Beilage vorhanden
-                    DB.ExecSQLNonQuery("DELETE FROM BestellungBeilagen WHERE StationID=" & CStr(g_Kasse.StationID) & " " & "AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "' AND BeilageZurOrderID=" & mdr(0) & ";", _cT & ".Abrechnung ")
+                    DB.ExecSQLNonQuery("DELETE FROM BestellungBeilagen WHERE StationID=" & CStr(g_Kasse.StationID) & " " & "AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "' AND BeilageZurOrderID=" & mdr("ID") & ";", _cT & ".Abrechnung ")
                 End If
             Next
             ' The whole message ends with the literal characters "\R", the same terminator the
