@@ -31,9 +31,12 @@ Friend Module Harness
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
     ''' </summary>
     Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        ' The module's initialiser makes a frmStation whose timer runs; login makes another.
+        Dim idle As New List(Of Form) From {GlobaleVars.fStation}
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
+        idle.Add(GlobaleVars.fStation)
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
@@ -56,6 +59,13 @@ Friend Module Harness
         Finally
             _timer.Stop()
             _handlers.Clear()
+            ' Timers made outside the designer's container (frmStation's TimerSynchron) outlive their
+            ' forms: they would tick into the next run's fresh module state.
+            For Each f In _seen.Concat(idle).Where(Function(x) x IsNot Nothing)
+                For Each t In f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(Timer))
+                    If t.GetValue(f) IsNot Nothing Then CType(t.GetValue(f), Timer).Dispose()
+                Next
+            Next
         End Try
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
         Assert.True(ran, "frmMain was not reached")
@@ -116,6 +126,8 @@ Friend Module Harness
         Dim result As DialogResult = DialogResult.None
         WhileShown(Of frmSync)(Sub() Tap(main.pBSynchron),
                                Sub(f)
+                                   ' The button is enabled once the link to the server is checked.
+                                   WaitFor(Function() f.cmdConnect.Enabled, 20)
                                    f.cmdConnect.PerformClick()
                                    WaitFor(Function() f.DialogResult <> DialogResult.None OrElse f.cmdOK.Visible, 20)
                                    If f.DialogResult = DialogResult.None Then f.cmdOK.PerformClick()
@@ -133,9 +145,24 @@ Friend Module Harness
         WhileShown(Of frmStation)(Sub() main.cmdEnter.PerformClick(), body)
     End Sub
 
+    ' A handler run inside the program's own DoEvents (in a Load, in a loop over received data)
+    ' would hold that code up until the handler ends: forms are handled from a message loop or from
+    ' the tests' own waits.
+    Private Function InProgramDoEvents() As Boolean
+        Dim frames = New StackTrace().GetFrames()
+        For i = 1 To frames.Length - 2
+            Dim m = frames(i).GetMethod()
+            If m.DeclaringType IsNot GetType(Application) Then Continue For
+            If m.Name = "RunLoop" Then Return False
+            If m.Name = "DoEvents" Then Return frames(i + 1).GetMethod().DeclaringType.Assembly Is GetType(frmMain).Assembly
+        Next
+        Return False
+    End Function
+
     ' Each handler runs with a timer of its own, since a timer does not tick again while its own
     ' Tick runs: the dialogs that the handler opens are driven by the new one.
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _timer.Tick
+        If InProgramDoEvents() Then Return
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible OrElse Not _seen.Add(f) Then Continue For
             If IsMessage(f) Then Messages.Add(MessageText(f))
