@@ -58,6 +58,11 @@ Public Class BillTests
                                             End Sub))
     End Function
 
+    ''' <summary>The handheld's name in its messages.</summary>
+    Private Shared Function M() As String
+        Return GlobaleVars.g_Kasse.Maschine
+    End Function
+
     Private Shared Function Rows(ByVal lv As ListView) As String()
         Return lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text & " " & i.SubItems(3).Text).ToArray()
     End Function
@@ -121,9 +126,9 @@ Public Class BillTests
                                       Assert.Equal("44,10 €", t.lblBSumme.Text)
                                   End Sub)
                          Dim log = srv.Lines()
-                         Assert.Contains(log, Function(l) l.EndsWith("<- 697{#}vm{#}1{#}1{#}T2 // 1{#}"))
+                         Assert.Contains(log, Function(l) l.EndsWith("<- 697{#}" & M() & "{#}1{#}1{#}T2 // 1{#}"))
                          Dim i = log.FindIndex(Function(l) l.EndsWith("-> 679\R"))
-                         Assert.True(i > 0 AndAlso log.Skip(i).Any(Function(l) l.Contains("<- 650vm{#}1{#}T2")), "no reload after 679")
+                         Assert.True(i > 0 AndAlso log.Skip(i).Any(Function(l) l.Contains("<- 650" & M() & "{#}1{#}T2")), "no reload after 679")
                      End Sub)
     End Sub
 
@@ -132,7 +137,7 @@ Public Class BillTests
         AtTable("1", Sub(srv, k)
                          ' A refresh from the register gives the rows new local IDs, apart from the server's.
                          Tap(k.pBSynchron)
-                         Assert.True(WaitFor(Function() srv.Lines().Where(Function(l) l.Contains("<- 650vm{#}1{#}T2")).Count() = 2 AndAlso k.lvwOrder.Items.Count = 3))
+                         Assert.True(WaitFor(Function() srv.Lines().Where(Function(l) l.Contains("<- 650" & M() & "{#}1{#}T2")).Count() = 2 AndAlso k.lvwOrder.Items.Count = 3))
                          Dim t = Total(k, Sub(f)
                                               Assert.True(f.optZABar.Checked)
                                               Bill(f, f.cmdBon, "2")
@@ -140,7 +145,7 @@ Public Class BillTests
                          Assert.True(WaitFor(Function() Messages.Any(Function(m) m.Contains("Erfolgreiche Abrechnung"))), "no success shown")
                          Assert.Contains("RE-Nr.  1", Messages.First(Function(m) m.Contains("Erfolgreiche")))
                          Assert.False(t.Visible)
-                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}vm{#}1{#}1{#}T2{#}B{#}B{#}BON{#}2 // 1{#} // 3{#} // 4{#}"))
+                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}" & M() & "{#}1{#}1{#}T2{#}B{#}B{#}BON{#}2 // 1{#} // 3{#} // 4{#}"))
                          Assert.Contains(srv.Lines(), Function(l) l.EndsWith("invoice 1 1/T2: 44.10 (B, B, BON, guests 2)"))
                          Assert.Equal(0, Count("SELECT COUNT(*) FROM bestellung"))
                          Assert.Equal(0, Count("SELECT COUNT(*) FROM bestellungbeilagen"))
@@ -162,7 +167,7 @@ Public Class BillTests
                                       t.cmdP2.PerformClick()
                                   End Sub)
                          Assert.True(WaitFor(Function() Messages.Any(Function(m) m.Contains("Erfolgreiche Abrechnung"))), "no success shown")
-                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}vm{#}1{#}1{#}T2{#}K{#}R{#}A4{#}3 // 1{#} // 3{#} // 4{#}"))
+                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}" & M() & "{#}1{#}1{#}T2{#}K{#}R{#}A4{#}3 // 1{#} // 3{#} // 4{#}"))
                          Assert.Contains(srv.Lines(), Function(l) l.EndsWith("invoice 1 1/T2: 44.10 (K, R, A4, guests 3)"))
                      End Sub)
     End Sub
@@ -179,8 +184,8 @@ Public Class BillTests
                          Total(k, Sub(t) Bill(t, t.cmdWithOutBon, ""))
                          Assert.True(WaitFor(Function() Messages.Any(Function(m) m.Contains("konnte  n i c h t  erstellt werden"))), "refusal not shown")
                          Assert.Contains("Tisch T2 (1)", Messages.First(Function(m) m.Contains("konnte")))
-                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}vm{#}1{#}1{#}T2{#}B{#}O{#}BON{#}1 // 1{#} // 3{#} // 4{#}"))
-                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("-> 100vm#1#T2\R"))
+                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}" & M() & "{#}1{#}1{#}T2{#}B{#}O{#}BON{#}1 // 1{#} // 3{#} // 4{#}"))
+                         Assert.Contains(srv.Lines(), Function(l) l.EndsWith("-> 100" & M() & "#1#T2\R"))
                          Assert.DoesNotContain(Messages, Function(m) m.Contains("Erfolgreiche"))
                      End Sub)
     End Sub
