@@ -31,9 +31,12 @@ Friend Module Harness
     ''' shows, then frmMain is closed unless body closed it. The start's sync question is answered No.
     ''' </summary>
     Friend Sub RunProgram(ByVal body As Action(Of frmMain))
+        ' The module makes a station screen, whose timers run until it is disposed: here at the end of each run.
+        If GlobaleVars.fStation IsNot Nothing Then GlobaleVars.fStation.Dispose()
         For Each m As Type In {GetType(GlobaleVars), GetType(EvvaTro)}
             m.TypeInitializer.Invoke(Nothing, Nothing)
         Next
+        Dim station As frmStation = GlobaleVars.fStation
         Messages.Clear()
         _seen.Clear()
         Dim ran As Boolean = False
@@ -56,6 +59,7 @@ Friend Module Harness
         Finally
             _timer.Stop()
             _handlers.Clear()
+            station.Dispose()
         End Try
         If err IsNot Nothing Then Throw New Exception("test body failed", err)
         Assert.True(ran, "frmMain was not reached")
@@ -102,6 +106,7 @@ Friend Module Harness
                    If Not shown.IsDisposed AndAlso shown.Visible Then shown.Close()
                    Return True
                End Function)
+        _seen.RemoveWhere(Function(f) TypeOf f Is T) ' a dialog shown again (the program keeps some) counts anew
         open()
         Return shown
     End Function
