@@ -21,6 +21,8 @@ Public Class Pfeil
     Public WriteOnly Property Kurve() As Drawing.Point()
         Set(ByVal Value As Drawing.Point())
             _Kurve = Value
+            ' The control is as large as its arrow, so the arrow shows and takes taps.
+            Size = New Size(Linq.Enumerable.Max(Value, Function(p) p.X) + 1, Linq.Enumerable.Max(Value, Function(p) p.Y) + 1)
         End Set
     End Property
     Public Property Status() As String

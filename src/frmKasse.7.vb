@@ -216,7 +216,6 @@ Partial Public Class frmKasse
         End With
       End With
 
-      Font.Dispose()
       Font = Nothing
 
     Catch ex As Exception
