@@ -315,6 +315,7 @@ Partial Class frmKasseBeilagen
         Me.AutoScroll = True
         Me.ClientSize = New System.Drawing.Size(240, 320)
         Me.ControlBox = False
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Controls.Add(Me.GEAuswahl)
         Me.Controls.Add(Me.GEBeilagen)
         Me.Controls.Add(Me.pWG)

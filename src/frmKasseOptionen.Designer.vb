@@ -68,6 +68,7 @@ Partial Class frmKasseOptionen
         Me.AutoScroll = True
         Me.ClientSize = New System.Drawing.Size(240, 320)
         Me.ControlBox = False
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Controls.Add(Me.StationPanel)
         Me.Controls.Add(Me.lvwOption)
         Me.Location = New System.Drawing.Point(0, 0)
