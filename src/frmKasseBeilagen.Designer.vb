@@ -93,7 +93,7 @@ Partial Class frmKasseBeilagen
         'cmdClear
         '
         Me.cmdClear.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
-        Me.cmdClear.Font = New System.Drawing.Font("Tahoma", 10.0!, System.Drawing.FontStyle.Bold)
+        Me.cmdClear.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
         Me.cmdClear.ForeColor = System.Drawing.Color.Red
         Me.cmdClear.Location = New System.Drawing.Point(202, 4)
         Me.cmdClear.Name = "cmdClear"
@@ -104,7 +104,7 @@ Partial Class frmKasseBeilagen
         'cmd9
         '
         Me.cmd9.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd9.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd9.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd9.Location = New System.Drawing.Point(178, 4)
         Me.cmd9.Name = "cmd9"
         Me.cmd9.Size = New System.Drawing.Size(20, 18)
@@ -114,7 +114,7 @@ Partial Class frmKasseBeilagen
         'cmd8
         '
         Me.cmd8.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd8.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd8.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd8.Location = New System.Drawing.Point(156, 4)
         Me.cmd8.Name = "cmd8"
         Me.cmd8.Size = New System.Drawing.Size(20, 18)
@@ -124,7 +124,7 @@ Partial Class frmKasseBeilagen
         'cmd7
         '
         Me.cmd7.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd7.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd7.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd7.Location = New System.Drawing.Point(134, 4)
         Me.cmd7.Name = "cmd7"
         Me.cmd7.Size = New System.Drawing.Size(20, 18)
@@ -134,7 +134,7 @@ Partial Class frmKasseBeilagen
         'cmd6
         '
         Me.cmd6.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd6.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd6.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd6.Location = New System.Drawing.Point(112, 4)
         Me.cmd6.Name = "cmd6"
         Me.cmd6.Size = New System.Drawing.Size(20, 18)
@@ -144,7 +144,7 @@ Partial Class frmKasseBeilagen
         'cmd5
         '
         Me.cmd5.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd5.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd5.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd5.Location = New System.Drawing.Point(90, 4)
         Me.cmd5.Name = "cmd5"
         Me.cmd5.Size = New System.Drawing.Size(20, 18)
@@ -154,7 +154,7 @@ Partial Class frmKasseBeilagen
         'cmd4
         '
         Me.cmd4.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd4.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd4.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd4.Location = New System.Drawing.Point(68, 4)
         Me.cmd4.Name = "cmd4"
         Me.cmd4.Size = New System.Drawing.Size(20, 18)
@@ -164,7 +164,7 @@ Partial Class frmKasseBeilagen
         'cmd3
         '
         Me.cmd3.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd3.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd3.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd3.Location = New System.Drawing.Point(46, 4)
         Me.cmd3.Name = "cmd3"
         Me.cmd3.Size = New System.Drawing.Size(20, 18)
@@ -174,7 +174,7 @@ Partial Class frmKasseBeilagen
         'cmd2
         '
         Me.cmd2.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd2.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd2.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd2.Location = New System.Drawing.Point(24, 4)
         Me.cmd2.Name = "cmd2"
         Me.cmd2.Size = New System.Drawing.Size(20, 18)
@@ -184,7 +184,7 @@ Partial Class frmKasseBeilagen
         'cmd1
         '
         Me.cmd1.BackColor = System.Drawing.Color.Gainsboro
-        Me.cmd1.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.cmd1.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.cmd1.Location = New System.Drawing.Point(2, 4)
         Me.cmd1.Name = "cmd1"
         Me.cmd1.Size = New System.Drawing.Size(20, 18)
@@ -284,7 +284,7 @@ Partial Class frmKasseBeilagen
         'GEBeilagen
         '
         Me.GEBeilagen.BackColor = System.Drawing.Color.White
-        Me.GEBeilagen.BackgroundColor = System.Drawing.Color.Transparent
+        Me.GEBeilagen.BackgroundColor = System.Drawing.Color.White
         Me.GEBeilagen.ColumnHeadersVisible = False
         Me.GEBeilagen.Font = New System.Drawing.Font("Tahoma", 12.0!, System.Drawing.FontStyle.Regular)
         Me.GEBeilagen.HeaderForeColor = System.Drawing.SystemColors.ActiveCaptionText
@@ -297,7 +297,7 @@ Partial Class frmKasseBeilagen
         '
         'GEAuswahl
         '
-        Me.GEAuswahl.BackgroundColor = System.Drawing.Color.Transparent
+        Me.GEAuswahl.BackgroundColor = System.Drawing.Color.White
         Me.GEAuswahl.ColumnHeadersVisible = False
         Me.GEAuswahl.Font = New System.Drawing.Font("Tahoma", 12.0!, System.Drawing.FontStyle.Regular)
         Me.GEAuswahl.HeaderForeColor = System.Drawing.SystemColors.ActiveCaptionText
