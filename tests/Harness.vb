@@ -129,6 +129,7 @@ Friend Module Harness
                 Return True
             End Function
         OnForm(handler)
+        _seen.RemoveWhere(Function(f) TypeOf f Is T) ' a dialog shown again (the program keeps some) counts anew
         Try
             open()
         Finally
