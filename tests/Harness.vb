@@ -170,8 +170,13 @@ Friend Module Harness
 
     ''' <summary>Taps a table on the station screen; body runs while its order screen is up.</summary>
     Friend Sub OpenTable(ByVal station As frmStation, ByVal tisch As String, ByVal body As Action(Of frmKasse))
-        _seen.RemoveWhere(Function(f) TypeOf f Is frmKasse) ' the station screen shows the same frmKasse each time
-        WhileShown(Of frmKasse)(Sub() Tap(station.pTische.Controls(tisch)), body)
+        ' The station screen builds its tables after it shows.
+        Dim t As Control = Nothing
+        WaitFor(Function()
+                    t = station.pTische.Controls(tisch)
+                    Return t IsNot Nothing
+                End Function)
+        WhileShown(Of frmKasse)(Sub() Tap(t), body)
     End Sub
 
     ' Each handler runs with a timer of its own, since a timer does not tick again while its own

@@ -1,14 +1,4 @@
 Public Class OrderTests
-    ''' <summary>Taps a table of the station screen; body runs while its order screen is up.</summary>
-    Private Shared Sub OpenTable(ByVal station As frmStation, ByVal tisch As String, ByVal body As Action(Of frmKasse))
-        Dim t As Tisch = Nothing
-        WaitFor(Function()
-                    t = station.pTische.Controls.OfType(Of Tisch)().FirstOrDefault(Function(x) x.TischName = tisch)
-                    Return t IsNot Nothing
-                End Function)
-        WhileShown(Of frmKasse)(Sub() Tap(t), body)
-    End Sub
-
     ''' <summary>Rows as a sync brings them: staff, a table, dishes with options and side dishes, shortcuts.</summary>
     Private Shared Sub Seed()
         For Each sql As String In {
