@@ -406,6 +406,7 @@ Partial Public Class frmKasse
 
       ColKarteName.Width = CInt(500 / _nF)
       ColKarteName.MappingName = "Name"
+      AddHandler ColKarteName.TextBox.DoubleClick, AddressOf GEGericht_DoubleClick
       ' PLU is hidden at width 0 but still occupies column 1. GEGericht_DoubleClick reads it from
       ' there, so the Add order below must stay Name then PLU.
       ColKartePLU.Width = 0

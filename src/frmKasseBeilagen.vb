@@ -194,6 +194,7 @@ Public Class frmKasseBeilagen
         With Spalte1
           .Width = CInt(450 / _nF)
           .MappingName = "Name"
+          AddHandler .TextBox.DoubleClick, AddressOf GEBeilagen_DoubleClick
         End With
         Dim Spalte2 = New DataGridTextBoxColumn()
         With Spalte2

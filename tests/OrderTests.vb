@@ -160,7 +160,7 @@ Public Class OrderTests
                     Tap(k.GEGruppe)
                     Assert.Equal("Kaesespaetzle", k.GEGericht.Item(1, 0))
                     k.GEGericht.CurrentCell = New DataGridCell(1, 0)
-                    DoubleTap(k.GEGericht)
+                    DoubleTap(CType(k.GEGericht.TableStyles(0).GridColumnStyles(0), DataGridTextBoxColumn).TextBox) ' where Mono's taps arrive
                     Assert.Same(k.Order, k.TabControl1.SelectedTab)
                     Assert.True(WaitFor(Function() Lines(k).Contains("1*Kaesespaetzle")))
                 End Sub)
@@ -222,6 +222,7 @@ Public Class OrderTests
                                                         b.cmdWG0.PerformClick()
                                                         b.cmd1.PerformClick()
                                                         b.cmd3.PerformClick()
+                                                        DoubleTap(CType(b.GEBeilagen.TableStyles(0).GridColumnStyles(0), DataGridTextBoxColumn).TextBox)
                                                         b.GEBeilagen.CurrentCell = New DataGridCell(1, 0)
                                                         b.cmd1.PerformClick()
                                                         b.GEAuswahl.CurrentCell = New DataGridCell(2, 0)
@@ -229,9 +230,9 @@ Public Class OrderTests
                                                         Tap(b.pBClose)
                                                     End Sub)
                     Settle(k)
-                    Assert.Equal({"1*Wiener Schnitzel", "+je 2*Reis", "+je 4*Pommes frites"}, Lines(k).ToArray())
-                    Assert.Equal("2*503|4*501", Rows("SELECT Beilage FROM bestellung").Rows(0)(0))
-                    Assert.Equal("503 2|501 4", String.Join("|", Rows("SELECT PLU, Anzahl FROM bestellungbeilagen ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1))))
+                    Assert.Equal({"1*Wiener Schnitzel", "+je 2*Reis", "+je 5*Pommes frites"}, Lines(k).ToArray())
+                    Assert.Equal("2*503|5*501", Rows("SELECT Beilage FROM bestellung").Rows(0)(0))
+                    Assert.Equal("503 2|501 5", String.Join("|", Rows("SELECT PLU, Anzahl FROM bestellungbeilagen ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1))))
                 End Sub)
     End Sub
 
