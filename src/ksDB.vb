@@ -32,6 +32,9 @@ Public Class ksDB
     Public Function ExecSQL(ByVal _szSQl As String, Optional ByVal strFrom As String = "") As DataTable
 
         Dim rt As New DataTable
+        ' Each call has its own adapter: threads share this object, and with the field one call
+        ' could run or dispose another's.
+        Dim dASQL As System.Data.SqlServerCe.SqlCeDataAdapter = Nothing
 
         Try
             If Not dASQL Is Nothing Then
@@ -62,6 +65,10 @@ Public Class ksDB
         Finally
             ExecSQL = rt
             rt = Nothing
+            If Not dASQL Is Nothing Then
+                dASQL.SelectCommand.Dispose()
+                dASQL.Dispose()
+            End If
             dASQL = Nothing
         End Try
     End Function
@@ -72,6 +79,7 @@ Public Class ksDB
     ''' </summary>
     Function ExecSQLNonQuery(ByVal _szSQl As String, Optional ByVal strFrom As String = "") As Integer
         Dim rt As Integer = 0
+        Dim cmdSQL As System.Data.SqlServerCe.SqlCeCommand = Nothing ' one per call, as in ExecSQL
 
         Try
             Try

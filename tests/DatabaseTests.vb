@@ -82,10 +82,12 @@ Public Class DatabaseTests
                                                           End Sub)
                        worker.Start()
                        For i As Integer = 1 To 100
+                           DB.ExecSQLNonQuery("INSERT INTO TextButton (KurzText, LangText) VALUES ('u', 'ui')")
                            DB.ExecSQL("SELECT COUNT(*) FROM TextButton")
                        Next
                        worker.Join()
-                       Assert.Equal(100L, CLng(DB.ExecSQL("SELECT COUNT(*) FROM TextButton").Rows(0)(0)))
+                       ' Each statement runs once, whichever thread gives it.
+                       Assert.Equal({100L, 100L}, {"ui", "worker"}.Select(Function(x) CLng(DB.ExecSQL("SELECT COUNT(*) FROM TextButton WHERE LangText = '" & x & "'").Rows(0)(0))))
                    End Sub)
         Assert.DoesNotContain("F E H L E R", File.ReadAllText(Path.Combine(AppDir, "PDA.log")))
     End Sub

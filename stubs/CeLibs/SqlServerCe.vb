@@ -234,12 +234,20 @@ Namespace System.Data.SqlServerCe
     End Class
 
     Public Class SqlCeDataAdapter
+        Implements IDisposable
         Private ReadOnly _sql As String
         Private ReadOnly _conn As SqlCeConnection
 
         Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As SqlCeConnection)
             _sql = selectCommandText
             _conn = selectConnection
+            SelectCommand = New SqlCeCommand(selectCommandText, selectConnection)
+        End Sub
+
+        ''' <summary>The command made from the select text; disposing the adapter does not dispose it.</summary>
+        Public Property SelectCommand As SqlCeCommand
+
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
         Public Function Fill(ByVal dataTable As DataTable) As Integer
