@@ -1087,7 +1087,8 @@ Public Class frmStation
         Try
             ' Records are split by "{#}" and fields by "|" in the order table name, status,
             ' personal ID. Example: "T1|2|7{#}T2|0|0" sets T1 to status 2 owned by 7 and T2 to
-            ' status 0 with owner 0. Empty or blank records are skipped.
+            ' status 0 with owner 0. Empty or blank records are skipped; a record without the
+            ' personal ID leaves the table's owner as it is.
             _s1 = Split(_szDataStream, "{#}", -1, CompareMethod.Text)
             For s = 0 To UBound(_s1)
                 If Len(Trim(_s1(s))) > 0 Then
@@ -1097,7 +1098,7 @@ Public Class frmStation
                         SQL = "UPDATE stationsdetails SET TischStatus = " & CLng(Val(_s(1)))
                         ' A reset (reply 779) writes only the status to the database and leaves
                         ' the stored PersonalID as it is.
-                        If Not bReset Then
+                        If Not bReset AndAlso UBound(_s) > 1 Then
                             SQL &= ", PersonalID = " & CLng(Val(_s(2)))
                         End If
 
@@ -1113,7 +1114,7 @@ Public Class frmStation
                         For Each t In pTische.Controls
                             With t
                                 If .Name = _s(0) Then
-                                    .Bediener = CLng(_s(2))
+                                    If UBound(_s) > 1 Then .Bediener = CLng(_s(2))
                                     .TischStatus = CInt(_s(1))
                                     Exit For
                                 End If
@@ -1331,7 +1332,7 @@ Partial Class frmStation
                                                             "BeilagenZwang, Gang " & _
                                                             "FROM gerichte;", "STATION.bwPreLoad .Gerichte")
                 Try
-                    .PrimaryKey = New DataColumn() {.Columns("PLU")}
+                    GlobaleVars.dtGerichte.PrimaryKey = New DataColumn() {GlobaleVars.dtGerichte.Columns("PLU")}
                 Catch ex As Exception
                     GlobaleVars.Protokoll("STATION.bwPreLoad  : " & ex.Message)
                 End Try

@@ -53,6 +53,8 @@ Public Class StationTests
                                     Assert.Equal(Color.White.ToArgb(), square.GetPixel(20, 16).ToArgb())
                                     ' the name in the upper left corner
                                     Assert.Contains(Enumerable.Range(5, 10), Function(x) square.GetPixel(x, 10).GetBrightness() < 0.5)
+                                    ' the dishes the screen loads in the background, keyed by PLU
+                                    Assert.True(WaitFor(Function() GlobaleVars.dtGerichte.PrimaryKey.Select(Function(c) c.ColumnName).SequenceEqual({"PLU"})), "dishes without their key")
                                 End Sub)
         End Using
     End Sub
@@ -85,6 +87,9 @@ Public Class StationTests
                                        Dim r = Rows("SELECT TischStatus, PersonalID FROM stationsdetails WHERE StationID = 1 AND TischName = 'T2'")(0)
                                        Assert.Equal({2L, 3L}, {CLng(r(0)), CLng(r(1))})
                                        Assert.Equal(3, Tisch(st, "T2").Bediener)
+                                       ' Records with name and status only set the status of each table.
+                                       GetType(frmStation).GetMethod("TCP_TischStatus_ReceiveData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(st, {Nothing, "798T4|2{#}T5|1\R"})
+                                       Assert.Equal({2, 1}, {Status(st, "T4"), Status(st, "T5")})
                                        Assert.Null(WhileShown(Of frmKasse)(Sub() Tap(Tisch(st, "T2")), Sub(k) k.Close())) ' Ben's; Anna lacks RTZ
                                        Assert.Contains(Messages, Function(m) m.Contains("keine Zugriffsrechte für fremde Tische"))
                                    End Sub)
