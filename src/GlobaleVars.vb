@@ -393,6 +393,8 @@ Module GlobaleVars
                                 g_Kasse.CountGuest = sl(1)
                             Case "USESFOLGE"
                                 g_Kasse.UseSFolge = sl(1)
+                            Case "PRINTSUMPLU"
+                                g_Kasse.PrintSumPlu = sl(1)
                             Case "LogLevel0", "LogLevel1", "LogLevel2", "LogLevel3", "LogLevel4", "LogLevel5"
                                 Dim l As clsLogLevel = cLogLevel
 
@@ -470,7 +472,7 @@ Module GlobaleVars
                 End If
             End If
         Catch ex As Exception
-            Protokoll(" !!! LOADKONFIG: bei " & sl(0) & " " & ex.Message)
+            Protokoll(" !!! LOADKONFIG: bei " & If(sl Is Nothing, "", sl(0)) & " " & ex.Message)
         Finally
             If Not sr Is Nothing Then
                 sr.Close()
@@ -560,6 +562,7 @@ Module GlobaleVars
                             ' Append False truncates the log to zero length before the notice is
                             ' written.
                             sw = New System.IO.StreamWriter(g_App.LogFile, False, System.Text.Encoding.Default)
+                            sw.Close() ' Protokoll opens the file itself
                             Protokoll(" - - - - - - LOG-File-Datei wurde neu erstellt  " & Now() & " - - - - - - ")
                         Catch ex As Exception
                             Protokoll(" ! ! !  FileInfo-Fehler beim Leeren der Log-Datei: " & ex.Message)
@@ -659,10 +662,10 @@ Module GlobaleVars
 
 
     Public Function DBDatum() As String
-        Dim sRet As String = ""
+        Dim sRet As String = "", jetzt As Date = Now ' one reading for all parts
         Try
             ' The parts are not zero-padded, e.g. month 3 and hour 9 give "-3-" and " 9:".
-            sRet = Now.Year & "-" & Now.Month & "-" & Now.Day & " " & Now.Hour & ":" & Now.Minute & ":" & Now.Second
+            sRet = jetzt.Year & "-" & jetzt.Month & "-" & jetzt.Day & " " & jetzt.Hour & ":" & jetzt.Minute & ":" & jetzt.Second
 
         Catch ex As Exception
             Protokoll(" Umwandlung in SQl-Datum " & ex.Message, True, 0)

@@ -24,6 +24,10 @@ Partial Class Tisch
             textBrush.Dispose()
             textBrush = Nothing
         End If
+        If TextFont IsNot Nothing Then
+            TextFont.Dispose()
+            TextFont = Nothing
+        End If
 
         MyBase.Dispose(disposing)
     End Sub
