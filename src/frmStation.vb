@@ -436,6 +436,7 @@ Public Class frmStation
                         GlobaleVars.g_Kasse.StationID = StationID
 
                         GlobaleVars.g_Kasse.StationHGColor = StationenRow("BGColor").ToString
+                        pBS = pBStation
                     End If
                     If Not GlobaleVars.WLAN Is Nothing Then
                         If cStation = GlobaleVars.WLAN.StartStation Then
@@ -496,9 +497,9 @@ Public Class frmStation
 
             LoadStations = True
 
-            ' If no row matches StartStation, pBStation still refers to the last station created,
-            ' and that one is selected. StationClick then overwrites the g_Kasse station fields
-            ' with the station it is given.
+            ' If no row matches StartStation, pBS still refers to the first station, and that one
+            ' is selected. StationClick then sets the g_Kasse station fields from the station it
+            ' is given.
             If pBS Is Nothing Then
                 pBS = pBStation
             End If
@@ -783,14 +784,16 @@ Public Class frmStation
             End If
 
         Catch ex As Exception
-            If Not GlobaleVars.PDAOrder Is Nothing Then
-                GlobaleVars.PDAOrder.Abort()
-                GlobaleVars.PDAOrder = Nothing
-            End If
-
+            GlobaleVars.Protokoll("STATION.PDAOrderSend: " & ex.Message, True)
             If Not clsSB Is Nothing Then
                 clsSB.Dispose()
                 clsSB = Nothing
+            End If
+
+            ' This is the PDAOrder thread: its reference is cleared before it aborts itself.
+            If Not GlobaleVars.PDAOrder Is Nothing Then
+                GlobaleVars.PDAOrder = Nothing
+                Thread.CurrentThread.Abort()
             End If
 
         End Try
@@ -1213,6 +1216,7 @@ Public Class frmStation
                 Select Case _300_Kontrolle
                     Case "100"
                         GlobaleVars.Protokoll("TISCHSTATUS: Bei der Bearbeitung Ihrer Anfrage löste der Server einen Fehler aus." & Now, False)
+                        Tcp_StatusReset.Close()
                     Case "101"
                         If GlobaleVars.cLogLevel.LogEXTRAS Then
                             GlobaleVars.Protokoll("TISCHSTATUS: Anfrage wird vom Server verarbeitet. Bitte haben Sie einen Moment Geduld...", False)

@@ -13,7 +13,7 @@ Public Class SendTests
         Return String.Join(";", DB.ExecSQL(sql).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)))
     End Function
 
-    ' An order row of table A1 (station Terrasse, the one the station screen starts with).
+    ' An order row of table A1 (station Terrasse).
     Private Sub AddOrder(ByVal plu As String, ByVal name As String, ByVal isSending As Integer, ByVal datum As Date, Optional ByVal beilage As String = "")
         DB.ExecSQLNonQuery("INSERT INTO bestellung (PLU, Anzahl, Name, StationID, StationName, Tisch, Preis, Steuersatz, Drucker, ArtikelOption, Beilage, Druck, Datum, Gang, Gast, PersonalID, IsSending) " &
                            "VALUES ('" & plu & "', 1, '" & name & "', 2, 'Terrasse', 'A1', 0, 0, 0, '', '" & beilage & "', 0, '" & datum.ToString("yyyy-M-d H:mm:ss", Globalization.CultureInfo.InvariantCulture) & "', '', 1, 1, " & isSending & ");")
@@ -22,7 +22,7 @@ Public Class SendTests
     <Fact>
     Public Sub LeftTableSendsItsOrdersAndReopenedTableListsThemWithServerPrices()
         Using srv As New PdaServer()
-            FreshFolder(Konfig(srv.Port))
+            FreshFolder(Konfig(srv.Port) & "START_STATION{#}Terrasse{#}" & vbCrLf)
             RunProgram(Sub(main)
                            WaitFor(Function() WLAN.PDAServer_KomplettOkay)
                            Sync(main)
