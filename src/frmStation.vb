@@ -784,7 +784,6 @@ Public Class frmStation
             End If
 
         Catch ex As Exception
-            GlobaleVars.Protokoll("STATION.PDAOrderSend: " & ex.Message, True)
             If Not clsSB Is Nothing Then
                 clsSB.Dispose()
                 clsSB = Nothing
