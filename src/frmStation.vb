@@ -436,6 +436,7 @@ Public Class frmStation
                         GlobaleVars.g_Kasse.StationID = StationID
 
                         GlobaleVars.g_Kasse.StationHGColor = StationenRow("BGColor").ToString
+                        pBS = pBStation
                     End If
                     If Not GlobaleVars.WLAN Is Nothing Then
                         If cStation = GlobaleVars.WLAN.StartStation Then
@@ -496,9 +497,9 @@ Public Class frmStation
 
             LoadStations = True
 
-            ' If no row matches StartStation, pBStation still refers to the last station created,
-            ' and that one is selected. StationClick then overwrites the g_Kasse station fields
-            ' with the station it is given.
+            ' If no row matches StartStation, pBS still refers to the first station, and that one
+            ' is selected. StationClick then sets the g_Kasse station fields from the station it
+            ' is given.
             If pBS Is Nothing Then
                 pBS = pBStation
             End If
@@ -783,14 +784,15 @@ Public Class frmStation
             End If
 
         Catch ex As Exception
-            If Not GlobaleVars.PDAOrder Is Nothing Then
-                GlobaleVars.PDAOrder.Abort()
-                GlobaleVars.PDAOrder = Nothing
-            End If
-
             If Not clsSB Is Nothing Then
                 clsSB.Dispose()
                 clsSB = Nothing
+            End If
+
+            ' This is the PDAOrder thread: its reference is cleared before it aborts itself.
+            If Not GlobaleVars.PDAOrder Is Nothing Then
+                GlobaleVars.PDAOrder = Nothing
+                Thread.CurrentThread.Abort()
             End If
 
         End Try
@@ -1087,7 +1089,8 @@ Public Class frmStation
         Try
             ' Records are split by "{#}" and fields by "|" in the order table name, status,
             ' personal ID. Example: "T1|2|7{#}T2|0|0" sets T1 to status 2 owned by 7 and T2 to
-            ' status 0 with owner 0. Empty or blank records are skipped.
+            ' status 0 with owner 0. Empty or blank records are skipped; a record without the
+            ' personal ID leaves the table's owner as it is.
             _s1 = Split(_szDataStream, "{#}", -1, CompareMethod.Text)
             For s = 0 To UBound(_s1)
                 If Len(Trim(_s1(s))) > 0 Then
@@ -1097,7 +1100,7 @@ Public Class frmStation
                         SQL = "UPDATE stationsdetails SET TischStatus = " & CLng(Val(_s(1)))
                         ' A reset (reply 779) writes only the status to the database and leaves
                         ' the stored PersonalID as it is.
-                        If Not bReset Then
+                        If Not bReset AndAlso UBound(_s) > 1 Then
                             SQL &= ", PersonalID = " & CLng(Val(_s(2)))
                         End If
 
@@ -1113,7 +1116,7 @@ Public Class frmStation
                         For Each t In pTische.Controls
                             With t
                                 If .Name = _s(0) Then
-                                    .Bediener = CLng(_s(2))
+                                    If UBound(_s) > 1 Then .Bediener = CLng(_s(2))
                                     .TischStatus = CInt(_s(1))
                                     Exit For
                                 End If
@@ -1212,6 +1215,7 @@ Public Class frmStation
                 Select Case _300_Kontrolle
                     Case "100"
                         GlobaleVars.Protokoll("TISCHSTATUS: Bei der Bearbeitung Ihrer Anfrage löste der Server einen Fehler aus." & Now, False)
+                        Tcp_StatusReset.Close()
                     Case "101"
                         If GlobaleVars.cLogLevel.LogEXTRAS Then
                             GlobaleVars.Protokoll("TISCHSTATUS: Anfrage wird vom Server verarbeitet. Bitte haben Sie einen Moment Geduld...", False)
@@ -1331,7 +1335,7 @@ Partial Class frmStation
                                                             "BeilagenZwang, Gang " & _
                                                             "FROM gerichte;", "STATION.bwPreLoad .Gerichte")
                 Try
-                    .PrimaryKey = New DataColumn() {.Columns("PLU")}
+                    GlobaleVars.dtGerichte.PrimaryKey = New DataColumn() {GlobaleVars.dtGerichte.Columns("PLU")}
                 Catch ex As Exception
                     GlobaleVars.Protokoll("STATION.bwPreLoad  : " & ex.Message)
                 End Try
