@@ -280,7 +280,7 @@ Partial Public Class frmKasse
             Artikeldaten = dtGerichte.Select("PLU = '" & SqlText(SelOrder.PLU) & "'")
             If Artikeldaten.Length > 0 Then
                 SelOrder.MoeglicheBeilagen = Artikeldaten(0)(3)
-                SelOrder.MustUseBeilage = Artikeldaten(0)(5)
+                If Not IsDBNull(Artikeldaten(0)(5)) Then SelOrder.MustUseBeilage = Artikeldaten(0)(5)
             End If
 
             ' Buttons setzen

@@ -438,10 +438,10 @@ Partial Public Class frmKasse
 
                     drArray = dtGerichte.Select("PLU = '" & drShortCut.Item(3).ToString & "'")
                     If drArray.Length > 0 Then
-                        strOptionen = CStr(drArray(0).Item("ArtikelOption"))
+                        strOptionen = drArray(0).Item("ArtikelOption").ToString
                         If Len(strOptionen.Trim) > 0 Then bOption = True
                         .OptionenExist = bOption
-                        .BeilagenZwang = CBool(drArray(0).Item("BeilagenZwang"))
+                        If Not IsDBNull(drArray(0).Item("BeilagenZwang")) Then .BeilagenZwang = CBool(drArray(0).Item("BeilagenZwang"))
                     End If
                     ' Colour is stored as "r|g|b". Without a separator, the colour stays Nothing
                     ' from the reset above.

@@ -346,7 +346,7 @@ Partial Public Class frmKasse
                         If g_Kasse.Gast = 0 Then .Gast = 1
 
                         .Gang = drAR(6).ToString
-                        If Not IsDBNull(drAR(5).ToString) Then
+                        If Not IsDBNull(drAR(5)) Then
                             .MustUseBeilage = drAR(5).ToString
                         End If
                         .Drucker = 0

@@ -8,12 +8,12 @@ Public Class OrderTests
             "INSERT INTO gerichte (PLU, WarenGruppe, Name, ArtikelBeilage, ArtikelOption, BeilagenZwang, Gang) VALUES " &
                 "('101', 'Vorspeisen', 'Tomatensuppe', '', '', 0, 'Vorspeise'), ('102', 'Vorspeisen', 'Gemischter Salat', '', 'Essig-Oel|Joghurt|French', 0, 'Vorspeise'), " &
                 "('201', 'Hauptgerichte', 'Wiener Schnitzel', '501|502|503', '', 1, 'Hauptgang'), ('203', 'Hauptgerichte', 'Kaesespaetzle', '504', '', 0, 'Hauptgang'), " &
-                "('401', 'Getraenke', 'Mineralwasser', '', '', 0, ''), ('402', 'Getraenke', 'Apfelschorle', '', '', 0, ''), " &
+                "('401', 'Getraenke', 'Mineralwasser', '', '', 0, ''), ('402', 'Getraenke', 'Apfelschorle', '', '', 0, ''), ('404', 'Getraenke', 'Kaffee', '', NULL, NULL, ''), " &
                 "('501', 'Beilagen', 'Pommes frites', 'TRUE', '', 0, ''), ('502', 'Beilagen', 'Bratkartoffeln', 'TRUE', '', 0, ''), " &
                 "('503', 'Reis', 'Reis', 'TRUE', '', 0, ''), ('504', 'Salate', 'Beilagensalat', 'TRUE', '', 0, ''), " &
                 "('400-Auslage', '', 'Auslage', '', '', 0, ''), ('400-Diverses', '', 'Diverser Artikel', '', '', 0, '')",
             "INSERT INTO shortcutgroup VALUES (0, 'Getraenke', '173|216|230'), (1, 'Schnell', '255|218|185'), (8, 'Mehr', '255|218|185')",
-            "INSERT INTO shortcut VALUES (0, 1, 'Wasser', '401', '173|216|230'), (0, 40, 'Schorle', '402', '173|216|230'), (1, 0, 'Salat', '102', ''), (8, 0, 'Suppe', '101', '')"}
+            "INSERT INTO shortcut VALUES (0, 1, 'Wasser', '401', '173|216|230'), (0, 40, 'Schorle', '402', '173|216|230'), (1, 0, 'Salat', '102', ''), (8, 0, 'Suppe', '101', ''), (0, 0, 'Kaffee', '404', '')"}
             GlobaleVars.DB.ExecSQLNonQuery(sql & ";", "test")
         Next
     End Sub
@@ -110,6 +110,9 @@ Public Class OrderTests
                     Keys(k, "999=")
                     Assert.Contains("Diese PLU existiert nicht", Messages)
                     Assert.Equal(1, Rows("SELECT * FROM bestellung").Rows.Count)
+                    Keys(k, "404=") ' a dish whose BeilagenZwang is NULL
+                    Pick(k, "1*Kaffee")
+                    Assert.True(k.cmdStorno.Enabled)
                 End Sub)
     End Sub
 
@@ -179,6 +182,7 @@ Public Class OrderTests
                     Dialog(Of frmKasseOptionen)(Sub() Tap(btn(0)), Sub(o) Tap(o.pBClose))
                     Assert.Equal("102 Essig-Oel", String.Join("|", Rows("SELECT PLU, ArtikelOption FROM bestellung").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1))))
                     Tap(k.pGroups.Controls(0))
+                    Tap(btn(0)) ' Kaffee: ArtikelOption and BeilagenZwang NULL
                     Tap(btn(1)) : Tap(btn(1))
                     Assert.Equal(2, btn(1).Menge)
                     Tap(k.pcmdPage.Controls("Down"))
@@ -188,8 +192,8 @@ Public Class OrderTests
                     Tap(btn(0))
                     Assert.Equal(1, Rows("SELECT * FROM bestellung").Rows.Count)
                     k.TabControl1.SelectedTab = k.Order
-                    Assert.True(WaitFor(Function() Lines(k).Count = 4), String.Join(" / ", Lines(k)))
-                    Assert.Equal({"1*Apfelschorle", "1*Gemischter Salat/Essig-Oel", "1*Tomatensuppe", "2*Mineralwasser"}, Lines(k).OrderBy(Function(x) x).ToArray())
+                    Assert.True(WaitFor(Function() Lines(k).Count = 5), String.Join(" / ", Lines(k)))
+                    Assert.Equal({"1*Apfelschorle", "1*Gemischter Salat/Essig-Oel", "1*Kaffee", "1*Tomatensuppe", "2*Mineralwasser"}, Lines(k).OrderBy(Function(x) x).ToArray())
                 End Sub)
     End Sub
 
