@@ -307,11 +307,12 @@ Partial Public Class frmKasse
                 drA = dtGerichte.Select("PLU = '" & SqlText(cOrder.PLU) & "'")
                 If drA.Length > 0 Then
                     drAR = drA(0)
-                    ' A side dish cannot be booked on its own. Exit Sub leaves this order and all
-                    ' lower-indexed ones in cShortCutOrders.
+                    ' A side dish cannot be booked on its own. It leaves the queue, and the
+                    ' orders still to be done are saved.
                     If Trim(drAR(3).ToString) = "TRUE" Then
                         MsgBox("Eine Beilage kann nicht direkt gebucht werden.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, "Systemmeldung GKMobil")
-                        Exit Sub
+                        cShortCutOrders.Remove(nC)
+                        Continue For
                     End If
 
                     szO = ""
@@ -324,7 +325,8 @@ Partial Public Class frmKasse
                             With frmKO
                                 .InOptionen = szO
                                 .OutOption = ""
-                                .ShowDialog()
+                                ' Shown on the form's thread, since this also runs on the ShortCutOrder thread.
+                                Me.Invoke(New MethodInvoker(AddressOf .ShowDialog))
                                 szB = .OutOption
                             End With
                         End If

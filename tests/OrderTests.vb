@@ -13,7 +13,7 @@ Public Class OrderTests
                 "('503', 'Reis', 'Reis', 'TRUE', '', 0, ''), ('504', 'Salate', 'Beilagensalat', 'TRUE', '', 0, ''), " &
                 "('400-Auslage', '', 'Auslage', '', '', 0, ''), ('400-Diverses', '', 'Diverser Artikel', '', '', 0, '')",
             "INSERT INTO shortcutgroup VALUES (0, 'Getraenke', '173|216|230'), (1, 'Schnell', '255|218|185'), (8, 'Mehr', '255|218|185')",
-            "INSERT INTO shortcut VALUES (0, 1, 'Wasser', '401', '173|216|230'), (0, 40, 'Schorle', '402', '173|216|230'), (1, 0, 'Salat', '102', ''), (8, 0, 'Suppe', '101', ''), (0, 0, 'Kaffee', '404', '')"}
+            "INSERT INTO shortcut VALUES (0, 1, 'Wasser', '401', '173|216|230'), (0, 40, 'Schorle', '402', '173|216|230'), (1, 0, 'Salat', '102', ''), (8, 0, 'Suppe', '101', ''), (0, 0, 'Kaffee', '404', ''), (8, 1, 'Pommes', '501', '')"}
             GlobaleVars.DB.ExecSQLNonQuery(sql & ";", "test")
         Next
     End Sub
@@ -190,10 +190,12 @@ Public Class OrderTests
                     Tap(k.cmdPageGroups.Controls("DownG"))
                     Tap(k.pGroups.Controls(0))
                     Tap(btn(0))
+                    Tap(btn(1)) ' Pommes, a side dish: refused, the other orders are booked
                     Assert.Equal(1, Rows("SELECT * FROM bestellung").Rows.Count)
                     k.TabControl1.SelectedTab = k.Order
                     Assert.True(WaitFor(Function() Lines(k).Count = 5), String.Join(" / ", Lines(k)))
                     Assert.Equal({"1*Apfelschorle", "1*Gemischter Salat/Essig-Oel", "1*Kaffee", "1*Tomatensuppe", "2*Mineralwasser"}, Lines(k).OrderBy(Function(x) x).ToArray())
+                    Assert.Contains("Eine Beilage kann nicht direkt gebucht werden.", Messages)
                 End Sub)
     End Sub
 
