@@ -207,13 +207,13 @@ Partial Public Class frmKasse
                 .Top = 0
                 .Height = Me.Height - 30
 
-                ' Above size 10 every caption is cut to 7 characters plus "..". "Speisekarte"
-                ' becomes "Speisek.." and even "Karte" becomes "Karte..".
+                ' Above size 10 a caption longer than 7 characters is cut to 7 plus "..".
+                ' "Speisekarte" becomes "Speisek.." and "Karte" stays "Karte".
                 If GlobaleVars.WLAN.TabFontSize > 10 Then
                     Dim tpNextPage As TabPage
                     For Each tpNextPage In .TabPages
                         tpNextPage.Top = 0
-                        tpNextPage.Text = Strings.Left(tpNextPage.Text, 7) & ".."
+                        If Len(tpNextPage.Text) > 7 Then tpNextPage.Text = Strings.Left(tpNextPage.Text, 7) & ".."
                         tpNextPage.Height = .Height
                     Next
                 End If

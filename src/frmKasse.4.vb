@@ -60,6 +60,7 @@ Partial Public Class frmKasse
                             Case DialogResult.OK
                                 strPLU = "400-Diverses"
                             Case Else
+                                frm.Dispose()
                                 EingabeExit()
                                 Exit Sub
                         End Select
@@ -78,6 +79,7 @@ Partial Public Class frmKasse
                         .Preis = CDbl(decPreis)
                         .PDAID = PDABestellung(b)
                     End With
+                    frm.Dispose()
                     EingabeExit()
                     FillPDAOrders("SaveOrders")
                 End If

@@ -443,10 +443,10 @@ Partial Public Class frmKasse
                         .OptionenExist = bOption
                         If Not IsDBNull(drArray(0).Item("BeilagenZwang")) Then .BeilagenZwang = CBool(drArray(0).Item("BeilagenZwang"))
                     End If
-                    ' Colour is stored as "r|g|b". Without a separator, the colour stays Nothing
-                    ' from the reset above.
+                    ' Colour is stored as "r|g|b". Without all three parts, the colour stays
+                    ' Nothing from the reset above.
                     Asplit = Split(drShortCut.Item(4).ToString, "|")
-                    If UBound(Asplit) > 0 Then
+                    If UBound(Asplit) > 1 Then
                         .Farbe = Color.FromArgb(CInt(Asplit(0)), CInt(Asplit(1)), CInt(Asplit(2)))
                     End If
                 End With
@@ -493,7 +493,7 @@ Partial Public Class frmKasse
             fRabatt = New frmKasseRabatt
             With fRabatt
                 .Gericht = SelOrder.Name : .Preis = SelOrder.Preis
-                If .ShowDialog = DialogResult.Cancel Then fRabatt = Nothing : Exit Sub 'Abbruch
+                If .ShowDialog = DialogResult.Cancel Then fRabatt.Dispose() : fRabatt = Nothing : Exit Sub 'Abbruch
                 ' Art 0 shows the value as a percentage. Any other Art shows it as an amount with
                 ' two decimals.
                 If .Art = 0 Then

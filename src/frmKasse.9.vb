@@ -503,6 +503,9 @@ Partial Public Class frmKasse
 
             Catch ex As Exception
                 Protokoll("KASSEbwLoadOrders_DoWork  Fehler beim Anzeigen der Bestellungen " & ex.ToString, True)
+                ' The order that failed counts as one without a server ID, so cmdTotal stays
+                ' disabled.
+                e.Result = nWithOutServerID + 1
             End Try
             Protokoll(" # # # #  Nachladen der " & dt.Rows.Count & " Bestellungen nach " & sw.ElapsedMilliseconds & " ms beendet => Anzeige kann erfolgen    " & Now, False, 3)
 
