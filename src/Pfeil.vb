@@ -54,6 +54,7 @@ Public Class Pfeil
 
         e.Graphics.FillPolygon(myBrush, _Kurve)
         e.Graphics.DrawPolygon(myPen, _Kurve)
+        myPen.Dispose() : myBrush.Dispose()
     End Sub
 
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)

@@ -139,6 +139,8 @@ Public Class ShortCut
             If MengenBrush IsNot Nothing Then MengenBrush.Dispose() : MengenBrush = Nothing
             If cArtikel IsNot Nothing Then cArtikel.Dispose() : cArtikel = Nothing
             If cGroup IsNot Nothing Then cGroup.Dispose() : cGroup = Nothing
+            If TextFont IsNot Nothing Then TextFont.Dispose() : TextFont = Nothing
+            If TextFontBold IsNot Nothing Then TextFontBold.Dispose() : TextFontBold = Nothing
             If _Kurve IsNot Nothing Then _Kurve = Nothing
         Catch ex As Exception
             GlobaleVars.Protokoll("ShortCut.Disposed" & ex.Message, True, 0)
@@ -152,6 +154,8 @@ Public Class ShortCut
             MyBase.OnPaint(e)
             Dim g As Graphics = e.Graphics
             If _SetColor Then
+                ' The brush of the previous paint is released; the group and item brushes stay.
+                If cbrush IsNot cGroup AndAlso cbrush IsNot cArtikel Then cbrush.Dispose()
                 cbrush = New SolidBrush(_Farbe)
             ElseIf _IsGroup Then
                 cbrush = cGroup
@@ -166,7 +170,7 @@ Public Class ShortCut
                 g.DrawString(szArtikelName(i), TextFont, TextBrush, x, y + (i * nAbstandLines))
             Next
             If _Menge > 0 Then g.DrawString(_Menge, TextFontBold, MengenBrush, nXMenge, nYMenge)
-            g.Dispose() : g = Nothing
+            g = Nothing ' the paint's Graphics belongs to the caller
         Catch ex As Exception
             GlobaleVars.Protokoll("ShortCut.OnPaint " & ex.Message, True, 0)
         Finally
