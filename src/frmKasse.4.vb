@@ -60,6 +60,7 @@ Partial Public Class frmKasse
                             Case DialogResult.OK
                                 strPLU = "400-Diverses"
                             Case Else
+                                frm.Dispose()
                                 EingabeExit()
                                 Exit Sub
                         End Select
@@ -78,6 +79,7 @@ Partial Public Class frmKasse
                         .Preis = CDbl(decPreis)
                         .PDAID = PDABestellung(b)
                     End With
+                    frm.Dispose()
                     EingabeExit()
                     FillPDAOrders("SaveOrders")
                 End If
@@ -252,7 +254,7 @@ Partial Public Class frmKasse
                             .Gast = g_Kasse.Gast
                             If g_Kasse.Gast = 0 Then .Gast = 1
                             .Gang = drArtikel.Item(6).ToString
-                            If Not IsDBNull(drArtikel.Item(5).ToString) Then .MustUseBeilage = CBool(drArtikel.Item(5).ToString)
+                            If Not IsDBNull(drArtikel.Item(5)) Then .MustUseBeilage = CBool(drArtikel.Item(5).ToString)
                             .Drucker = 0
                             .Mwst = 0
                             .PDAID = PDABestellung(AddOrder)
