@@ -316,7 +316,7 @@ Public Class frmKasseTotal
             cmdSplit.Enabled = True
 
         Catch ex As Exception
-            Protokoll(_cT & ".LoadBestellung " & ex.ToString & vbCrLf & ex.InnerException.ToString, True)
+            Protokoll(_cT & ".LoadBestellung " & ex.ToString & vbCrLf & ex.InnerException?.ToString, True)
             nCounter = 0
         Finally
             cmdSplit.Enabled = True
@@ -695,10 +695,12 @@ Public Class frmKasseTotal
                 bHide = CBool(WLAN.PDAServer_KomplettOkay)
                 nCase = 1
             End If
-            cmdBon.Enabled = bHide
-            cmdRechnung.Enabled = bHide
-            cmdWithOutBon.Enabled = bHide
-            cmdSplit.Enabled = bHide
+            ' A pending printer choice keeps the billing buttons off (StartTotalSend), and a split
+            ' candidate of one portion keeps Split off (SplitDatenBereitstellen).
+            cmdBon.Enabled = bHide AndAlso Not cmdP0.Visible
+            cmdRechnung.Enabled = bHide AndAlso Not cmdP0.Visible
+            cmdWithOutBon.Enabled = bHide AndAlso Not cmdP0.Visible
+            cmdSplit.Enabled = bHide AndAlso g_Split.Anzahl > 1
         Catch ex As Exception
             Protokoll(_cT & ".TotalButtonShow bei Schritt " & CStr(nCase) & " => " & ex.ToString, True)
         Finally
@@ -816,6 +818,12 @@ Public Class frmKasseTotal
             ' "652{#}M1{#}7{#}3{#}12{#}B{#}O{#}BON{#}1".
             strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & strKZ & "{#}" & CStr(szBonArt) & "{#}" & CStr(szPrinter) & "{#}" & CStr(g_cash.nGuests)
 
+            ' Without clsSR the bill cannot be sent (outside demo mode), so nothing is deleted.
+            If clsSR Is Nothing AndAlso Not g_App.Demo Then
+                MsgBox("Aufgrund eines Fehlers können keine Rechnungen an den Server gesendet werden." & vbCrLf & vbCrLf & "Bitte starten Sie das Programm neu.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, " Abrechnung ")
+                Exit Sub
+            End If
+
             dTR = DB.ExecSQL("SELECT SOrderID, Beilage, ID FROM bestellung WHERE InRechnung = 1 AND StationID = " & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".Abrechnung ")
 
             ' One line per billed item, holding only its server order ID and "{#}". Side dishes
@@ -833,17 +841,11 @@ Public Class frmKasseTotal
             ' receive side looks for.
             strData += "\R"
 
-            ' The billed rows are deleted locally before the message is handed to clsSR. The exit
-            ' below for a missing clsSR comes after this deletion.
+            ' The billed rows are deleted locally before the message is handed to clsSR.
             DB.ExecSQLNonQuery("DELETE FROM bestellung WHERE InRechnung = 1 AND StationID = " & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".Abrechnung ")
 
             If Not clsSR Is Nothing Then
                 clsSR.OutgoingData = strData
-            Else
-                If Not g_App.Demo Then
-                    MsgBox("Aufgrund eines Fehlers können keine Rechnungen an den Server gesendet werden." & vbCrLf & vbCrLf & "Bitte starten Sie das Programm neu.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, " Abrechnung ")
-                    Exit Sub
-                End If
             End If
 
             LoadRechnung()                                  ' onString)

@@ -181,7 +181,16 @@ Public Class BillTests
                              c.GetStream().Write(b, 0, b.Length)
                              Assert.True(WaitFor(Function() srv.Lines().Any(Function(l) l.Contains("-> 653X"))))
                          End Using
-                         Total(k, Sub(t) Bill(t, t.cmdWithOutBon, ""))
+                         Total(k, Sub(t)
+                                      ' Without the bill sender nothing is deleted; the bill goes once it is back.
+                                      Dim sender = GlobaleVars.clsSR
+                                      GlobaleVars.clsSR = Nothing
+                                      Bill(t, t.cmdWithOutBon, "")
+                                      GlobaleVars.clsSR = sender
+                                      Assert.Contains(Messages, Function(m) m.Contains("keine Rechnungen an den Server gesendet"))
+                                      Assert.Equal("3 1", Count("SELECT COUNT(*) FROM bestellung") & " " & Count("SELECT COUNT(*) FROM bestellungbeilagen"))
+                                      Bill(t, t.cmdWithOutBon, "")
+                                  End Sub)
                          Assert.True(WaitFor(Function() Messages.Any(Function(m) m.Contains("konnte  n i c h t  erstellt werden"))), "refusal not shown")
                          Assert.Contains("Tisch T2 (1)", Messages.First(Function(m) m.Contains("konnte")))
                          Assert.Contains(srv.Lines(), Function(l) l.EndsWith("<- 652{#}" & M() & "{#}1{#}1{#}T2{#}B{#}O{#}BON{#}1 // 1{#} // 3{#} // 4{#}"))
