@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Discount keypad dialog. After OK, Preis holds the value and Art says how to read it: 1 for an
-''' amount typed on the keypad, 0 for a percentage taken from a preset button's Tag ("10" to "50").
+''' amount typed on the keypad (or the one set, if none was typed), 0 for a percentage taken from a
+''' preset button's Tag ("10" to "50").
 ''' </summary>
 Public Class frmKasseRabatt
     Private _Plu As String = ""
@@ -19,8 +20,8 @@ Public Class frmKasseRabatt
         End Get
         Set(ByVal value As Double)
             _Preis = value
-            ' The Double is turned into text with the current culture. This does not set Art, so a
-            ' preset value alone is still read back from Tag on Enter.
+            ' The Double is turned into text with the current culture. Enter without a key keeps this
+            ' value as the amount.
             txtPreis.Text = value
         End Set
     End Property
@@ -32,54 +33,57 @@ Public Class frmKasseRabatt
     End Property
 
     Private Sub cmd1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd1.Click
-        txtPreis.Text = txtPreis.Text & "1"
-        ' Any keypad entry switches the result to an amount.
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "1"
+        ' Any keypad entry switches the result to an amount; the first one replaces the preset or
+        ' percentage shown.
         _Art = 1
     End Sub
     Private Sub cmd2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd2.Click
-        txtPreis.Text = txtPreis.Text & "2"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "2"
         _Art = 1
     End Sub
     Private Sub cmd3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd3.Click
-        txtPreis.Text = txtPreis.Text & "3"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "3"
         _Art = 1
     End Sub
     Private Sub cmd4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd4.Click
-        txtPreis.Text = txtPreis.Text & "4"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "4"
         _Art = 1
     End Sub
     Private Sub cmd5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd5.Click
-        txtPreis.Text = txtPreis.Text & "5"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "5"
         _Art = 1
     End Sub
     Private Sub cmd6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd6.Click
-        txtPreis.Text = txtPreis.Text & "6"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "6"
         _Art = 1
     End Sub
     Private Sub cmd7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd7.Click
-        txtPreis.Text = txtPreis.Text & "7"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "7"
         _Art = 1
     End Sub
     Private Sub cmd8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd8.Click
-        txtPreis.Text = txtPreis.Text & "8"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "8"
         _Art = 1
     End Sub
     Private Sub cmd9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd9.Click
-        txtPreis.Text = txtPreis.Text & "9"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "9"
         _Art = 1
     End Sub
     Private Sub cmd0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd0.Click
-        txtPreis.Text = txtPreis.Text & "0"
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & "0"
         _Art = 1
     End Sub
 
     Private Sub cmdClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClear.Click
-        ' Art and Tag are kept, so a percentage picked earlier still applies after Clear.
+        ' Tag is kept, so a percentage picked earlier still applies after Clear; without one,
+        ' Preis stays as set.
         txtPreis.Text = ""
+        _Art = 0
     End Sub
 
     Private Sub cmdKomma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdKomma.Click
-        txtPreis.Text = txtPreis.Text & ","
+        txtPreis.Text = If(_Art = 1, txtPreis.Text, "") & ","
         _Art = 1
     End Sub
 
@@ -131,9 +135,11 @@ Public Class frmKasseRabatt
             ' Implicit conversion uses the current culture, so the comma key only gives a decimal
             ' separator where that culture uses a comma.
             _Preis = txtPreis.Text
-        Else
-            ' If no key was pressed, Tag is still unset and Preis becomes 0.
+        ElseIf txtPreis.Tag IsNot Nothing Then
             _Preis = txtPreis.Tag
+        Else
+            ' No percentage and no amount typed: Preis stays as set.
+            _Art = 1
         End If
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

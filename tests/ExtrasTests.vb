@@ -118,6 +118,19 @@ Public Class ExtrasTests
                                    Assert.Equal({"10 %", "2,50"}, k.lvwOrder.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text).ToArray())
                                    Assert.Equal("10|True|0", String.Join("|", Row("SELECT Preis, InRabatt, RabattArt FROM bestellung WHERE PLU = '402'").ItemArray))
                                    Assert.Equal("2,5|True|1", String.Join("|", Row("SELECT Preis, InRabatt, RabattArt FROM bestellung WHERE PLU = '401'").ItemArray))
+                                   ' A digit after a percentage starts an amount; a cleared amount leaves the price set (a free item's).
+                                   WhileShown(Of frmKasseFreierArtikel)(Sub()
+                                                                            k.txtPLU.Text = "4,50"
+                                                                            k.cmdEnter.PerformClick()
+                                                                        End Sub, Sub(d) d.Controls.OfType(Of Button)().First(Function(x) x.Text = "OK").PerformClick())
+                                   For Each keys In {"Apfelschorle 0,5l|cmdProz2 cmd5 cmdEnter", "Diverser Artikel|cmd1 cmdClear cmdEnter"}
+                                       Pick(k, keys.Split("|"c)(0))
+                                       WhileShown(Of frmKasseRabatt)(Sub() k.cmdRabatt.PerformClick(),
+                                           Guard(Of frmKasseRabatt)(Sub(f)
+                                               For Each b In keys.Split("|"c)(1).Split(" "c) : CType(f.Controls.Find(b, True)(0), Button).PerformClick() : Next
+                                           End Sub))
+                                   Next
+                                   Assert.Equal("5|True|1 4,5|True|1", String.Join("|", Row("SELECT Preis, InRabatt, RabattArt FROM bestellung WHERE PLU = '402'").ItemArray) & " " & String.Join("|", Row("SELECT Preis, InRabatt, RabattArt FROM bestellung WHERE PLU = '400-Diverses'").ItemArray))
                                End Sub)
         End Using
     End Sub
