@@ -114,9 +114,11 @@ Public Class frmKasseFreierArtikel
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Try
-            If cmbMwst.SelectedIndex = -1 Then
+            If cmbArtikel.SelectedIndex = -1 Then
                 MsgBox("Sie müssen ein Namen für diesen Artikel eingeben.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, _
                        "Systemmeldung GKMobil")
+                ' The dialog stays open for the name.
+                Me.DialogResult = DialogResult.None
             Else
                 Select Case cmbDrucker.SelectedItem.ToString()
                     Case "Kein Belegdruck"
@@ -144,8 +146,8 @@ Public Class frmKasseFreierArtikel
             Me.DialogResult = DialogResult.Cancel
             Protokoll(exp.Message, False, 0)
         Finally
-            ' Closes in every branch, including after the message box.
-            Me.Close()
+            ' Closes in every branch but the missing name.
+            If Me.DialogResult <> DialogResult.None Then Me.Close()
         End Try
     End Sub
 
@@ -166,6 +168,7 @@ Public Class frmKasseFreierArtikel
                 ' typed.
                 cmbArtikel.Items.Add(objVal)
                 cmbArtikel.SelectedItem = objVal
+                bTxtNameChanged = False
             End If
 
             mszName = cmbArtikel.SelectedItem.ToString()
@@ -193,6 +196,7 @@ Public Class frmKasseFreierArtikel
                     objVal = cmbMwst.Text
                     cmbMwst.Items.Add(objVal)
                     cmbMwst.SelectedItem = objVal
+                    bTxtMwstChanged = False
                 End If
 
                 mdblSteuer = CDbl(cmbMwst.SelectedItem.ToString())
