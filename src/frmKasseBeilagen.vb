@@ -19,8 +19,8 @@ Public Class frmKasseBeilagen
     Set(ByVal Value As String)
       mOption = Value
       ' Setting this also records the starting value. Deactivate raises ChangedBeilagen only when
-      ' the rebuilt mOption differs from it, so callers must set OutOption before the form is
-      ' shown.
+      ' the rebuilt mOption differs from it (or from the value it last reported), so callers must
+      ' set OutOption before the form is shown.
       IncomingData = Value
     End Set
   End Property
@@ -162,6 +162,7 @@ Public Class frmKasseBeilagen
       If IncomingData <> mOption Then
         Call Protokoll(Space(150) & " # # # Änderungen in den Beilagen erkannt => Event auslösen" & vbCrLf & "eingehend " & IncomingData & " =?=  ausgehend " & mOption, False, 0)
         RaiseEvent ChangedBeilagen(mOption)
+        IncomingData = mOption
       End If
       ' The Anzeige column is removed from the shared dtBeilagen whenever the form loses focus.
       Call dtBeilagenAddDelView(False)
@@ -237,25 +238,26 @@ Public Class frmKasseBeilagen
         .Columns("OriginalName").SetOrdinal(3)
         .PrimaryKey = New DataColumn() {.Columns("PLU")}
       End With
-      Using myTableStyle2 As New DataGridTableStyle()
+      ' The style and its columns stay with the grid, which uses them as long as it shows.
+      Dim myTableStyle2 As New DataGridTableStyle()
         With myTableStyle2
           .MappingName = "Auswahl"
-          Using Spalte21 As New DataGridTextBoxColumn()
+          Dim Spalte21 As New DataGridTextBoxColumn()
             With Spalte21
               .Width = CInt(450 / _nF)
               .MappingName = "Name"
             End With
-            Using Spalte22 As New DataGridTextBoxColumn()
+            Dim Spalte22 As New DataGridTextBoxColumn()
               With Spalte22
                 .Width = 0
                 .MappingName = "PLU"
               End With
-              Using Spalte23 As New DataGridTextBoxColumn()
+              Dim Spalte23 As New DataGridTextBoxColumn()
                 With Spalte23
                   .Width = 0
                   .MappingName = "Anzahl"
                 End With
-                Using Spalte24 As New DataGridTextBoxColumn()
+                Dim Spalte24 As New DataGridTextBoxColumn()
                   With Spalte24
                     .Width = 0
                     .MappingName = "OriginalName"
@@ -267,10 +269,6 @@ Public Class frmKasseBeilagen
                     .Add(Spalte23)
                     .Add(Spalte24)
                   End With
-                End Using
-              End Using
-            End Using
-          End Using
         End With
 
         With GEAuswahl
@@ -279,7 +277,6 @@ Public Class frmKasseBeilagen
           .RowHeadersVisible = False
           .DataSource = dtRight
         End With
-      End Using
 
     Catch ex As Exception
       Protokoll("Beilagen.Datenbindung : " & ex.Message, True, 0)
