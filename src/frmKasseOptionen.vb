@@ -10,7 +10,7 @@ Public Class frmKasseOptionen
     Private mAllOptionen As String
     Private mOption As String
     Private mbBeilage As Boolean
-    Private mForceUseOne As Boolean = False
+    Private mForceUseOne As Boolean = True
     Private nButton As Integer = 0
     Private cWG As Color = System.Drawing.Color.FromArgb(CType(239, Byte), CType(229, Byte), CType(206, Byte))
 
@@ -53,9 +53,6 @@ Public Class frmKasseOptionen
             Me.lvwOption.Font = New System.Drawing.Font("Tahoma", GlobaleVars.WLAN.ListFontSize, System.Drawing.FontStyle.Regular)
             Me.pBClose.Image = My.Resources.cmdBeilagen
             Me.LblHeadTitel.Text = "Optionen auswählen ..."
-            ' Set on every load, so picking an option is always required here, whatever value was
-            ' given through ForceUseOne before showing.
-            mForceUseOne = True
             With lvwOption
                 .Clear()
                 With .Columns

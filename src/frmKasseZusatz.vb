@@ -257,7 +257,7 @@ Public Class frmKasseZusatz
         Catch ex As Exception
             Protokoll(" ! ! ! F E H L E R  beim Laden der Pfeiltasten " & ex.ToString, False, 0)
         Finally
-            Me.ResumeLayout()
+            pScroll.ResumeLayout()
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         End Try
     End Sub
@@ -266,8 +266,8 @@ Public Class frmKasseZusatz
         Dim nNewMin As Long
         Try
             If CType(sender, Control).Name = "UP" Then
-                ' Going up steps back 8 and stops at 1, so from 10 the page starts at 2.
-                nNewMin = nMinButtonNr - 8
+                ' Going up steps back a page of 9 and stops at 1, so from 10 the page starts at 1.
+                nNewMin = nMinButtonNr - 9
                 If nNewMin < 1 Then nNewMin = 1
                 LoadButton(CShort(nNewMin))
             Else
