@@ -131,9 +131,10 @@ Public Class frmKasseRabatt
     End Sub
 
     Private Sub cmdEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEnter.Click
-        If _Art = 1 Then ' Preis
+        If _Art = 1 AndAlso IsNumeric(txtPreis.Text) Then ' Preis
             ' Implicit conversion uses the current culture, so the comma key only gives a decimal
-            ' separator where that culture uses a comma.
+            ' separator where that culture uses a comma. Text that is no number (a comma typed
+            ' twice) counts as no amount typed.
             _Preis = txtPreis.Text
         ElseIf txtPreis.Tag IsNot Nothing Then
             _Preis = txtPreis.Tag

@@ -123,7 +123,7 @@ Public Class ExtrasTests
                                                                             k.txtPLU.Text = "4,50"
                                                                             k.cmdEnter.PerformClick()
                                                                         End Sub, Sub(d) d.Controls.OfType(Of Button)().First(Function(x) x.Text = "OK").PerformClick())
-                                   For Each keys In {"Apfelschorle 0,5l|cmdProz2 cmd5 cmdEnter", "Diverser Artikel|cmd1 cmdClear cmdEnter"}
+                                   For Each keys In {"Apfelschorle 0,5l|cmdProz2 cmd5 cmdEnter", "Diverser Artikel|cmd1 cmdClear cmdEnter", "Diverser Artikel|cmd2 cmdKomma cmdKomma cmdEnter"}
                                        Pick(k, keys.Split("|"c)(0))
                                        WhileShown(Of frmKasseRabatt)(Sub() k.cmdRabatt.PerformClick(),
                                            Guard(Of frmKasseRabatt)(Sub(f)
