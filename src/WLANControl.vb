@@ -21,16 +21,16 @@ Partial Public Class WLANControl
 
     ''' <summary>
     ''' D0 requests full power and D4 switches the device off; both functions use the same device
-    ''' name.
+    ''' name. DevicePowerNotify returns ERROR_SUCCESS (0) when the request succeeds.
     ''' </summary>
     Public Shared Function EnableWifi() As Boolean
-        Return DevicePowerNotify("WLP1:", GlobaleVars.CEDEVICE_POWER_STATE.D0, 1) <> 0
+        Return DevicePowerNotify("WLP1:", GlobaleVars.CEDEVICE_POWER_STATE.D0, 1) = 0
     End Function
 
     Public Shared Function DisableWifi() As Boolean
         Return DevicePowerNotify("WLP1:", _
                                   GlobaleVars.CEDEVICE_POWER_STATE.D4, _
-                                  1) <> 0
+                                  1) = 0
     End Function
 
 #Region "private und public Deklarationen"

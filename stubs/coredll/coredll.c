@@ -16,8 +16,9 @@ typedef struct {
     uint8_t BatteryChemistry;
 } SYSTEM_POWER_STATUS_EX2;
 
-/* The wireless adapter is this machine's network: it is always powered. */
-int DevicePowerNotify(const void *name, int state, int flags) { return 1; }
+/* The wireless adapter is this machine's network: it is always powered. The request succeeds:
+   ERROR_SUCCESS (0), as on the device. */
+int DevicePowerNotify(const void *name, int state, int flags) { return 0; }
 
 /* Battery level: ZENVAVIO_BATTERY (percent) if set, else this machine's battery, else full. */
 static int battery_percent(int *on_ac) {
