@@ -179,6 +179,7 @@ Public Class clsLoadOrders
                         If cLogLevel.LogORDERS Then Protokoll(_cO & " Verbindung zum Router kann  n i c h  t  hergestellt werden ", False, 0)
                         Exit Sub
                     End Try
+                    If .IsConnected Then .Send(g_Out.Mess, "A")
                 End If
 
             End With

@@ -227,7 +227,7 @@ Public Class clsSendRechnungen
                     End If
                     System.Windows.Forms.Application.DoEvents()
                 Else
-                    ' This branch only reconnects; the message is not sent again here.
+                    ' This branch reconnects once and sends the message if that connection stands.
                     Protokoll("   ! ! ! StartTCPControl: Verbindung zum Router besteht, aber PDA-Server nicht erreichbar " & _
                              "=> Daten können nicht gesendet werden => erneuter Versuch", False, 0)
                     Try
@@ -241,6 +241,7 @@ Public Class clsSendRechnungen
 
                         Return
                     End Try
+                    If .IsConnected() Then .Send(g_Out.Mess, "A")
 
                 End If
 

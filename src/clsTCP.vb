@@ -122,7 +122,8 @@ Public Class clsTCP
 
     ''' <summary>
     ''' If the address does not parse, the Exception event is raised and no connection is tried.
-    ''' Failures from the inner Connect are only logged and never reach the caller.
+    ''' Failures from the inner Connect are only logged and never thrown to the caller; a failed
+    ''' connection raises Connected(False).
     ''' </summary>
     Public Sub Connect(ByVal HostIP As String, ByVal port As Integer)
         Dim ipAddr As System.Net.IPAddress = Nothing
@@ -157,8 +158,8 @@ Public Class clsTCP
 
     ''' <summary>
     ''' A throwaway non-blocking socket probes the endpoint for at most 1000 ms. The real socket
-    ''' connects with a blocking call only if that probe succeeds. If the probe times out,
-    ''' Connected(False) is raised.
+    ''' connects with a blocking call only if that probe succeeds. If the probe times out or the
+    ''' connect fails with a socket error, the socket is released and Connected(False) is raised.
     ''' </summary>
     Public Sub Connect(ByVal endPoint As System.Net.IPEndPoint)
 
@@ -178,6 +179,8 @@ Public Class clsTCP
                 _mySocket.Connect(endPoint)
                 If cLogLevel.LogWLAN Then Protokoll("nach dem mySocket.connect " & (Environment.TickCount - dTickCount).ToString & "  ms  das Ergebnis ist " & success, False, 0)
             Else
+                Me._mySocket.Close()
+                Me._mySocket = Nothing
                 Call Sub_RaiseConnected(False)
                 Exit Sub
             End If
@@ -196,6 +199,10 @@ Public Class clsTCP
         Catch toEx As TimeoutException
             Exit Sub
         Catch sockEx As SocketException
+            Call Protokoll(Now() & " CONNECT-Versuch  " + "_mySocket.Connect(endPoint) gescheitert " & sockEx.Message, False, 0)
+            Me._mySocket.Close()
+            Me._mySocket = Nothing
+            Call Sub_RaiseConnected(False)
             Exit Sub
         Catch dEx As ObjectDisposedException
             Exit Sub

@@ -122,6 +122,60 @@ Public Class ConnectionTests
     End Sub
 
     ''' <summary>
+    ''' What send sends to a server that is not up at the first try and is up at the retry: it comes
+    ''' up when the first try reports no connection.
+    ''' </summary>
+    Private Shared Function SentToRetry(ByVal tcp As clsTCP, ByVal send As Action) As String
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim up As Boolean = False
+        AddHandler tcp.Connected, Sub(s, ok)
+                                      If ok OrElse up Then Return
+                                      l = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, port)
+                                      l.Start()
+                                      up = True
+                                  End Sub
+        Dim old As Integer = Server.Port
+        Server.Port = port
+        Try
+            send()
+        Finally
+            Server.Port = old
+        End Try
+        Assert.True(up, "the first try did not report its failure")
+        Try
+            l.AcceptTcpClient().Close() ' the probe before each connection
+            Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
+                If Not WaitFor(Function() c.Available > 0, 3) Then Return ""
+                Dim buf(c.Available - 1) As Byte
+                c.GetStream().Read(buf, 0, buf.Length)
+                Return Text.Encoding.ASCII.GetString(buf)
+            End Using
+        Finally
+            l.Stop()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub TableLoadAndBillReachAServerUpOnlyForTheRetry()
+        FreshFolder(Konfig(13999))
+        RunProgram(Sub(main)
+                       Dim loader As New clsLoadOrders()
+                       loader.Start(main) ' the server is not reachable: nothing is sent yet
+                       Dim load = GetType(clsLoadOrders).GetMethod("StartTCPControl", BindingFlags.NonPublic Or BindingFlags.Instance)
+                       Assert.StartsWith("650" & M & "{#}", SentToRetry(loader.Tcp_LoadOrder, Sub() load.Invoke(loader, Nothing)))
+                       loader.Stopp()
+                       Dim bill As New clsSendRechnungen()
+                       bill.Start(main)
+                       Dim tcp = CType(GetType(clsSendRechnungen).GetField("TCP_SendRE", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(bill), clsTCP)
+                       Assert.Equal("652{#}" & M & "{#}1\R", SentToRetry(tcp, Sub() bill.OutgoingData = "652{#}" & M & "{#}1\R"))
+                       bill.Stopp()
+                   End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Replies as the connection hands them to the sync: a reply may come in pieces and several in
     ''' one piece; records are split on CRLF, fields on "|", rights are "Wahr"; 100 and an unknown
     ''' code abort.
