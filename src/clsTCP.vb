@@ -313,25 +313,27 @@ Public Class clsTCP
     End Sub
 
     ''' <summary>
-    ''' Only shuts down when IsConnected reports True. Socket errors are swallowed. After the field
-    ''' is cleared, IsConnected returns False, so Connected(False) is raised.
+    ''' Closes the socket whenever there is one, also after the remote side closed it; only a
+    ''' connected socket is shut down first. Socket errors are swallowed. After the field is
+    ''' cleared, IsConnected returns False, so Connected(False) is raised, outside the lock: its
+    ''' handlers run on the form's thread, which may be waiting for that lock in Send.
     ''' </summary>
     Public Sub Close()
 
         Try
-            If IsConnected() Then
+            If Me._mySocket IsNot Nothing Then
                 SyncLock _socketSyncObj
 
                     If Me._mySocket IsNot Nothing Then
-                        Me._mySocket.Shutdown(SocketShutdown.Both)
+                        If Me._mySocket.Connected Then Me._mySocket.Shutdown(SocketShutdown.Both)
                         Me._mySocket.Close()
                         Me._mySocket = Nothing
                     End If
 
-                    If Not IsConnected() Then
-                        Call Sub_RaiseConnected(False)
-                    End If
                 End SyncLock
+                If Not IsConnected() Then
+                    Call Sub_RaiseConnected(False)
+                End If
             End If
         Catch sock As SocketException
         Catch ex As Exception
