@@ -330,11 +330,11 @@ Public Class clsSendOrder
             End If
 
             If cLogLevel.LogORDERS Then Protokoll(Now & " : " & "Anzahl zugeordnete Beilagen : " & ColBeilagenAnzahl & " <=> Anzahl gefundene Beilagen : " & tblBestellung.Rows.Count, False, 0)
-            ' The order rows announce fewer side dishes (from their Beilage lists) than
-            ' bestellungbeilagen holds, so some parent orders may not be pending yet. The send is
-            ' skipped up to three times; on the fourth abort everything is sent anyway and the
-            ' counter starts over.
-            If ColBeilagenAnzahl < tblBestellung.Rows.Count Then
+            ' The order rows announce more side dishes (from their Beilage lists) than
+            ' bestellungbeilagen holds pending, so some side dishes are not written or released yet.
+            ' The send is skipped up to three times; on the fourth abort everything is sent anyway
+            ' and the counter starts over.
+            If ColBeilagenAnzahl > tblBestellung.Rows.Count Then
                 nCancelSends = nCancelSends + 1
                 If nCancelSends > 3 Then
                     If cLogLevel.LogORDERS Then Protokoll("Abbruchzähler war größer als 3 => nun wird trotz fehlender Beilagen gesendet", False, 0)

@@ -62,9 +62,15 @@ Public Class SendTests
                                                 ' The 601 was lost: the order goes out again, the server knows it.
                                                 DB.ExecSQLNonQuery("UPDATE bestellung SET IsSending = 1 WHERE PLU = '401';")
                                                 Assert.True(WaitFor(Function() Rows("SELECT PLU, IsSending FROM bestellung ORDER BY ID") = "999|6", 15))
+                                                ' An order whose side dish is not written yet waits for it and goes out with it.
+                                                AddOrder("203", "Kaesespaetzle", 1, Now, "1*504")
+                                                Assert.False(WaitFor(Function() Rows("SELECT IsSending FROM bestellung WHERE PLU = '203'") <> "1", 5), "sent without its side dish")
+                                                DB.ExecSQLNonQuery("INSERT INTO bestellungbeilagen (PLU, Anzahl, Name, StationID, Tisch, BeilageZurOrderID, IsSending) VALUES ('504', 1, 'Beilagensalat', 2, 'A1', " & Rows("SELECT ID FROM bestellung WHERE PLU = '203'") & ", 1);")
+                                                Assert.True(WaitFor(Function() Rows("SELECT IsSending FROM bestellung WHERE PLU = '203'") = "3", 15))
                                             End Sub)
                        End Sub)
             Assert.Contains(srv.Lines(), Function(l) l.Contains("-> 698"))
+            Assert.Contains(srv.Lines(), Function(l) l.Contains("{#}203{#}") AndAlso l.Contains("{#}B504{#}"))
             Assert.Single(srv.Lines(), Function(l) l.Contains("x Mineralwasser"))
         End Using
     End Sub
