@@ -65,6 +65,7 @@ Public Class frmSync
                     _DPI = False
                     _nF = 2
                 End If
+                objGraphix.Dispose()
             End If
             ViewSynchron()
         Catch ex As Exception
@@ -156,7 +157,8 @@ Public Class frmSync
                     szFM = szM2 & szMNo
                     bK = False
                 End If
-
+            Else
+                szFM = szM2 & szMNo
             End If
             Me.lblStatSync2.Text = szFM
             Me.lblStatSync2.Tag = bK
@@ -397,7 +399,7 @@ Public Class frmSync
                         ", '" & Fields(1).Replace("'", "''") & "', '" & Fields(2).Replace("'", "''") & "', '" & Fields(3).Replace("'", "''") & "', " & nR(0) & ", " & nR(1) & ", " & _
                         nR(2) & ", " & nR(3) & ");"
                 If bTestausschriften Then
-                    Protokoll(_cS & " Synchron_Personal INSERT personal  mit " & szSQL, False, 0)
+                    Protokoll(_cS & " Synchron_Personal INSERT personal  mit ID " & Fields(0), False, 0)
                 End If
                 DB.ExecSQLNonQuery(szSQL, _cS & " Synchron_Personal ")
                 If bTestausschriften Then
@@ -416,8 +418,10 @@ Public Class frmSync
         Catch ex As OverflowException
             Protokoll(_cS & " Synchron_Personal " & ex.ToString() & vbCrLf & _
                                             " => bei aktueller SQL-Anweisung " & szSQL, True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
         Catch ex As Exception
             Protokoll(_cS & " Synchron_Personal " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
         Finally
             ProgressBar.Visible = False
             Fields = Nothing
@@ -457,6 +461,7 @@ Public Class frmSync
 
         Catch ex As Exception
             Protokoll(_cS & " Synchron_Stationen " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
 
         Finally
             ProgressBar.Visible = False
@@ -495,6 +500,7 @@ Public Class frmSync
 
         Catch ex As Exception
             Protokoll(_cS & " Synchron_StationsDetails " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
 
         Finally
             ProgressBar.Visible = False
@@ -600,6 +606,7 @@ Public Class frmSync
 
         Catch ex As Exception
             Protokoll(_cS & " Synchron_Artikel " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
 
         Finally
             ProgressBar.Visible = False
@@ -680,6 +687,7 @@ Public Class frmSync
 
         Catch ex As Exception
             Protokoll(_cS & " Synchron_Konfig " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
 
         Finally
             ProgressBar.Visible = False
@@ -745,6 +753,7 @@ Public Class frmSync
 
         Catch ex As Exception
             Protokoll(_cS & " Synchron_KurzTexte " & ex.ToString(), True, 0)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
 
         Finally
             ProgressBar.Visible = False
@@ -875,9 +884,9 @@ Public Class frmSync
                             Protokoll("Sync._TCPSync.ReceiveData Protokoll-Nummer " & szVorsilbe, False, 0)
                         End If
 
-                        ' Each Synchron_ routine logs and catches its own errors, so the flag and
-                        ' the check mark are set once the routine returns, not only when every row
-                        ' was stored.
+                        ' Each Synchron_ routine logs and catches its own errors and then ends the
+                        ' dialog with Abort, so a step whose rows were not all stored never counts
+                        ' towards OK; the flag and the check mark are set once the routine returns.
                         Select Case szVorsilbe
                             Case "502"
                                 Call Synchron_Personal(sM)
@@ -939,10 +948,10 @@ Public Class frmSync
         Call SetTexte()
     End Sub
     Private Sub pBServer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pBServer.Click
-        WLAN.ShowMessage(True)
+        If WLAN IsNot Nothing Then WLAN.ShowMessage(True)
     End Sub
     Private Sub pBNetwork_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pBNetwork.Click
-        WLAN.ShowMessage(False)
+        If WLAN IsNot Nothing Then WLAN.ShowMessage(False)
     End Sub
 #End Region
 

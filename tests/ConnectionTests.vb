@@ -72,6 +72,7 @@ Public Class ConnectionTests
                            Assert.Equal("ohne Zwiebeln", Rows("SELECT LangText FROM TextButton WHERE KurzText = 'o.Zw.'")(0)(0))
                            Assert.Equal(3L, CLng(Rows("SELECT COUNT(*) FROM TextButton")(0)(0)))
                            Assert.Equal("Nachspeise", Rows("SELECT Name FROM Speisefolge WHERE Sort = 3")(0)(0))
+                           Assert.DoesNotContain(File.ReadAllLines(Path.Combine(AppDir, "PDA.log")), Function(l) l.StartsWith("Sync Synchron_Personal") AndAlso l.Contains("'2222'"))
                            Assert.Equal(3L, CLng(Rows("SELECT COUNT(*) FROM Speisefolge")(0)(0)))
                            Dim ini = File.ReadAllText(Path.Combine(AppDir, "KonfigPDA.ini"))
                            For Each s In {"WAHLPRINTERRE{#}True", "USESFOLGE{#}True", "CARDVIEW{#}True", "DEBITORVIEW{#}True", "COUNTGUEST{#}True", "PORT{#}" & srv.Port}
@@ -197,6 +198,19 @@ Public Class ConnectionTests
                        Assert.Equal("7 Eva Bar 77 True False False True|8 Tom Bar 88 False True True False",
                                     String.Join("|", p.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray))))
                        Assert.Equal("Bar", Rows("SELECT StationName FROM stationen WHERE StationID = 3")(0)(0))
+                       ' A record that cannot be stored aborts too; with no WLAN object the status pictures show nothing.
+                       Using f As New frmSync()
+                           receive.Invoke(f, {Nothing, "5029|Ute|Bar\R"})
+                           Assert.Equal(DialogResult.Abort, f.DialogResult)
+                           Dim w As WLANControl = WLAN
+                           WLAN = Nothing
+                           Try
+                               Tap(f.pBServer)
+                               Tap(f.pBNetwork)
+                           Finally
+                               WLAN = w
+                           End Try
+                       End Using
                    End Sub)
     End Sub
 End Class
