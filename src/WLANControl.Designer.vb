@@ -44,7 +44,7 @@ Partial Class WLANControl
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.CheckTimer = New System.Windows.Forms.Timer
+        Me.CheckTimer = New System.Windows.Forms.Timer(Me.components)
         Me.cTCP = New ZenvaVio.clsTCP(Me.components)
         '
         'CheckTimer

@@ -857,7 +857,7 @@ Partial Public Class WLANControl
                                 End Select
                             Catch ex_ping As OpenNETCF.Net.NetworkInformation.PingException
                                 m_bServerPingOk = False
-                                szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & objPingStatus.Status.ToString() & vbCrLf & "   " & ex_ping.Message
+                                szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & If(objPingStatus Is Nothing, "", objPingStatus.Status.ToString()) & vbCrLf & "   " & ex_ping.Message
                                 GlobaleVars.Protokoll(_cW & " .PingException 2 : der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                                 Exit Function
                             End Try
@@ -910,7 +910,7 @@ Partial Public Class WLANControl
                         Catch ex_ping As OpenNETCF.Net.NetworkInformation.PingException
                             GlobaleVars.Protokoll("CheckPDAServer: cTCP verbunden => beim 1. Ping-Versuch gescheitert " & CStr(Now()))
                             m_bServerPingOk = False
-                            szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & objPingStatus.Status.ToString() & vbCrLf & "   " & ex_ping.Message
+                            szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & If(objPingStatus Is Nothing, "", objPingStatus.Status.ToString()) & vbCrLf & "   " & ex_ping.Message
                             GlobaleVars.Protokoll(_cW & ".PingException 4 : der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                             Exit Function
 
@@ -1179,7 +1179,7 @@ Partial Public Class WLANControl
 
             If GlobaleVars.g_App.Demo Then
                 MsgBox("In der Demo-Version wird keine PDA-Server genutzt", MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, "Demo-Version")
-            ElseIf Len(szStatusMess) = 0 Then
+            ElseIf Len(CStr(ob)) = 0 Then
                 If GlobaleVars.g_App.Demo Then nCase = 10 Else nCase = 11
                 MsgBox(Me.szStatusM(nCase), MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, szT)
                 Exit Sub

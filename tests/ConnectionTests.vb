@@ -33,6 +33,9 @@ Public Class ConnectionTests
                                                       Assert.StartsWith("(3) K e i n e", f.lblStatSync3.Text)
                                                       Assert.False(f.cmdConnect.Enabled)
                                                   End Sub)
+                           ' The check stops with its component.
+                           WLAN.Dispose()
+                           Assert.False(WLAN.CheckTimer.Enabled)
                        End Sub)
             Assert.DoesNotContain(Messages, Function(x) x.Contains("Akku"))
         End Using
