@@ -33,6 +33,9 @@ Public Class ConnectionTests
                                                       Assert.StartsWith("(3) K e i n e", f.lblStatSync3.Text)
                                                       Assert.False(f.cmdConnect.Enabled)
                                                   End Sub)
+                           ' The check stops with its component.
+                           WLAN.Dispose()
+                           Assert.False(WLAN.CheckTimer.Enabled)
                        End Sub)
             Assert.DoesNotContain(Messages, Function(x) x.Contains("Akku"))
         End Using
@@ -72,6 +75,7 @@ Public Class ConnectionTests
                            Assert.Equal("ohne Zwiebeln", Rows("SELECT LangText FROM TextButton WHERE KurzText = 'o.Zw.'")(0)(0))
                            Assert.Equal(3L, CLng(Rows("SELECT COUNT(*) FROM TextButton")(0)(0)))
                            Assert.Equal("Nachspeise", Rows("SELECT Name FROM Speisefolge WHERE Sort = 3")(0)(0))
+                           Assert.DoesNotContain(File.ReadAllLines(Path.Combine(AppDir, "PDA.log")), Function(l) l.StartsWith("Sync Synchron_Personal") AndAlso l.Contains("'2222'"))
                            Assert.Equal(3L, CLng(Rows("SELECT COUNT(*) FROM Speisefolge")(0)(0)))
                            Dim ini = File.ReadAllText(Path.Combine(AppDir, "KonfigPDA.ini"))
                            For Each s In {"WAHLPRINTERRE{#}True", "USESFOLGE{#}True", "CARDVIEW{#}True", "DEBITORVIEW{#}True", "COUNTGUEST{#}True", "PORT{#}" & srv.Port}
@@ -122,6 +126,60 @@ Public Class ConnectionTests
     End Sub
 
     ''' <summary>
+    ''' What send sends to a server that is not up at the first try and is up at the retry: it comes
+    ''' up when the first try reports no connection.
+    ''' </summary>
+    Private Shared Function SentToRetry(ByVal tcp As clsTCP, ByVal send As Action) As String
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim up As Boolean = False
+        AddHandler tcp.Connected, Sub(s, ok)
+                                      If ok OrElse up Then Return
+                                      l = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, port)
+                                      l.Start()
+                                      up = True
+                                  End Sub
+        Dim old As Integer = Server.Port
+        Server.Port = port
+        Try
+            send()
+        Finally
+            Server.Port = old
+        End Try
+        Assert.True(up, "the first try did not report its failure")
+        Try
+            l.AcceptTcpClient().Close() ' the probe before each connection
+            Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
+                If Not WaitFor(Function() c.Available > 0, 3) Then Return ""
+                Dim buf(c.Available - 1) As Byte
+                c.GetStream().Read(buf, 0, buf.Length)
+                Return Text.Encoding.ASCII.GetString(buf)
+            End Using
+        Finally
+            l.Stop()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub TableLoadAndBillReachAServerUpOnlyForTheRetry()
+        FreshFolder(Konfig(13999))
+        RunProgram(Sub(main)
+                       Dim loader As New clsLoadOrders()
+                       loader.Start(main) ' the server is not reachable: nothing is sent yet
+                       Dim load = GetType(clsLoadOrders).GetMethod("StartTCPControl", BindingFlags.NonPublic Or BindingFlags.Instance)
+                       Assert.StartsWith("650" & M & "{#}", SentToRetry(loader.Tcp_LoadOrder, Sub() load.Invoke(loader, Nothing)))
+                       loader.Stopp()
+                       Dim bill As New clsSendRechnungen()
+                       bill.Start(main)
+                       Dim tcp = CType(GetType(clsSendRechnungen).GetField("TCP_SendRE", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(bill), clsTCP)
+                       Assert.Equal("652{#}" & M & "{#}1\R", SentToRetry(tcp, Sub() bill.OutgoingData = "652{#}" & M & "{#}1\R"))
+                       bill.Stopp()
+                   End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Replies as the connection hands them to the sync: a reply may come in pieces and several in
     ''' one piece; records are split on CRLF, fields on "|", rights are "Wahr"; 100 and an unknown
     ''' code abort.
@@ -143,6 +201,19 @@ Public Class ConnectionTests
                        Assert.Equal("7 Eva Bar 77 True False False True|8 Tom Bar 88 False True True False",
                                     String.Join("|", p.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray))))
                        Assert.Equal("Bar", Rows("SELECT StationName FROM stationen WHERE StationID = 3")(0)(0))
+                       ' A record that cannot be stored aborts too; with no WLAN object the status pictures show nothing.
+                       Using f As New frmSync()
+                           receive.Invoke(f, {Nothing, "5029|Ute|Bar\R"})
+                           Assert.Equal(DialogResult.Abort, f.DialogResult)
+                           Dim w As WLANControl = WLAN
+                           WLAN = Nothing
+                           Try
+                               Tap(f.pBServer)
+                               Tap(f.pBNetwork)
+                           Finally
+                               WLAN = w
+                           End Try
+                       End Using
                    End Sub)
     End Sub
 End Class
