@@ -470,6 +470,9 @@ Partial Public Class frmKasse
 
             Cursor.Current = Cursors.WaitCursor
             SaveBeilagenInDB()
+            ' The choice that ChangedBeilagen reported is saved now, so a later Activated must not
+            ' save it again for the order selected then.
+            bChangedBeilagen = False
         Catch ex As Exception
             Protokoll("KASSE.StartBeilagenAuswahl " & ex.Message, True, 0)
         Finally
