@@ -120,12 +120,14 @@ Public Class SendTests
                                                 ' The stand-in stops answering; released orders (one booked half an hour ago,
                                                 ' with a side dish) are sent and stay unconfirmed.
                                                 Process.Start("kill", "-STOP " & CType(GetType(PdaServer).GetField("_p", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(srv), Process).Id).WaitForExit()
+                                                ' Datediff(mi) counts minute boundaries: the check comes before the next one.
+                                                WaitFor(Function() Now.Second < 45, 16)
                                                 AddOrder("401", "Mineralwasser 0,5l", 1, Now.AddMinutes(-30), "504")
                                                 DB.ExecSQLNonQuery("INSERT INTO bestellungbeilagen (PLU, Anzahl, Name, StationID, Tisch, BeilageZurOrderID, IsSending) VALUES ('504', 1, 'Beilagensalat', 2, 'A1', " & Rows("SELECT ID FROM bestellung") & ", 1);")
                                                 AddOrder("101", "Tomatensuppe", 1, Now)
                                                 Assert.True(WaitFor(Function() shown.Count = 2, 10))
                                                 Assert.Equal(2, shown.Where(Function(m) m.EndsWith("vor mehr als 1 Minuten erfasst und nicht zur Hauptkasse gesendet wurden.")).Count())
-                                                Assert.Equal("101|2", Rows("SELECT PLU, IsSending FROM bestellung"))
+                                                Assert.True(WaitFor(Function() Rows("SELECT PLU, IsSending FROM bestellung") = "101|2", 10))
                                                 Assert.Equal("", Rows("SELECT PLU FROM bestellungbeilagen"))
                                             End Sub)
                        End Sub)
