@@ -19,7 +19,7 @@ Public Class OrderTests
     End Sub
 
     ''' <summary>Presses the order pad's keys: digits, "*", "+", ",", "C" and "=" for OK.</summary>
-    Private Shared Sub Keys(ByVal k As frmKasse, ByVal keys As String)
+    Private Shared Sub PressKeys(ByVal k As frmKasse, ByVal keys As String)
         For Each c As Char In keys
             Select Case c
                 Case "*"c : k.cmdMal.PerformClick()
@@ -104,13 +104,13 @@ Public Class OrderTests
     <Fact>
     Public Sub PluPadBooksDish()
         AtTable(Sub(k)
-                    Keys(k, "101=")
+                    PressKeys(k, "101=")
                     Assert.True(WaitFor(Function() Lines(k).Contains("1*Tomatensuppe")))
                     Assert.Equal(1, Rows("SELECT * FROM bestellung WHERE PLU = '101' AND Anzahl = 1 AND Tisch = 'T1'").Rows.Count)
-                    Keys(k, "999=")
+                    PressKeys(k, "999=")
                     Assert.Contains("Diese PLU existiert nicht", Messages)
                     Assert.Equal(1, Rows("SELECT * FROM bestellung").Rows.Count)
-                    Keys(k, "404=") ' a dish whose BeilagenZwang is NULL
+                    PressKeys(k, "404=") ' a dish whose BeilagenZwang is NULL
                     Pick(k, "1*Kaffee")
                     Assert.True(k.cmdStorno.Enabled)
                 End Sub)
@@ -119,24 +119,24 @@ Public Class OrderTests
     <Fact>
     Public Sub PadQuantityPlusAndClear()
         AtTable(Sub(k)
-                    Keys(k, "12C")
+                    PressKeys(k, "12C")
                     Assert.Equal("", k.txtPLU.Text)
-                    Keys(k, "3*")
+                    PressKeys(k, "3*")
                     Assert.Equal("3", k.txtAnzahl.Text)
-                    Keys(k, "4C")
+                    PressKeys(k, "4C")
                     Assert.Equal("3", k.txtAnzahl.Text)
-                    Keys(k, "C")
+                    PressKeys(k, "C")
                     Assert.Equal("", k.txtAnzahl.Text)
-                    Keys(k, "3*101=")
+                    PressKeys(k, "3*101=")
                     Pick(k, "3*Tomatensuppe")
-                    Keys(k, "+2=")
+                    PressKeys(k, "+2=")
                     Pick(k, "5*Tomatensuppe")
-                    Keys(k, "+=")
+                    PressKeys(k, "+=")
                     Pick(k, "6*Tomatensuppe")
                     GlobaleVars.DB.ExecSQLNonQuery("UPDATE bestellung SET IsSending = 3;", "test")
                     k.FillPDAOrders()
                     Pick(k, "6*Tomatensuppe")
-                    Keys(k, "+2=")
+                    PressKeys(k, "+2=")
                     Assert.True(WaitFor(Function() Lines(k).Contains("2*Tomatensuppe")))
                     Assert.Equal("6 3|2 0", String.Join("|", Rows("SELECT Anzahl, IsSending FROM bestellung ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1))))
                 End Sub)
@@ -146,7 +146,7 @@ Public Class OrderTests
     Public Sub FreeItemOkAuslageAndCancel()
         AtTable(Sub(k)
                     For Each b In {"OK", "Auslage", "Abbrechen"}
-                        Dialog(Of frmKasseFreierArtikel)(Sub() Keys(k, "4,50="), Sub(d) d.Controls.OfType(Of Button)().First(Function(x) x.Text = b).PerformClick())
+                        Dialog(Of frmKasseFreierArtikel)(Sub() PressKeys(k, "4,50="), Sub(d) d.Controls.OfType(Of Button)().First(Function(x) x.Text = b).PerformClick())
                     Next
                     Assert.Equal("400-Diverses Diverser Artikel 4,5|400-Auslage Diverser Artikel 4,5", String.Join("|", Rows("SELECT PLU, Name, Preis FROM bestellung ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1) & " " & CDbl(r(2)))))
                 End Sub)
@@ -202,7 +202,7 @@ Public Class OrderTests
     <Fact>
     Public Sub OptionIsChosenAndBookedWithDish()
         AtTable(Sub(k)
-                    Dialog(Of frmKasseOptionen)(Sub() Keys(k, "102="),
+                    Dialog(Of frmKasseOptionen)(Sub() PressKeys(k, "102="),
                                                     Sub(o)
                                                         Assert.Equal({"Essig-Oel", "Joghurt", "French"}, o.lvwOption.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
                                                         Assert.False(WaitFor(Function() o.StationPanel.Top <> 0, 1), "the close picture is scrolled out of sight")
@@ -218,7 +218,7 @@ Public Class OrderTests
     <Fact>
     Public Sub MandatorySideDishesChosenStoredAndListed()
         AtTable(Sub(k)
-                    Dialog(Of frmKasseBeilagen)(Sub() Keys(k, "201="),
+                    Dialog(Of frmKasseBeilagen)(Sub() PressKeys(k, "201="),
                                                     Sub(b)
                                                         Tap(b.pBClose)
                                                         Assert.Contains("Zu diesem Gericht muss eine Beilage ausgewählt werden.", Messages)
@@ -245,7 +245,7 @@ Public Class OrderTests
     <Fact>
     Public Sub BeilageButtonOpensChoiceOfSelectedOrder()
         AtTable(Sub(k)
-                    Keys(k, "203=")
+                    PressKeys(k, "203=")
                     Pick(k, "1*Kaesespaetzle")
                     Dialog(Of frmKasseBeilagen)(Sub() k.cmdBeilage.PerformClick(),
                                                     Sub(b)
@@ -263,12 +263,12 @@ Public Class OrderTests
                     Assert.True(WaitFor(Function() Lines(k).Contains("+je 3*Beilagensalat")), String.Join(" / ", Lines(k)))
                     Assert.Equal("3*504", Rows("SELECT Beilage FROM bestellung").Rows(0)(0))
                     Pick(k, "1*Kaesespaetzle")
-                    Keys(k, "+=")
+                    PressKeys(k, "+=")
                     Pick(k, "2*Kaesespaetzle")
                     GlobaleVars.DB.ExecSQLNonQuery("UPDATE bestellung SET IsSending = 3;", "test")
                     k.FillPDAOrders()
                     Pick(k, "2*Kaesespaetzle")
-                    Keys(k, "+=")
+                    PressKeys(k, "+=")
                     Pick(k, "1*Kaesespaetzle")
                     Assert.Equal("1 504 3 2|2 504 3 1", String.Join("|", Rows("SELECT BeilageZurOrderID, PLU, Anzahl, MengeOrderID FROM bestellungbeilagen ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray))))
                 End Sub)

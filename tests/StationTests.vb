@@ -16,13 +16,13 @@ Public Class StationTests
                    End Sub)
     End Sub
 
-    Private Shared Function Tisch(ByVal st As frmStation, ByVal name As String) As Tisch
+    Private Shared Function FindTisch(ByVal st As frmStation, ByVal name As String) As Tisch
         Return CType(st.pTische.Controls(name), Tisch)
     End Function
 
     ''' <summary>The status a table is drawn with.</summary>
     Private Shared Function Status(ByVal st As frmStation, ByVal name As String) As Integer
-        Dim t As Tisch = Tisch(st, name)
+        Dim t As Tisch = FindTisch(st, name)
         Return If(t Is Nothing, -1, CInt(GetType(Tisch).GetField("_Status", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(t)))
     End Function
 
@@ -46,8 +46,8 @@ Public Class StationTests
                                     Assert.Equal(1, GlobaleVars.g_Kasse.StationID)
                                     Assert.Equal({"T1", "T2", "T3", "T4", "T5"}, st.pTische.Controls.Cast(Of Control).Select(Function(c) c.Name))
                                     ' Seed T2: Links 480, Oben 60, 300 x 240, six times the screen size at 192 dpi (here 96).
-                                    Assert.Equal(New Rectangle(40, 8, 26, 21), Tisch(st, "T2").Bounds)
-                                    Dim square = Picture(Tisch(st, "T2")), round = Picture(Tisch(st, "T3"))
+                                    Assert.Equal(New Rectangle(40, 8, 26, 21), FindTisch(st, "T2").Bounds)
+                                    Dim square = Picture(FindTisch(st, "T2")), round = Picture(FindTisch(st, "T3"))
                                     Assert.Equal(Color.Black.ToArgb(), square.GetPixel(0, 0).ToArgb())
                                     Assert.Equal(Color.FromArgb(255, 228, 181).ToArgb(), round.GetPixel(0, 0).ToArgb())
                                     Assert.Equal(Color.White.ToArgb(), square.GetPixel(20, 16).ToArgb())
@@ -86,11 +86,11 @@ Public Class StationTests
                                        Assert.True(WaitFor(Function() srv.Lines().Where(Function(l) l.Contains("-> 798")).Count() > asked))
                                        Dim r = Rows("SELECT TischStatus, PersonalID FROM stationsdetails WHERE StationID = 1 AND TischName = 'T2'")(0)
                                        Assert.Equal({2L, 3L}, {CLng(r(0)), CLng(r(1))})
-                                       Assert.Equal(3, Tisch(st, "T2").Bediener)
+                                       Assert.Equal(3, FindTisch(st, "T2").Bediener)
                                        ' Records with name and status only set the status of each table.
                                        GetType(frmStation).GetMethod("TCP_TischStatus_ReceiveData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(st, {Nothing, "798T4|2{#}T5|1\R"})
                                        Assert.Equal({2, 1}, {Status(st, "T4"), Status(st, "T5")})
-                                       Assert.Null(WhileShown(Of frmKasse)(Sub() Tap(Tisch(st, "T2")), Sub(k) k.Close())) ' Ben's; Anna lacks RTZ
+                                       Assert.Null(WhileShown(Of frmKasse)(Sub() Tap(FindTisch(st, "T2")), Sub(k) k.Close())) ' Ben's; Anna lacks RTZ
                                        Assert.Contains(Messages, Function(m) m.Contains("keine Zugriffsrechte für fremde Tische"))
                                    End Sub)
             Assert.DoesNotContain(srv.Lines(), Function(l) l.Contains("{#}T2{#}"))
@@ -101,7 +101,7 @@ Public Class StationTests
     Public Sub TappingTheIconOfARingingTableResetsIt()
         Using srv As New PdaServer()
             AtStation(srv, "1", Sub(st)
-                                    Dim t3 = Tisch(st, "T3")
+                                    Dim t3 = FindTisch(st, "T3")
                                     ' a tap on the icon in the lower right corner
                                     Dim iconTap = Sub()
                                                       GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t3, {New MouseEventArgs(MouseButtons.Left, 1, t3.Width - 2, t3.Height - 2, 0)})
