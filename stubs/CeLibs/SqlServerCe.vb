@@ -57,8 +57,8 @@ Namespace System.Data.SqlServerCe
             End SyncLock
         End Sub
 
-        ''' <summary>Runs one statement; with fill it loads the rows into it. Serialised on this connection.</summary>
-        Friend Function Run(ByVal sql As String, ByVal fill As DataTable) As Integer
+        ''' <summary>Runs one statement; with a table it loads the rows into it. Serialised on this connection.</summary>
+        Friend Function Run(ByVal sql As String, ByVal table As DataTable) As Integer
             SyncLock Me
                 If _db Is Nothing Then Throw New InvalidOperationException("The connection is not open.")
                 Try
@@ -69,9 +69,9 @@ Namespace System.Data.SqlServerCe
                         Return -1
                     End If
                     Using cmd As New SqliteCommand(Translate(sql), _db)
-                        If fill Is Nothing Then Return cmd.ExecuteNonQuery()
+                        If table Is Nothing Then Return cmd.ExecuteNonQuery()
                         Using r As SqliteDataReader = cmd.ExecuteReader()
-                            Return Load(r, fill)
+                            Return Load(r, table)
                         End Using
                     End Using
                 Catch ex As SqliteException

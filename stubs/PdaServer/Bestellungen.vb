@@ -70,11 +70,11 @@ Public Module Bestellungen
             End If
             ' Price from the dish data; free items and fixed-price discounts take the handheld's
             ' price, a percent discount (RabattArt 0) takes that many percent off.
-            Dim preis = g.Preis, cp = Betrag(f(If(side, 14, 9)))
-            If preis < 0 Then preis = cp
+            Dim preis = g.Preis, preisVomGeraet = Betrag(f(If(side, 14, 9)))
+            If preis < 0 Then preis = preisVomGeraet
             Dim rabatt = f(If(side, 12, 17)) ' InRabatt, a bit column: the handheld sends "True"/"False"
             If rabatt = "True" OrElse Zahl(rabatt) <> 0 Then
-                preis = If(Zahl(f(If(side, 13, 18))) = 1, cp, Math.Round(preis * (100 - cp) / 100, 2))
+                preis = If(Zahl(f(If(side, 13, 18))) = 1, preisVomGeraet, Math.Round(preis * (100 - preisVomGeraet) / 100, 2))
             End If
             Dim a As New Auftrag With {.M = m, .LID = If(side, f(10), f(15)), .Station = Zahl(f(0)), .Tisch = f(1),
                 .Gast = CInt(Zahl(f(2))), .PLU = plu, .Name = If(g.Preis < 0, f(5), g.Name), .Anzahl = CInt(Zahl(f(4))),
@@ -99,8 +99,8 @@ Public Module Bestellungen
         Dim f = Split(body, "{#}")
         If f.Length < 3 Then Return "100\R"
         Dim st = Zahl(f(1)), t = f(2)
-        Dim tt = Tische.Find(Function(x) Zahl(x(0)) = st AndAlso String.Equals(x(1), t, StringComparison.OrdinalIgnoreCase))
-        If tt IsNot Nothing Then t = tt(1)
+        Dim tischSatz = Tische.Find(Function(x) Zahl(x(0)) = st AndAlso String.Equals(x(1), t, StringComparison.OrdinalIgnoreCase))
+        If tischSatz IsNot Nothing Then t = tischSatz(1)
         Dim sb As New StringBuilder("651z{#}" & st & "{#}" & t)
         For Each a In Auftraege.FindAll(Function(x) x.Stand = 0 AndAlso x.Haupt Is Nothing AndAlso AmTisch(x, st, t))
             Dim alter = Now - a.Zeit

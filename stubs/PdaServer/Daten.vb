@@ -104,7 +104,7 @@ Public Module Daten
     End Function
 
     ' Seed colours are "r,g,b"; the replies want "r{#}g{#}b" or "r|g|b".
-    Function Rgb(s As String, sep As String) As String
+    Function Farbe(s As String, sep As String) As String
         Return s.Replace(",", sep)
     End Function
 
@@ -118,7 +118,7 @@ Public Module Daten
             Case "551"
                 Return "502" & Zeilen(Personal, "|", vbCrLf) & "\R"
             Case "554"
-                For Each f In Stationen : r.Add(f(0) & "|" & f(1) & "|" & Rgb(f(2), "{#}")) : Next
+                For Each f In Stationen : r.Add(f(0) & "|" & f(1) & "|" & Farbe(f(2), "{#}")) : Next
                 Return "505" & String.Join(vbCrLf, r) & "\R"
             Case "553"
                 For Each g In Gerichte
@@ -126,14 +126,14 @@ Public Module Daten
                 Next
                 If Gruppen.Count > 0 Then
                     r.Add("---{#}SHORTCUTGROUP")
-                    For Each f In Gruppen : r.Add(f(0) & "{#}" & f(1) & "{#}" & Rgb(f(2), "|")) : Next
+                    For Each f In Gruppen : r.Add(f(0) & "{#}" & f(1) & "{#}" & Farbe(f(2), "|")) : Next
                     r.Add("---{#}SHORTCUT")
-                    For Each f In Tasten : r.Add(String.Join("{#}", f(0), f(1), f(2), f(3), Rgb(f(4), "|"))) : Next
+                    For Each f In Tasten : r.Add(String.Join("{#}", f(0), f(1), f(2), f(3), Farbe(f(4), "|"))) : Next
                 End If
                 Return "503" & String.Join(vbCrLf, r) & "\R"
             Case "555"
                 For Each f In Tische
-                    r.Add(String.Join("|", f(0), f(1), f(2), f(3), f(4), f(5), f(6), Rgb(f(7), "{#}"), Rgb(f(8), "{#}"), Rgb(f(9), "{#}")))
+                    r.Add(String.Join("|", f(0), f(1), f(2), f(3), f(4), f(5), f(6), Farbe(f(7), "{#}"), Farbe(f(8), "{#}"), Farbe(f(9), "{#}")))
                 Next
                 Return "506" & String.Join(vbCrLf, r) & "\R"
             Case "558"
