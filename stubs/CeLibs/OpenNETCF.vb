@@ -84,23 +84,18 @@ End Namespace
 Namespace OpenNETCF.ComponentModel
     Public Class DoWorkEventArgs
         Inherits EventArgs
-        Public Property Argument As Object
         Public Property Result As Object
-        Public Property Cancel As Boolean
     End Class
 
     Public Class RunWorkerCompletedEventArgs
         Inherits EventArgs
         Public Property Result As Object
-        Public Property [Error] As Exception
-        Public Property Cancelled As Boolean
     End Class
 
     ''' <summary>Runs DoWork on a thread of its own; RunWorkerCompleted runs on the control's thread.</summary>
     Public Class BackgroundWorker
         Implements IDisposable
         Private ReadOnly _control As Control
-        Private _cancel As Boolean
         Public Event DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
         Public Event RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
         Public Property WorkerSupportsCancellation As Boolean
@@ -110,34 +105,24 @@ Namespace OpenNETCF.ComponentModel
             _control = control
         End Sub
 
-        Public ReadOnly Property CancellationPending As Boolean
-            Get
-                Return _cancel
-            End Get
-        End Property
-
         Public Sub CancelAsync()
-            If WorkerSupportsCancellation Then _cancel = True
         End Sub
 
-        Public Sub RunWorkerAsync(Optional ByVal argument As Object = Nothing)
+        Public Sub RunWorkerAsync()
             If IsBusy Then Throw New InvalidOperationException("BackgroundWorker is busy")
             IsBusy = True
-            _cancel = False
-            Dim t As New Thread(Sub() Work(argument))
+            Dim t As New Thread(Sub() Work())
             t.IsBackground = True
             t.Start()
         End Sub
 
-        Private Sub Work(ByVal argument As Object)
-            Dim e As New DoWorkEventArgs With {.Argument = argument}
+        Private Sub Work()
+            Dim e As New DoWorkEventArgs
             Dim done As New RunWorkerCompletedEventArgs
             Try
                 RaiseEvent DoWork(Me, e)
                 done.Result = e.Result
-                done.Cancelled = e.Cancel
             Catch ex As Exception
-                done.Error = ex
             End Try
             Dim finish As MethodInvoker = Sub()
                                               IsBusy = False
@@ -151,7 +136,6 @@ Namespace OpenNETCF.ComponentModel
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            _cancel = True
         End Sub
     End Class
 End Namespace
@@ -218,7 +202,6 @@ Namespace OpenNETCF.Net
 
     Public Class AdapterNotificationArgs
         Inherits EventArgs
-        Public Property AdapterName As String
         Public Property NotificationType As NdisNotificationType
     End Class
 
@@ -226,12 +209,9 @@ Namespace OpenNETCF.Net
     Public Class AdapterStatusMonitor
         Public Shared ReadOnly NDISMonitor As New AdapterStatusMonitor
         Public Event AdapterNotification(ByVal sender As Object, ByVal e As AdapterNotificationArgs)
-        Public Property Monitoring As Boolean
         Public Sub StartStatusMonitoring()
-            Monitoring = True
         End Sub
         Public Sub StopStatusMonitoring()
-            Monitoring = False
         End Sub
     End Class
 
