@@ -82,7 +82,7 @@ Public Module Bestellungen
             If side Then
                 a.Menge = CInt(Zahl(f(11)))
             Else
-                a.Optn = f(13) : a.Beilage = f(14) : a.Zusatz = f(16) : a.Gang = f(19)
+                a.Optn = f(13) : a.Beilage = f(14) : a.Gang = f(19)
             End If
             Gesehen(m & "|" & id) = a
             ok.Add(id)
@@ -186,9 +186,9 @@ Public Module Bestellungen
         Dim nr = NaechsteRechnung, summe As Decimal = 0
         NaechsteRechnung += 1
         For Each a In posten
-            a.Stand = 2 : a.Rechnung = nr : summe += a.Anzahl * a.Preis
+            a.Stand = 2 : summe += a.Anzahl * a.Preis
             For Each b In Beilagen(a).FindAll(Function(x) x.Stand = 0)
-                b.Stand = 2 : b.Rechnung = nr : summe += b.Anzahl * b.Menge * b.Preis
+                b.Stand = 2 : summe += b.Anzahl * b.Menge * b.Preis
             Next
         Next
         If Not Auftraege.Exists(Function(a) a.Stand = 0 AndAlso AmTisch(a, st, t)) Then Bezahlt(Key(st, t)) = Zahl(k(2))

@@ -13,11 +13,10 @@ Public Class Auftrag
     Public SID As Long, M As String = "", LID As String = "0" ' server ID; handheld and its local ID
     Public Station As Long, Tisch As String, Gast As Integer, PID As Long
     Public PLU, Name As String, Anzahl As Integer, Menge As Integer = 1, Preis As Decimal
-    Public Optn As String = "", Beilage As String = "", Gang As String = "", Zusatz As String = ""
+    Public Optn As String = "", Beilage As String = "", Gang As String = ""
     Public Zeit As Date = Now, Druck As Boolean
     Public Haupt As Auftrag ' main order of a side dish, Nothing for a main order
     Public Stand As Integer ' 0 open, 1 cancelled, 2 billed
-    Public Rechnung As Long
 
     Public Function Kopie() As Auftrag
         Return DirectCast(MemberwiseClone(), Auftrag)
