@@ -257,7 +257,8 @@ Namespace System.Data.SqlServerCe
     End Class
 
     ''' <summary>HResult as SQL Server CE (OLE DB codes): 80040E3E duplicate column, 80040E3F table
-    ''' exists, 80040E37 no such table, 80040E14 error in the command, 80040E2F constraint.</summary>
+    ''' exists, 80040E37 no such table, 80040E14 error in the command, 80040E2F constraint, 80040E07
+    ''' value not convertible to datetime, 80004005 database file missing or any other error.</summary>
     <Serializable>
     Public Class SqlCeException
         Inherits Global.System.Data.Common.DbException
