@@ -149,7 +149,7 @@ Public Class BillTests
                          Assert.Contains(srv.Lines(), Function(l) l.EndsWith("invoice 1 1/T2: 44.10 (B, B, BON, guests 2)"))
                          Assert.Equal(0, Count("SELECT COUNT(*) FROM bestellung"))
                          Assert.Equal(0, Count("SELECT COUNT(*) FROM bestellungbeilagen"))
-                         Assert.Equal(1, Count("SELECT TischStatus FROM stationsdetails WHERE StationID = 1 AND TischName = 'T2'"))
+                         Assert.Equal(CInt(GlobaleVars.TischStatus.abgerechnet), Count("SELECT TischStatus FROM stationsdetails WHERE StationID = 1 AND TischName = 'T2'"))
                          Assert.Empty(k.lvwOrder.Items)
                      End Sub)
     End Sub

@@ -85,11 +85,11 @@ Public Class StationTests
                                        Tap(st.pBSynchron)
                                        Assert.True(WaitFor(Function() srv.Lines().Where(Function(l) l.Contains("-> 798")).Count() > asked))
                                        Dim r = Rows("SELECT TischStatus, PersonalID FROM stationsdetails WHERE StationID = 1 AND TischName = 'T2'")(0)
-                                       Assert.Equal({2L, 3L}, {CLng(r(0)), CLng(r(1))})
+                                       Assert.Equal({CLng(GlobaleVars.TischStatus.offen), 3L}, {CLng(r(0)), CLng(r(1))})
                                        Assert.Equal(3, FindTisch(st, "T2").Bediener)
                                        ' Records with name and status only set the status of each table.
                                        GetType(frmStation).GetMethod("TCP_TischStatus_ReceiveData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(st, {Nothing, "798T4|2{#}T5|1\R"})
-                                       Assert.Equal({2, 1}, {Status(st, "T4"), Status(st, "T5")})
+                                       Assert.Equal({CInt(GlobaleVars.TischStatus.offen), CInt(GlobaleVars.TischStatus.abgerechnet)}, {Status(st, "T4"), Status(st, "T5")})
                                        Assert.Null(WhileShown(Of frmKasse)(Sub() Tap(FindTisch(st, "T2")), Sub(k) k.Close())) ' Ben's; Anna lacks RTZ
                                        Assert.Contains(Messages, Function(m) m.Contains("keine Zugriffsrechte für fremde Tische"))
                                    End Sub)
@@ -108,8 +108,8 @@ Public Class StationTests
                                                       Tap(t3)
                                                   End Sub
                                     Assert.Null(WhileShown(Of frmKasse)(iconTap, Sub(k) k.Close())) ' the table does not open
-                                    Assert.True(WaitFor(Function() Status(st, "T3") = 0))
-                                    Assert.Equal(0L, CLng(Rows("SELECT TischStatus FROM stationsdetails WHERE StationID = 1 AND TischName = 'T3'")(0)(0)))
+                                    Assert.True(WaitFor(Function() Status(st, "T3") = GlobaleVars.TischStatus.frei))
+                                    Assert.Equal(CLng(GlobaleVars.TischStatus.frei), CLng(Rows("SELECT TischStatus FROM stationsdetails WHERE StationID = 1 AND TischName = 'T3'")(0)(0)))
                                     Assert.True(srv.Received("777{#}" & GlobaleVars.g_Kasse.Maschine & "{#}1{#}T3"))
                                 End Sub)
         End Using
