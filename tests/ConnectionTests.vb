@@ -10,7 +10,7 @@ Public Class ConnectionTests
     End Function
 
     Private Shared Function Rows(ByVal sql As String) As DataRowCollection
-        Return GlobaleVars.DB.ExecSQL(sql, 3).Rows
+        Return GlobaleVars.DB.ExecSQL(sql, "test").Rows
     End Function
 
     <Fact>
