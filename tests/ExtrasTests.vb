@@ -36,7 +36,7 @@ Public Class ExtrasTests
                End Sub
     End Function
 
-    ' Types the PLU on the pad and presses Ok; waits for the list to be reloaded.
+    ' Types the PLU on the pad and presses Ok; gives the list 1.5 s to reload.
     Private Shared Sub Book(ByVal k As frmKasse, ByVal plu As String)
         For Each c As Char In plu
             CType(k.CountPanel.Controls("cmd" & c), Button).PerformClick()

@@ -94,7 +94,7 @@ Public Class SendTests
     <Fact>
     Public Sub UnconfirmedOrdersOpenTheOverdueWarningWhoseButtonsWork()
         Using srv As New PdaServer()
-            ' OLDORDER lines before others: each later line used to reset them to the defaults.
+            ' OLDORDER lines first: later lines must not reset them to the defaults.
             FreshFolder("OLDORDERTIMER{#}1000{#}" & vbCrLf & "OLDORDERINTERVAL{#}1{#}" & vbCrLf & Konfig(srv.Port))
             ' First warning: details, then the close picture; the next tick's warning: delete.
             Dim shown As New List(Of String)
