@@ -2,16 +2,10 @@ Imports System.Threading
 Imports System.Net.Sockets
 Imports ZenvaVio.clsOrder
 Imports ZenvaVio.WLANControl
-Imports ZenvaVio.clsConst
-Imports ZenvaVio.WLANControl.clsArtikelCollection
-Imports ZenvaVio.WLANControl.clsStation
 Imports System.Data
 Imports System.IO
 Imports System.Text
 Imports OpenNETCF
-Imports OpenNETCF.Com
-Imports OpenNETCF.IO
-Imports OpenNETCF.Win32
 Imports System.Windows.Forms
 Imports System.Runtime.InteropServices
 Imports System.Drawing
