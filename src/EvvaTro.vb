@@ -10,7 +10,7 @@ Module EvvaTro
     Friend WithEvents lblLizenz As Windows.Forms.Label
 
     Private _Ergebnis As Boolean = False
-    Friend clsW As frmWait
+    Friend fWait As frmWait
     Private dtDBVersionen As New DataTable
 
     Sub Main()
@@ -27,11 +27,11 @@ Module EvvaTro
         Dim szKonfigSoft As String
 
         Try
-            clsW = New frmWait()
-            clsW.BringToFront()
-            clsW.Fortschritt = 5
-            clsW.Activate()
-            clsW.Show()
+            fWait = New frmWait()
+            fWait.BringToFront()
+            fWait.Fortschritt = 5
+            fWait.Activate()
+            fWait.Show()
             Application.DoEvents()
 
             cLogLevel.LogWLAN = False
@@ -67,7 +67,7 @@ Module EvvaTro
 
             Protokoll(vbCrLf & "- - - " & szMelden & "  " & Now() & " - - - " & vbCrLf)
 
-            clsW.Fortschritt = 10
+            fWait.Fortschritt = 10
             If bShowAllMemoryTests Then MemoryTest(False, "   EvvaTro.MAIN = Programmstart  ")
 
             ' die ini-Datei gibt es immer im AUSFÜHRUNGS-verzeichnis !
@@ -87,17 +87,17 @@ Module EvvaTro
             End If
 
             '  Beginne die Datenbankzuweisung hier.... 
-            clsW.Fortschritt = 12
+            fWait.Fortschritt = 12
             DB = New ksDB()
 
             ' Objekt des WLAN erstellen
             WLAN = New WLANControl()
-            clsW.Fortschritt = 15
+            fWait.Fortschritt = 15
 
             ' Each flag stays True unless its version string is found in DBupdate. A True flag
             ' makes the matching schema step below run, so a fresh or untracked database gets all
             ' six steps.
-            Dim BOOLIst() As Boolean = {True, True, True, True, True, True}
+            Dim bDBAnpassungOffen() As Boolean = {True, True, True, True, True, True}
             ' die vorhandenen DBVersionen
             dtDBVersionen = New DataTable("DBVersionen")
             With dtDBVersionen.Columns
@@ -112,35 +112,35 @@ Module EvvaTro
                 ' they differ, a step that already ran is never recognised, and it runs again on
                 ' every start.
                 Select Case rowDBVersion.Item(0).ToString()
-                    Case "3.6.57" : BOOLIst(0) = False
-                    Case "3.6.76" : BOOLIst(1) = False
-                    Case "3.7" : BOOLIst(2) = False
-                    Case "3.7.2" : BOOLIst(3) = False
-                    Case "3.7.5" : BOOLIst(4) = False
-                    Case "3.8.015" : BOOLIst(5) = False
+                    Case "3.6.57" : bDBAnpassungOffen(0) = False
+                    Case "3.6.76" : bDBAnpassungOffen(1) = False
+                    Case "3.7" : bDBAnpassungOffen(2) = False
+                    Case "3.7.2" : bDBAnpassungOffen(3) = False
+                    Case "3.7.5" : bDBAnpassungOffen(4) = False
+                    Case "3.8.015" : bDBAnpassungOffen(5) = False
                 End Select
             Next
 
             ' The steps run oldest first, and the order matters. DBAdd_V372 adds ServerID to
             ' TextButton, which DBAdd_V37 creates, so 3.7 has to come before 3.7.2.
-            If BOOLIst(0) Then DBAdd_V3657()
-            If BOOLIst(1) Then DBAdd_V3676()
-            If BOOLIst(2) Then DBAdd_V37()
-            If BOOLIst(3) Then DBAdd_V372()
-            If BOOLIst(4) Then DBAdd_V375()
-            If BOOLIst(5) Then DBAdd_V38015()
+            If bDBAnpassungOffen(0) Then DBAdd_V3657()
+            If bDBAnpassungOffen(1) Then DBAdd_V3676()
+            If bDBAnpassungOffen(2) Then DBAdd_V37()
+            If bDBAnpassungOffen(3) Then DBAdd_V372()
+            If bDBAnpassungOffen(4) Then DBAdd_V375()
+            If bDBAnpassungOffen(5) Then DBAdd_V38015()
 
 
             If dtDBVersionen IsNot Nothing Then
                 dtDBVersionen.Dispose()
                 dtDBVersionen = Nothing
             End If
-            BOOLIst = Nothing
+            bDBAnpassungOffen = Nothing
             Application.DoEvents()
 
             g_Kasse.Maschine = Dns.GetHostName()
 
-            clsW.Fortschritt = 30
+            fWait.Fortschritt = 30
             Dim frmMain As New frmMain
             If g_App.Demo = False Then
                 Thread.Sleep(500)
@@ -163,7 +163,7 @@ Module EvvaTro
                         Try
                             ' The wait screen is taken off the top so that the configuration
                             ' dialog can appear above it.
-                            clsW.TopMost = False
+                            fWait.TopMost = False
                             fKonfig = New frmKonfig
                             Using fKonfig
                                 fKonfig.ShowDialog()
@@ -177,7 +177,7 @@ Module EvvaTro
                 Else
                     ' The same applies for the sync dialog and its message boxes. TopMost is
                     ' restored after the sync question has been handled.
-                    clsW.TopMost = False
+                    fWait.TopMost = False
 
                     If MsgBox("Soll Ihr PDA aufgrund des Neustartes mit dem Server synchronisier" & _
                     "t werden?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Systemmeldung GKMobil") = MsgBoxResult.Yes _
@@ -218,17 +218,17 @@ Module EvvaTro
                             End If
                         End Try
                     End If
-                    clsW.TopMost = True
+                    fWait.TopMost = True
                 End If
             End If
 
-            If g_App.Demo Then clsW.TopMost = True
+            If g_App.Demo Then fWait.TopMost = True
 
-            clsW.Fortschritt = 40
-            LogFileLength()
+            fWait.Fortschritt = 40
+            LogFileKuerzen()
 
 
-            clsW.Fortschritt = 60
+            fWait.Fortschritt = 60
             graAppFormGraph = frmMain.CreateGraphics()
             ' At 192 dpi _nF is 1 and _nM is 2. At any other dpi, for example 96, the two values
             ' are swapped to 2 and 1.
@@ -242,7 +242,7 @@ Module EvvaTro
 
             ' The wait screen is hidden before the main form is shown. ShowDialog blocks until the
             ' main form closes, and only then does the shutdown below run.
-            clsW.Visible = False
+            fWait.Visible = False
             Try
                 frmMain.ShowDialog()
             Catch ex As Exception
@@ -252,9 +252,9 @@ Module EvvaTro
             End Try
             frmMain.Dispose()
 
-            If clsW IsNot Nothing Then
-                clsW.Dispose()
-                clsW = Nothing
+            If fWait IsNot Nothing Then
+                fWait.Dispose()
+                fWait = Nothing
             End If
             ' Each worker thread is aborted in its own Try, so a failure on one thread does not
             ' stop the other thread or the WLAN shutdown.

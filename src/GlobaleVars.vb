@@ -226,7 +226,7 @@ Module GlobaleVars
     '##############################################   
 
     Friend nTimeArtikelKlick As Int64 = 0
-    Friend nTIschKlickDauer As Int64
+    Friend nTischKlickZeit As Int64
     Private nOld As Int32 = 0
     Private nNew As Int32 = 0
 
@@ -534,7 +534,7 @@ Module GlobaleVars
         End Try
     End Sub
 
-    Public Sub LogFileLength()
+    Public Sub LogFileKuerzen()
         Dim di As DirectoryInfo
         Dim fi As FileInfo = Nothing
         Dim afi As FileInfo()
@@ -692,7 +692,7 @@ Module GlobaleVars
         Dim PA18 As New System.Drawing.Point
         Dim PA19 As New System.Drawing.Point
         Dim PA20 As New System.Drawing.Point
-        Dim ParrayP As System.Drawing.Point() = New System.Drawing.Point() {}
+        Dim aPunkte As System.Drawing.Point() = New System.Drawing.Point() {}
         Dim nW As Integer
         Dim nH As Integer
         Try
@@ -725,7 +725,7 @@ Module GlobaleVars
                             PA7 = New System.Drawing.Point(nW, 4 * nW)
                     End Select
 
-                    ParrayP = New System.Drawing.Point() {PA1, PA2, PA3, PA4, PA5, PA6, PA7}
+                    aPunkte = New System.Drawing.Point() {PA1, PA2, PA3, PA4, PA5, PA6, PA7}
 
                 Case "S"
 
@@ -766,7 +766,7 @@ Module GlobaleVars
                     PA20 = New System.Drawing.Point(3, 1)
 
 
-                    ParrayP = New System.Drawing.Point() {PA1, PA2, PA3, PA4, PA5, PA6, PA7, PA8, PA9, _
+                    aPunkte = New System.Drawing.Point() {PA1, PA2, PA3, PA4, PA5, PA6, PA7, PA8, PA9, _
                     PA10, PA11, PA12, PA13, PA14, PA15, PA16, PA17, PA18, PA19, PA20}
 
 
@@ -775,7 +775,7 @@ Module GlobaleVars
         Catch ex As Exception
             Protokoll("Kurven " & ex.Message, True, 0)
         Finally
-            Kurven = ParrayP
+            Kurven = aPunkte
         End Try
     End Function
 
@@ -796,25 +796,25 @@ Module GlobaleVars
     End Sub
 
     '20.9.10
-    Public Sub ImagesWlanControl(ByVal pB1 As PictureBox, ByVal pb2 As PictureBox)
+    Public Sub ImagesWlanControl(ByVal pBNetwork As PictureBox, ByVal pBServer As PictureBox)
         Try
 
             If WLAN IsNot Nothing Then
 
                 ' -2 and -1 are special states. Any other index must lie within 0 to 4 of
-                ' aWLANImages; otherwise the Catch logs the error and pB1 keeps its old image.
+                ' aWLANImages; otherwise the Catch logs the error and pBNetwork keeps its old image.
                 Select Case WLAN.WLANStatusImageIndex
                     Case -2
-                        pB1.Image = My.Resources.battery_warning
+                        pBNetwork.Image = My.Resources.battery_warning
                     Case -1
-                        pB1.Image = My.Resources.pda_funkanzeige_off
+                        pBNetwork.Image = My.Resources.pda_funkanzeige_off
                     Case Else
-                        pB1.Image = aWLANImages(WLAN.WLANStatusImageIndex)
+                        pBNetwork.Image = aWLANImages(WLAN.WLANStatusImageIndex)
                 End Select
 
                 ' VB converts True to -1 and False to 0, so Math.Abs maps the flag to index 1
                 ' (ServerOK) or index 0 (ServerNotOK) of aPDAServerImages.
-                pb2.Image = GlobaleVars.aPDAServerImages(Math.Abs(CInt(WLAN.PDAServer_KomplettOkay)))
+                pBServer.Image = GlobaleVars.aPDAServerImages(Math.Abs(CInt(WLAN.PDAServer_KomplettOkay)))
 
             End If
 
@@ -878,12 +878,12 @@ Module GlobaleVars
     ''' </summary>
     Public Function FillViewOrder(ByVal cO As clsOrder) As System.Windows.Forms.ListViewItem
         Dim LVITEM As New System.Windows.Forms.ListViewItem
-        Dim nGrid As Integer = 1
+        Dim nImageIndex As Integer = 1
         Dim LenText As Integer = 5
         Dim Zeile2 As String = ""
         Dim dOrderSum As Double = 1.0
         Try
-            nGrid = 9 'äöü sind Großbuchstaben zweistellig
+            nImageIndex = 9 'äöü sind Großbuchstaben zweistellig
             With LVITEM
                 .Tag = cO
 
@@ -923,9 +923,9 @@ Module GlobaleVars
 
 
                 If cO.IsBeilage Then .SubItems.Add(CStr(cO.IsBeilage))
-                If cO.Druck Then nGrid = 0 'soll der Einfachheit nicht erst an neune?
+                If cO.Druck Then nImageIndex = 0 'soll der Einfachheit nicht erst an neune?
                 ' Image 9 is used unless the line has been printed, in which case image 0 is used.
-                .ImageIndex = nGrid
+                .ImageIndex = nImageIndex
             End With
 
         Catch ex As Exception

@@ -289,30 +289,30 @@ Public Class frmMain
 
                 '[2010-08-06 Puffer 61 - 95 % für das Laden der Stationendaten
 
-                If clsW Is Nothing Then
-                    clsW = New frmWait
-                    clsW.Show()
+                If fWait Is Nothing Then
+                    fWait = New frmWait
+                    fWait.Show()
                 End If
 
-                ' clsW may already exist; it is made visible and raised either way before progress
+                ' fWait may already exist; it is made visible and raised either way before progress
                 ' is set.
-                clsW.Visible = True
-                clsW.BringToFront()
+                fWait.Visible = True
+                fWait.BringToFront()
 
-                clsW.Fortschritt = 61
+                fWait.Fortschritt = 61
 
                 Dim dTStation As New DataTable
                 Dim dTStationsDetails As New DataTable
 
-                clsW.Fortschritt = 69
+                fWait.Fortschritt = 69
 
                 dTStation = DB.ExecSQL("SELECT StationID, StationName, BGColor FROM stationen ORDER BY StationName ASC;", 3)
 
-                clsW.Fortschritt = 75
+                fWait.Fortschritt = 75
 
                 dTStationsDetails = DB.ExecSQL("SELECT StationID, TischName, Oben, Links, Breite, Hoehe, Form, BorderColor, HGColor, FGColor, TischStatus FROM stationsdetails ORDER BY TischName;", 3)
 
-                clsW.Fortschritt = 81
+                fWait.Fortschritt = 81
 
                 Application.DoEvents()
                 If GlobaleVars.fStation Is Nothing Then
@@ -320,19 +320,19 @@ Public Class frmMain
                 End If
 
 
-                clsW.Fortschritt = 85   ' klappt irgendwie heute nicht mehr.
+                fWait.Fortschritt = 85   ' klappt irgendwie heute nicht mehr.
                 Cursor.Current = Cursors.Default
 
                 With GlobaleVars.fStation
                     .Stationen = dTStation
                     .Tische = dTStationsDetails
-                    clsW.Fortschritt = 95
+                    fWait.Fortschritt = 95
                     ' Blocks until the station screen closes. The form is then disposed and
                     ' cleared so the next login builds a new one, and pBSynchron_Click does not
                     ' call StartPreLoad on a disposed form.
                     .ShowDialog()
-                    If Not clsW Is Nothing Then
-                        clsW = Nothing
+                    If Not fWait Is Nothing Then
+                        fWait = Nothing
                     End If
                     .Dispose()
                     GlobaleVars.fStation = Nothing

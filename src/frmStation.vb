@@ -67,8 +67,8 @@ Public Class frmStation
 
     Private Sub frmStation_Activated(ByVal sender As Object, _
                                       ByVal e As System.EventArgs) Handles MyBase.Activated
-        If clsW.Visible Then
-            clsW.Visible = False
+        If fWait.Visible Then
+            fWait.Visible = False
         End If
         ' WLAN.ActiveForm is "Station" while this form is active and empty after Deactivate.
         GlobaleVars.WLAN.ActiveForm = "Station"
@@ -83,7 +83,7 @@ Public Class frmStation
             StartPreLoad()
 
             pTische.Refresh()
-            GlobaleVars.LogFileLength()
+            GlobaleVars.LogFileKuerzen()
 
             StationAnsicht()
 
@@ -688,7 +688,7 @@ Public Class frmStation
 
         Try
             Cursor.Current = Cursors.WaitCursor
-            GlobaleVars.nTIschKlickDauer = Environment.TickCount
+            GlobaleVars.nTischKlickZeit = Environment.TickCount
 
             ' Wenn der Tisch einem fremden Bediener gehört
             GlobaleVars.g_Kasse.Tisch = strTischName
