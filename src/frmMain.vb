@@ -226,14 +226,14 @@ Public Class frmMain
     Private Sub Anmelden()
 
         Dim lUTime As Long
-        Dim nRecFound As DataRow
+        Dim rowPersonal As DataRow
         Dim dTbl As New DataTable
         Dim Meldung1 As String = "Es sind keine Personaldaten am PDA vorhanden." & vbCrLf & vbCrLf & _
                                     "Sie müssen den PDA erst mit dem Server synchronisieren, bevor Sie sich anmelden können."
         Dim Meldung2 As String = "Ihre Anmeldung war nicht korrekt."
 
         lUTime = Environment.TickCount
-        nRecFound = Nothing
+        rowPersonal = Nothing
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -257,19 +257,19 @@ Public Class frmMain
             ' Only the first matching row is used. With duplicate PINs and no ORDER BY, which
             ' staff member logs in is not fixed.
             If dTbl.Rows.Count > 0 Then
-                nRecFound = dTbl.Rows(0)
+                rowPersonal = dTbl.Rows(0)
             End If
 
-            If Not nRecFound Is Nothing Then
-                g_Kasse.PersonalID = nRecFound("ID")
-                g_Kasse.PersonalName = nRecFound("Name").ToString
-                g_Kasse.P_RS = nRecFound("RS")
-                g_Kasse.P_RTZ = nRecFound("RTZ")
-                g_Kasse.P_RK = nRecFound("RK")
-                g_Kasse.P_RR = nRecFound("RR")
+            If Not rowPersonal Is Nothing Then
+                g_Kasse.PersonalID = rowPersonal("ID")
+                g_Kasse.PersonalName = rowPersonal("Name").ToString
+                g_Kasse.P_RS = rowPersonal("RS")
+                g_Kasse.P_RTZ = rowPersonal("RTZ")
+                g_Kasse.P_RK = rowPersonal("RK")
+                g_Kasse.P_RR = rowPersonal("RR")
 
-                If Not nRecFound Is Nothing Then
-                    nRecFound = Nothing
+                If Not rowPersonal Is Nothing Then
+                    rowPersonal = Nothing
                 End If
 
                 If Not dTbl Is Nothing Then

@@ -20,7 +20,7 @@ Partial Class frmWait
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.pBar = New System.Windows.Forms.ProgressBar()
-        Me.lP = New System.Windows.Forms.Label()
+        Me.lblTitel = New System.Windows.Forms.Label()
         Me.lStart = New System.Windows.Forms.Label()
         Me.picB = New System.Windows.Forms.PictureBox()
         Me.SuspendLayout()
@@ -31,13 +31,13 @@ Partial Class frmWait
         Me.pBar.Name = "pBar"
         Me.pBar.Size = New System.Drawing.Size(183, 21)
         '
-        'lP
+        'lblTitel
         '
-        Me.lP.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold)
-        Me.lP.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
-        Me.lP.Location = New System.Drawing.Point(32, 32)
-        Me.lP.Name = "lP"
-        Me.lP.Size = New System.Drawing.Size(179, 21)
+        Me.lblTitel.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold)
+        Me.lblTitel.ForeColor = System.Drawing.SystemColors.ActiveCaptionText
+        Me.lblTitel.Location = New System.Drawing.Point(32, 32)
+        Me.lblTitel.Name = "lblTitel"
+        Me.lblTitel.Size = New System.Drawing.Size(179, 21)
         '
         'lStart
         '
@@ -64,7 +64,7 @@ Partial Class frmWait
         Me.ControlBox = False
         Me.Controls.Add(Me.picB)
         Me.Controls.Add(Me.pBar)
-        Me.Controls.Add(Me.lP)
+        Me.Controls.Add(Me.lblTitel)
         Me.Controls.Add(Me.lStart)
         Me.Location = New System.Drawing.Point(0, 0)
         Me.Name = "frmWait"
@@ -74,7 +74,7 @@ Partial Class frmWait
 
     End Sub
     Friend WithEvents pBar As System.Windows.Forms.ProgressBar
-    Friend WithEvents lP As System.Windows.Forms.Label
+    Friend WithEvents lblTitel As System.Windows.Forms.Label
     Friend WithEvents lStart As System.Windows.Forms.Label
     Friend WithEvents picB As System.Windows.Forms.PictureBox
 End Class

@@ -22,7 +22,7 @@ Public Class frmWait
     End Property
 
     Private Sub frmWait_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lP.Text = "Lanterix Gastrokasse Mobil"
+        lblTitel.Text = "Lanterix Gastrokasse Mobil"
         pBar.Value = 0
         ' A failure here is only logged, and the image set below replaces it either way.
         Try
