@@ -16,8 +16,6 @@ Module EvvaTro
     Sub Main()
         Dim szMelden As String = " der BELTAREXMobil "
 
-        Dim CE As OpenNETCF.Environment2
-
         Dim rowDBVersion As DataRow
 
         Dim fKonfig As frmKonfig
@@ -49,11 +47,11 @@ Module EvvaTro
             g_App.bLizenz = False
             If cLogLevel.LogENVIR Then
                 Protokoll(vbCrLf & "- - - - - - - - - -  Umgebungsvariablen auf " & _
-                            "dem PDA namens " & CE.MachineName.ToString & _
-                            vbCrLf & "MS Compact Framework-Version " & CE.SdfVersion.ToString & _
-                            vbCrLf & "BetriebsSystem " & CE.OSVersion.ToString & _
+                            "dem PDA namens " & OpenNETCF.Environment2.MachineName & _
+                            vbCrLf & "MS Compact Framework-Version " & OpenNETCF.Environment2.SdfVersion.ToString & _
+                            vbCrLf & "BetriebsSystem " & OpenNETCF.Environment2.OSVersion.ToString & _
                             vbCrLf & "Ausführungspfad " & g_App.Path & _
-                            vbCrLf & "Common Language Version " & CE.Version.ToString)
+                            vbCrLf & "Common Language Version " & OpenNETCF.Environment2.Version.ToString)
             End If
 
             ' The presence of this file alone sets demo mode. Demo mode skips the server setup and
@@ -75,7 +73,6 @@ Module EvvaTro
                 Protokoll("Keine Konfigurations-Datei im " & _
                 "aktuellen Pfad gefunden.")
 
-                szKonfigSoft = ""
                 szKonfigSoft = "\Programme\Lanterix Software\Gastrokasse PDA\"
 
                 If System.IO.File.Exists(szKonfigSoft & "\KonfigPDA.ini") _
@@ -182,9 +179,6 @@ Module EvvaTro
                     If MsgBox("Soll Ihr PDA aufgrund des Neustartes mit dem Server synchronisier" & _
                     "t werden?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Systemmeldung GKMobil") = MsgBoxResult.Yes _
                         Then
-
-                        Dim szGruende As String
-                        szGruende = vbCrLf & "Die letzte erfolgreiche Synchronisation erfolgte am "
 
                         fSync = New frmSync
                         Try
@@ -299,7 +293,7 @@ Module EvvaTro
     End Sub
 
     Friend Sub DBAdd_V3676()
-        Dim ds As New DataTable
+        Dim ds As DataTable
         Try
             ' The conversion runs only while the column is still nvarchar, so a repeated run skips
             ' an already converted column. NULLs are then replaced by empty strings.
@@ -323,7 +317,7 @@ Module EvvaTro
 
     End Sub
     Friend Sub DBAdd_V37()
-        Dim ds As New DataTable
+        Dim ds As DataTable
         Try
             ' INFORMATION_SCHEMA.COLUMNS returns no rows for a missing table. In that case
             ' TextButton is created.
@@ -351,7 +345,7 @@ Module EvvaTro
         End Try
     End Sub
     Friend Sub DBAdd_V372()
-        Dim ds As New DataTable
+        Dim ds As DataTable
         Try
             ' ADD gerichte beilagenzwang
             DB.ExecSQLNonQuery("ALTER Table gerichte ADD BeilagenZwang bit Default 0;", "EvvaTroDBAdd_V3723 ")
@@ -411,7 +405,7 @@ Module EvvaTro
     ''' </summary>
     Private Sub ControlDBVersion()
         Dim dRow As DataRow = Nothing
-        Dim dTable As New DataTable
+        Dim dTable As DataTable
         Dim row As DataRow
         Try
             dTable = DB.ExecSQL( _
@@ -439,7 +433,7 @@ Module EvvaTro
     ''' creates the version log.
     ''' </summary>
     Private Sub SetDBVersion(ByVal szVersion As String)
-        Dim ds As New DataTable
+        Dim ds As DataTable
         Try
             ds = DB.ExecSQL("SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'DBupdate'", "EvvaTro.SetDBVersion ")
             If ds.Rows.Count = 0 Then

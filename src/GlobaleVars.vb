@@ -390,26 +390,24 @@ Module GlobaleVars
                             Case "PRINTSUMPLU"
                                 g_Kasse.PrintSumPlu = sl(1)
                             Case "LogLevel0", "LogLevel1", "LogLevel2", "LogLevel3", "LogLevel4", "LogLevel5"
-                                Dim l As clsLogLevel = cLogLevel
 
                                 ' "LogLevel" is eight characters long, so Mid from position 9
                                 ' yields the digit, e.g. "LogLevel4" gives "4".
                                 Select Case Mid(sl(0), 9)
                                     Case "0"
-                                        l.LogENVIR = CBool(sl(1))
+                                        cLogLevel.LogENVIR = CBool(sl(1))
                                     Case "1"
-                                        l.LogWLAN = CBool(sl(1))
+                                        cLogLevel.LogWLAN = CBool(sl(1))
                                     Case "2"
-                                        l.LogORDERS = CBool(sl(1))
+                                        cLogLevel.LogORDERS = CBool(sl(1))
                                     Case "3"
                                     ' LogLevel3 is accepted but has no effect; SaveKonfig never
                                     ' writes it either.
                                     Case "4"
-                                        l.LogDBKONFIG = CBool(sl(1))
+                                        cLogLevel.LogDBKONFIG = CBool(sl(1))
                                     Case "5"
-                                        l.LogEXTRAS = CBool(sl(1))
+                                        cLogLevel.LogEXTRAS = CBool(sl(1))
                                 End Select
-                                l = Nothing
                             Case "STATION_HEIGHT"
                                 If Not WLAN Is Nothing Then
                                     WLAN.StationHeight = CSng(sl(1))
@@ -586,7 +584,6 @@ Module GlobaleVars
         Dim FileSize As Int64 = 0
         Dim nT As Int32
         Dim strText As String = ""
-        Dim ZZ As Integer = 0
 
         Try
 
@@ -609,10 +606,8 @@ Module GlobaleVars
             afi = Nothing
             di = Nothing
 
-            Dim mem As OpenNETCF.WindowsCE.MemoryManagement
             nNew = 0
 
-            With mem
                 strText = vbCrLf & "# # #  " & Now() & " Speicher " & strFormName & "  "
 
                 If Not bSmall Then
@@ -643,10 +638,8 @@ Module GlobaleVars
                     nOld = nNew
 
                 End If
-            End With
 
             If Len(strText) > 0 Then Protokoll(Space(50) & strText & "  # # # ")
-            mem = Nothing
         Catch ex As Exception
 
             Protokoll(" SpeicherTest : " & ex.ToString, True, 0)
@@ -878,10 +871,9 @@ Module GlobaleVars
     ''' </summary>
     Public Function FillViewOrder(ByVal cO As clsOrder) As System.Windows.Forms.ListViewItem
         Dim LVITEM As New System.Windows.Forms.ListViewItem
-        Dim nImageIndex As Integer = 1
-        Dim LenText As Integer = 5
-        Dim Zeile2 As String = ""
-        Dim dOrderSum As Double = 1.0
+        Dim nImageIndex As Integer
+        Dim Zeile2 As String
+        Dim dOrderSum As Double
         Try
             nImageIndex = 9 'äöü sind Großbuchstaben zweistellig
             With LVITEM
