@@ -118,8 +118,6 @@ Public Class frmMain
     End Sub
 
     Private Sub pBSynchron_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pBSynchron.Click
-        Dim wn As String = vbCrLf & "Die letzte erfolgreiche Synchronisation erfolgte am "
-
         Try
             If GlobaleVars.bShowAllMemoryTests Then
                 GlobaleVars.MemoryTest(True, cM & ".cmdSync.Beginn ")
@@ -132,9 +130,7 @@ Public Class frmMain
             ' stale form remains.
             GlobaleVars.fSync = New frmSync()
 
-            Dim DR As DialogResult = GlobaleVars.fSync.ShowDialog()
-
-            Select Case DR
+            Select Case GlobaleVars.fSync.ShowDialog()
                 Case DialogResult.OK
                     MsgBox("Die Synchronisation wurde erfolgreich beendet. " & vbCrLf & "Sie arbeiten mit den aktuellen Daten der Hauptkasse.", MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, "Systemmeldung GKMobil")
                     If Not GlobaleVars.fStation Is Nothing Then ' am Tag der Synchronisation noch nicht angemeldet (kein Benutzer)
@@ -225,15 +221,11 @@ Public Class frmMain
     End Sub
     Private Sub Anmelden()
 
-        Dim lUTime As Long
-        Dim rowPersonal As DataRow
-        Dim dTbl As New DataTable
+        Dim rowPersonal As DataRow = Nothing
+        Dim dTbl As DataTable
         Dim Meldung1 As String = "Es sind keine Personaldaten am PDA vorhanden." & vbCrLf & vbCrLf & _
                                     "Sie müssen den PDA erst mit dem Server synchronisieren, bevor Sie sich anmelden können."
         Dim Meldung2 As String = "Ihre Anmeldung war nicht korrekt."
-
-        lUTime = Environment.TickCount
-        rowPersonal = Nothing
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -268,9 +260,7 @@ Public Class frmMain
                 g_Kasse.P_RK = rowPersonal("RK")
                 g_Kasse.P_RR = rowPersonal("RR")
 
-                If Not rowPersonal Is Nothing Then
-                    rowPersonal = Nothing
-                End If
+                rowPersonal = Nothing
 
                 If Not dTbl Is Nothing Then
                     dTbl = Nothing
@@ -301,8 +291,8 @@ Public Class frmMain
 
                 fWait.Fortschritt = 61
 
-                Dim dTStation As New DataTable
-                Dim dTStationsDetails As New DataTable
+                Dim dTStation As DataTable
+                Dim dTStationsDetails As DataTable
 
                 fWait.Fortschritt = 69
 
@@ -365,11 +355,8 @@ Public Class frmMain
         Cursor.Current = Cursors.WaitCursor
 
         Using dlg As New frmKonfig
-            Dim dlgResult As DialogResult
-            dlgResult = dlg.ShowDialog()
-
             ' Retry from the settings dialog returns focus to the PIN entry.
-            If dlgResult = DialogResult.Retry Then
+            If dlg.ShowDialog() = DialogResult.Retry Then
                 txtPIN.Focus()
             End If
         End Using
