@@ -42,8 +42,5 @@ Public Class clsStation
         szName = ""
         nID = 0
         szHGColor = ""
-        szName = ""
-        nID = 0
-        szHGColor = ""
     End Sub
 End Class

@@ -8,12 +8,8 @@ Imports System.Data.Sql
 ''' for the object's lifetime. If opening fails, it is only logged.
 ''' </summary>
 Public Class ksDB
-    Const cDB = "ksDB"
 
     Dim ConnSQL As System.Data.SqlServerCe.SqlCeConnection = Nothing
-    Dim dASQL As System.Data.SqlServerCe.SqlCeDataAdapter = Nothing
-
-    Dim cmdSQL As System.Data.SqlServerCe.SqlCeCommand = Nothing
 
     Sub New()
         Try
@@ -32,15 +28,11 @@ Public Class ksDB
     Public Function ExecSQL(ByVal _szSQl As String, Optional ByVal strFrom As String = "") As DataTable
 
         Dim rt As New DataTable
-        ' Each call has its own adapter: threads share this object, and with the field one call
+        ' Each call has its own adapter: threads share this object, and with a field one call
         ' could run or dispose another's.
         Dim dASQL As System.Data.SqlServerCe.SqlCeDataAdapter = Nothing
 
         Try
-            If Not dASQL Is Nothing Then
-                dASQL = Nothing
-            End If
-
             Call GlobaleVars.Protokoll(_szSQl, False, 0)
 
             ' Wenn SELECT in Benutzung, aber nicht freigegeben, wirft ADO einen allg. 
@@ -84,10 +76,6 @@ Public Class ksDB
         Try
             Try
                 'Create and execute the SqlCommand object
-
-                If Not cmdSQL Is Nothing Then
-                    cmdSQL = Nothing
-                End If
 
                 cmdSQL = New System.Data.SqlServerCe.SqlCeCommand(_szSQl, Me.ConnSQL)
 
