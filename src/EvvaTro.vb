@@ -279,8 +279,8 @@ Module EvvaTro
     End Sub
     ' # # # # # # # # # # # # # # DATENBANK - UPDATE  D A T A B A S E - U P D A T E  # # # # # #
     Friend Sub DBAdd_V3657()
-        ' SetDBVersion is reached only if the ALTER succeeds. After any exception the version
-        ' stays unrecorded, and the step is attempted again on the next start.
+        ' ExecSQLNonQuery catches its own errors and never throws, so SetDBVersion runs even when
+        ' the ALTER fails, and the step is not attempted again on the next start.
         Try
 
             DB.ExecSQLNonQuery("ALTER Table Bestellung ADD Datum datetime;", "EvvaTro.DBAdd_V3657 ")
@@ -366,8 +366,8 @@ Module EvvaTro
         Catch ex As Exception
             Protokoll("Die Datenbank-Anpassung ist leider gescheitert." & vbCrLf & vbCrLf & ex.Message, False)
         End Try
-        ' This second block runs even when the first block threw. Version 3.7.2 is recorded as
-        ' soon as the GastChange check and create succeed.
+        ' ExecSQL and ExecSQLNonQuery catch their own errors and never throw, so 3.7.2 is
+        ' recorded even when an ALTER or CREATE in this Sub fails.
         Try
             ds = DB.ExecSQL("SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'GastChange'", "EvvaTroDBAdd_V3723 ")
             If ds.Rows.Count = 0 Then
@@ -383,8 +383,8 @@ Module EvvaTro
 
     End Sub
     ''' <summary>
-    ''' All four ALTERs must succeed before 3.8.015 is recorded. If any one fails, the whole step is
-    ''' attempted again on the next start.
+    ''' ExecSQLNonQuery catches its own errors and never throws, so 3.8.015 is recorded even when
+    ''' one of the four ALTERs fails, and the step is not attempted again on the next start.
     ''' </summary>
     Friend Sub DBAdd_V38015()
         Try
