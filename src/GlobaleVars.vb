@@ -608,36 +608,36 @@ Module GlobaleVars
 
             nNew = 0
 
-                strText = vbCrLf & "# # #  " & Now() & " Speicher " & strFormName & "  "
+            strText = vbCrLf & "# # #  " & Now() & " Speicher " & strFormName & "  "
 
-                If Not bSmall Then
-                    strText = strText & vbCrLf & " Virtueller Speicher: noch verfügbar " & Format(OpenNETCF.WindowsCE.MemoryManagement.AvailableVirtualMemory / 1000000, "##,##0.00") & " MB von komplett " & Format(OpenNETCF.WindowsCE.MemoryManagement.TotalVirtualMemory / 1000000, "##,##0.00") & " MB" & vbCrLf & " Physical Speicher : noch verfügbarer " & Format(OpenNETCF.WindowsCE.MemoryManagement.AvailablePhysicalMemory / 1000000, "##,##0.00") & " MB von komplett " & Format(OpenNETCF.WindowsCE.MemoryManagement.TotalPhysicalMemory / 1000000, "##,##0.00") & " MB" & vbCrLf & " Speicherauslastung " & Format(OpenNETCF.WindowsCE.MemoryManagement.MemoryLoad, "##0") & " %" & vbCrLf & " Dateigröße Log-File " & Format(FileSize, "##,##0.00") & " kB" & vbCrLf & "# # # # # # # # # # # # # # # # # # # # # # # # # # # # # # # #"
+            If Not bSmall Then
+                strText = strText & vbCrLf & " Virtueller Speicher: noch verfügbar " & Format(OpenNETCF.WindowsCE.MemoryManagement.AvailableVirtualMemory / 1000000, "##,##0.00") & " MB von komplett " & Format(OpenNETCF.WindowsCE.MemoryManagement.TotalVirtualMemory / 1000000, "##,##0.00") & " MB" & vbCrLf & " Physical Speicher : noch verfügbarer " & Format(OpenNETCF.WindowsCE.MemoryManagement.AvailablePhysicalMemory / 1000000, "##,##0.00") & " MB von komplett " & Format(OpenNETCF.WindowsCE.MemoryManagement.TotalPhysicalMemory / 1000000, "##,##0.00") & " MB" & vbCrLf & " Speicherauslastung " & Format(OpenNETCF.WindowsCE.MemoryManagement.MemoryLoad, "##0") & " %" & vbCrLf & " Dateigröße Log-File " & Format(FileSize, "##,##0.00") & " kB" & vbCrLf & "# # # # # # # # # # # # # # # # # # # # # # # # # # # # # # # #"
+            Else
+                Try
+                    ' If this read fails, nNew stays 0, so nT equals nOld and the next call
+                    ' starts again from 0.
+                    nNew = OpenNETCF.WindowsCE.MemoryManagement.AvailablePhysicalMemory
+                Catch ex As Exception
+
+                End Try
+
+                ' nOld holds the reading from the previous small test, so a positive nT is
+                ' memory consumed since then. Example: 20,000,000 before and 19,700,000 now
+                ' gives 300,000, logged as 0.3000 MB.
+                nT = nOld - nNew
+
+                ' Only a drop of more than 250,000 bytes, or any rise in free memory, is
+                ' logged. On the first call nOld is 0, so nT is negative and the call always
+                ' logs.
+                If nT < 0 Or nT > 250000 Then
+                    strText = strText & " Auslastung " & Format(OpenNETCF.WindowsCE.MemoryManagement.MemoryLoad, "##0") & " %  Diff: = " & Format(nT / 1000000, "##,##0.0000")
                 Else
-                    Try
-                        ' If this read fails, nNew stays 0, so nT equals nOld and the next call
-                        ' starts again from 0.
-                        nNew = OpenNETCF.WindowsCE.MemoryManagement.AvailablePhysicalMemory
-                    Catch ex As Exception
-
-                    End Try
-
-                    ' nOld holds the reading from the previous small test, so a positive nT is
-                    ' memory consumed since then. Example: 20,000,000 before and 19,700,000 now
-                    ' gives 300,000, logged as 0.3000 MB.
-                    nT = nOld - nNew
-
-                    ' Only a drop of more than 250,000 bytes, or any rise in free memory, is
-                    ' logged. On the first call nOld is 0, so nT is negative and the call always
-                    ' logs.
-                    If nT < 0 Or nT > 250000 Then
-                        strText = strText & " Auslastung " & Format(OpenNETCF.WindowsCE.MemoryManagement.MemoryLoad, "##0") & " %  Diff: = " & Format(nT / 1000000, "##,##0.0000")
-                    Else
-                        strText = ""
-                    End If
-
-                    nOld = nNew
-
+                    strText = ""
                 End If
+
+                nOld = nNew
+
+            End If
 
             If Len(strText) > 0 Then Protokoll(Space(50) & strText & "  # # # ")
         Catch ex As Exception
