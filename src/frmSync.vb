@@ -14,7 +14,7 @@ Public Class frmSync
     ''' Receive buffer. Mess collects TCP chunks until at least one "\R"-terminated message is
     ''' complete.
     ''' </summary>
-    Private g_In As OutIncoming
+    Private _Empfang As EmpfangsPuffer
     Dim nY As Single = 100, nLabels As Integer = 0
     ''' <summary>
     ''' One flag per sync step, in the order the 501 handler requests them: 0 staff, 1 stations, 2
@@ -35,16 +35,16 @@ Public Class frmSync
     Dim szMNot As String = "K e i n e  "
 
 
-    Dim color1 As Color = Color.WhiteSmoke
-    Dim color0 As Color = Color.Red
-    Dim colorL As Color = Color.White
+    Dim colorNormal As Color = Color.WhiteSmoke
+    Dim colorFehler As Color = Color.Red
+    Dim colorLabel As Color = Color.White
     Dim colorOkay As Color = Color.GreenYellow
 
     Dim nProzente As Double = 0
     Dim nBeginn As Long = 0
 
 #Region "-- Struktur --"
-    Private Structure OutIncoming
+    Private Structure EmpfangsPuffer
         Dim Mess As String
         Dim Data() As Byte
         Dim Bytes As Int32
@@ -98,7 +98,7 @@ Public Class frmSync
             'Testroutine für "Platz" für eine bessere Sicht auf die Datenbank und Konfig-Daten
             Try
                 bT = False
-                colorL = color1
+                colorLabel = colorNormal
                 szM1 = szM1 & szM4
                 bT = True
             Catch ex As Exception
@@ -112,9 +112,9 @@ Public Class frmSync
             Me.lblStatSync1.Tag = bT
             If Not bT Then
 
-                colorL = color0
+                colorLabel = colorFehler
             End If
-            Me.lblStatSync1.ForeColor = colorL
+            Me.lblStatSync1.ForeColor = colorLabel
             Call SetTexte()
 
             System.Windows.Forms.Application.DoEvents()
@@ -136,57 +136,57 @@ Public Class frmSync
     ''' rebuilds lines (2) and (3), so their text never accumulates.
     ''' </summary>
     Private Sub SetTexte()
-        Dim bK As Boolean = False, szM2Tmp As String = szM3, szFM As String = szM2
+        Dim bK As Boolean = False, szServerText As String = szM3, szWlanText As String = szM2
         Try
             Me.lblStatSync2.Text = ""
             Me.lblStatSync3.Text = ""
             Me.lblStatSync2.Tag = Nothing
             Me.lblStatSync3.Tag = Nothing
-            colorL = color1
+            colorLabel = colorNormal
 
             ' SetText lblStatSync2 (1) WLAN Verbindung
             If Not WLAN Is Nothing Then
                 bK = True
                 If Len(WLAN.WLANName) = 0 Then
-                    szFM = "K e i n  festes WLAN-Netz benannt !"
+                    szWlanText = "K e i n  festes WLAN-Netz benannt !"
                     bK = False
                 End If
                 ' This check runs after the name check, so when both fail, the "nicht" text is the
                 ' one shown.
                 If WLAN.WLANStatusImageIndex < 1 Then
-                    szFM = szM2 & szMNo
+                    szWlanText = szM2 & szMNo
                     bK = False
                 End If
             Else
-                szFM = szM2 & szMNo
+                szWlanText = szM2 & szMNo
             End If
-            Me.lblStatSync2.Text = szFM
+            Me.lblStatSync2.Text = szWlanText
             Me.lblStatSync2.Tag = bK
             If Not bK Then
-                colorL = color0
+                colorLabel = colorFehler
             End If
-            Me.lblStatSync2.ForeColor = colorL
+            Me.lblStatSync2.ForeColor = colorLabel
 
 
             ' SetText lblStatSync3 (2) PDA-Datenaustausch
             bK = False
-            colorL = color1
+            colorLabel = colorNormal
             If Not WLAN Is Nothing Then
                 bK = WLAN.PDAServer_KomplettOkay
                 If Not bK Then
-                    szM2Tmp = szMNot & szM2Tmp
+                    szServerText = szMNot & szServerText
                 Else
-                    szM2Tmp = szM2Tmp & szM4
+                    szServerText = szServerText & szM4
                 End If
             End If
             ' The label was cleared above, so this always produces just "(3) ..." rather than
             ' appending to older text.
-            Me.lblStatSync3.Text = Me.lblStatSync3.Text & "(3) " & szM2Tmp
+            Me.lblStatSync3.Text = Me.lblStatSync3.Text & "(3) " & szServerText
             Me.lblStatSync3.Tag = bK
             If Not bK Then
-                colorL = color0
+                colorLabel = colorFehler
             End If
-            Me.lblStatSync3.ForeColor = colorL
+            Me.lblStatSync3.ForeColor = colorLabel
 
             ' The sync can only start when the database, WLAN and PDA server checks have all
             ' passed.
@@ -219,11 +219,11 @@ Public Class frmSync
                 TimerSymbole.Dispose()
                 TimerSymbole = Nothing
             End If
-            color1 = Nothing
-            color0 = Nothing
-            colorL = Nothing
+            colorNormal = Nothing
+            colorFehler = Nothing
+            colorLabel = Nothing
             colorOkay = Nothing
-            g_In = Nothing
+            _Empfang = Nothing
         Catch ex As Exception
             Protokoll("Sync.Closed - Variablenfreigabe : " & ex.Message, True, 0)
         End Try
@@ -244,7 +244,7 @@ Public Class frmSync
     ''' turns into one request per step.
     ''' </summary>
     Private Sub cmdConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdConnect.Click
-        Dim szM1 As String = "Sende Anfrage nach Daten an die Hauptkasse ... "
+        Dim szAnfrageText As String = "Sende Anfrage nach Daten an die Hauptkasse ... "
         Try
             nBeginn = Environment.TickCount
             Me.cmdConnect.Visible = False
@@ -275,8 +275,8 @@ Public Class frmSync
                 .Send("500" & szMessT2, "A")
             End With
 
-            Call Status(szM1)
-            Protokoll("Sync.cmdConnect.Click : " & szM1 & "500" & szMessT2, False, 0)
+            Call Status(szAnfrageText)
+            Protokoll("Sync.cmdConnect.Click : " & szAnfrageText & "500" & szMessT2, False, 0)
 
         Catch ex As OverflowException
             Protokoll("Sync.cmdConnect.Click : " & ex.ToString, True, 0)
@@ -348,11 +348,11 @@ Public Class frmSync
     ''' Replaces the whole personal table with the records received. The table is emptied first, so
     ''' an error midway leaves only the rows inserted before it.
     ''' </summary>
-    Private Sub Synchron_Personal(ByVal m_szDataStream As String)
-        Dim szSQL As String = "", ruvRecords() As String = Nothing, lAnzDS As Long = Nothing
+    Private Sub Synchron_Personal(ByVal szDataStream As String)
+        Dim szSQL As String = "", szRecords() As String = Nothing, lAnzDS As Long = Nothing
         Dim Fields() As String = Nothing, i As Integer = 0
 
-        Dim nR As Short() = {0, 0, 0, 0}
+        Dim nRechte As Short() = {0, 0, 0, 0}
 
         Try
 
@@ -366,38 +366,38 @@ Public Class frmSync
             ProgressBar.Visible = True
             ' CType of vbCrLf to Char yields only vbCr. Records are split on CR, so every record
             ' after the first begins with the LF.
-            ruvRecords = m_szDataStream.Split(CType(vbCrLf, Char))
+            szRecords = szDataStream.Split(CType(vbCrLf, Char))
             If bTestausschriften Then
                 Protokoll(_cS & " Synchron_Personal RS gesplittet", False, 0)
             End If
             ' UBound is the last index, so lAnzDS is one less than the record count.
-            lAnzDS = UBound(ruvRecords)
+            lAnzDS = UBound(szRecords)
             If bTestausschriften Then
                 Protokoll(_cS & " Synchron_Personal " & lAnzDS & "  DS => Schleifendurchlauf folgt", False, 0)
             End If
             For i = 0 To lAnzDS
 
-                nR(0) = 0 : nR(1) = 0 : nR(2) = 0 : nR(3) = 0
-                Fields = ruvRecords(i).Split(CType("|", Char))
+                nRechte(0) = 0 : nRechte(1) = 0 : nRechte(2) = 0 : nRechte(3) = 0
+                Fields = szRecords(i).Split(CType("|", Char))
 
                 ' Fields 4 to 7 become 1 only for the exact text "Wahr"; any other value gives 0.
                 ' A record with fewer than eight fields throws here and ends the loop.
                 If Fields(4) = "Wahr" Then
-                    nR(0) = 1
+                    nRechte(0) = 1
                 End If
                 If Fields(5) = "Wahr" Then
-                    nR(1) = 1
+                    nRechte(1) = 1
                 End If
                 If Fields(6) = "Wahr" Then
-                    nR(2) = 1
+                    nRechte(2) = 1
                 End If
                 If Fields(7) = "Wahr" Then
-                    nR(3) = 1
+                    nRechte(3) = 1
                 End If
 
                 szSQL = "INSERT INTO personal (ID, Name, Ort, PIN, RK, RS, RTZ, RR) VALUES (" & CLng(Fields(0)) & _
-                        ", '" & Fields(1).Replace("'", "''") & "', '" & Fields(2).Replace("'", "''") & "', '" & Fields(3).Replace("'", "''") & "', " & nR(0) & ", " & nR(1) & ", " & _
-                        nR(2) & ", " & nR(3) & ");"
+                        ", '" & Fields(1).Replace("'", "''") & "', '" & Fields(2).Replace("'", "''") & "', '" & Fields(3).Replace("'", "''") & "', " & nRechte(0) & ", " & nRechte(1) & ", " & _
+                        nRechte(2) & ", " & nRechte(3) & ");"
                 If bTestausschriften Then
                     Protokoll(_cS & " Synchron_Personal INSERT personal  mit ID " & Fields(0), False, 0)
                 End If
@@ -425,7 +425,7 @@ Public Class frmSync
         Finally
             ProgressBar.Visible = False
             Fields = Nothing
-            ruvRecords = Nothing
+            szRecords = Nothing
         End Try
 
     End Sub
@@ -437,17 +437,17 @@ Public Class frmSync
     ''' Same pattern as Synchron_Personal: delete all rows, then insert one row per CR-separated
     ''' record with fields separated by "|".
     ''' </summary>
-    Private Sub Synchron_Stationen(ByVal m_szDataStream As String)
-        Dim ruvRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
+    Private Sub Synchron_Stationen(ByVal szDataStream As String)
+        Dim szRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
 
         Try
             DB.ExecSQLNonQuery("DELETE FROM stationen;", _cS & " Synchron_Stationen ")
             ProgressBar.Visible = True
-            ruvRecords = m_szDataStream.Split(CType(vbCrLf, Char))
-            lAnzDS = UBound(ruvRecords)
+            szRecords = szDataStream.Split(CType(vbCrLf, Char))
+            lAnzDS = UBound(szRecords)
 
             For lRecCount As Long = 0 To lAnzDS
-                Fields = ruvRecords(lRecCount).Split(CType("|", Char))
+                Fields = szRecords(lRecCount).Split(CType("|", Char))
                 DB.ExecSQLNonQuery( _
                     "INSERT INTO stationen (StationID, StationName, BGColor) VALUES (" & CLng(Fields(0)) & ", '" & Fields(1).Replace("'", "''") & "', '" & Fields(2).Replace("'", "''") & "');", _
                     _cS & " Synchron_Stationen " _
@@ -465,7 +465,7 @@ Public Class frmSync
 
         Finally
             ProgressBar.Visible = False
-            ruvRecords = Nothing
+            szRecords = Nothing
             Fields = Nothing
         End Try
 
@@ -473,17 +473,17 @@ Public Class frmSync
 #End Region
 
 #Region "Synchronisation Stationsdetails"
-    Private Sub Synchron_StationsDetails(ByVal m_szDataStream As String)
-        Dim ruvRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
+    Private Sub Synchron_StationsDetails(ByVal szDataStream As String)
+        Dim szRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
 
         Try
             DB.ExecSQLNonQuery("DELETE FROM stationsdetails;", _cS & " Synchron_StationsDetails ")
             ProgressBar.Visible = True
-            ruvRecords = m_szDataStream.Split(CType(vbCrLf, Char))
-            lAnzDS = UBound(ruvRecords)
+            szRecords = szDataStream.Split(CType(vbCrLf, Char))
+            lAnzDS = UBound(szRecords)
 
             For lRecCount As Long = 0 To lAnzDS
-                Fields = ruvRecords(lRecCount).Split(CType("|", Char))
+                Fields = szRecords(lRecCount).Split(CType("|", Char))
                 DB.ExecSQLNonQuery( _
                     "INSERT INTO stationsdetails (StationID,TischName, Oben, Links, Breite, Hoehe, Form, BorderColor, HGColor, FGColor) " & _
                     "VALUES (" & CLng(Fields(0)) & ", '" & Fields(1).Replace("'", "''") & "', " & CLng(Fields(2)) & _
@@ -504,7 +504,7 @@ Public Class frmSync
 
         Finally
             ProgressBar.Visible = False
-            ruvRecords = Nothing
+            szRecords = Nothing
             Fields = Nothing
         End Try
 
@@ -517,8 +517,8 @@ Public Class frmSync
     ''' Receives three tables in one stream. Lines whose first field is "---" are section markers
     ''' that switch which table the following rows go to.
     ''' </summary>
-    Private Sub Synchron_Artikel(ByVal m_szDataStream As String)
-        Dim ruvRecords() As String = Nothing
+    Private Sub Synchron_Artikel(ByVal szDataStream As String)
+        Dim szRecords() As String = Nothing
         Dim szSQL As String = "", lAnzDS As Long = Nothing
         Dim Fields() As String = Nothing, iPhase As Integer = 1
 
@@ -535,12 +535,12 @@ Public Class frmSync
             System.Windows.Forms.Application.DoEvents()
 
             Protokoll("##################################################################" & vbCrLf & _
-                      m_szDataStream & vbCrLf & _
+                      szDataStream & vbCrLf & _
                       "##################################################################", False, 0)
             ' Unlike the other routines, this splits on the full CRLF string. The Trim of vbLf on
             ' the first field removes any leftover LF.
-            ruvRecords = Split(m_szDataStream, vbCrLf)
-            lAnzDS = UBound(ruvRecords)
+            szRecords = Split(szDataStream, vbCrLf)
+            lAnzDS = UBound(szRecords)
 
             If cLogLevel.LogDBKONFIG Then
                 Protokoll("insgesamt sind " & lAnzDS & " Gerichte angekommen", False, 0)
@@ -552,7 +552,7 @@ Public Class frmSync
             For lRecCount As Long = 0 To lAnzDS
 
                 ' The field separator is "{#}" here, not "|".
-                Fields = Split(ruvRecords(lRecCount), "{#}", -1, vbTextCompare)
+                Fields = Split(szRecords(lRecCount), "{#}", -1, vbTextCompare)
 
                 If Fields(0) <> "---" Then
                     Select Case iPhase
@@ -610,7 +610,7 @@ Public Class frmSync
 
         Finally
             ProgressBar.Visible = False
-            ruvRecords = Nothing
+            szRecords = Nothing
             Fields = Nothing
         End Try
 
@@ -625,7 +625,7 @@ Public Class frmSync
     ''' and only overwritten when the field is usable. At least ten fields are needed, otherwise the
     ''' index error skips SaveKonfig.
     ''' </summary>
-    Private Sub Synchron_Konfig(ByVal m_szDataStream As String)
+    Private Sub Synchron_Konfig(ByVal szDataStream As String)
         Dim Fields() As String = Nothing
         Try
             Call Status("Synchronisation der Konfigurations-Einstellungen auf dem PDA erfolgt jetzt")
@@ -635,10 +635,10 @@ Public Class frmSync
                 LoadKonfig()
             End If
 
-            Fields = Split(m_szDataStream, "|", -1, vbTextCompare)
+            Fields = Split(szDataStream, "|", -1, vbTextCompare)
 
             If cLogLevel.LogDBKONFIG Then
-                Protokoll("Synchron_Konfig " & m_szDataStream & vbCrLf & _
+                Protokoll("Synchron_Konfig " & szDataStream & vbCrLf & _
                           Fields.Length & "  Teile kommen an", False, 0)
             End If
 
@@ -702,8 +702,8 @@ Public Class frmSync
     ''' Rows before the "***GAENGE***" marker go to TextButton and rows after it go to Speisefolge.
     ''' The marker row itself is not inserted.
     ''' </summary>
-    Private Sub Synchron_KurzTexte(ByVal m_szDataStream As String)
-        Dim ruvRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
+    Private Sub Synchron_KurzTexte(ByVal szDataStream As String)
+        Dim szRecords() As String = Nothing, lAnzDS As Long = Nothing, Fields() As String = Nothing
         Dim bOn As Boolean = True, bGangMarker As Boolean = False, sSQL As String = ""
         Try
 
@@ -713,11 +713,11 @@ Public Class frmSync
             ProgressBar.Visible = True
             ' Records are separated by the literal text "{vbCrLf}", matched case-insensitively,
             ' not by a real line break.
-            ruvRecords = Split(m_szDataStream, "{vbCrLf}", -1, vbTextCompare)
-            lAnzDS = UBound(ruvRecords)
+            szRecords = Split(szDataStream, "{vbCrLf}", -1, vbTextCompare)
+            lAnzDS = UBound(szRecords)
 
             For lRecCount As Long = 0 To lAnzDS
-                Fields = Split(ruvRecords(lRecCount), "|", -1, vbTextCompare)
+                Fields = Split(szRecords(lRecCount), "|", -1, vbTextCompare)
                 If Fields(0) = "***GAENGE***" Then
                     bOn = False
                     bGangMarker = True
@@ -757,7 +757,7 @@ Public Class frmSync
 
         Finally
             ProgressBar.Visible = False
-            ruvRecords = Nothing
+            szRecords = Nothing
             Fields = Nothing
         End Try
 
@@ -792,31 +792,31 @@ Public Class frmSync
     ''' <summary>
     ''' Messages have the form &lt;3-digit code&gt;&lt;body&gt;"\R". A chunk may hold part of a
     ''' message or several messages, so the loop handles every complete message and leaves any
-    ''' partial tail in g_In.Mess.
+    ''' partial tail in _Empfang.Mess.
     ''' </summary>
     Private Sub TCP_ReceiveData(ByVal sender As Object, ByVal receiveData As String) Handles _TCP.ReceiveData
-        Dim sM As String = "", iW As Integer = Nothing, szVorsilbe As String = Nothing, iLen As Integer = 0
+        Dim szDaten As String = "", nEndePos As Integer = Nothing, szVorsilbe As String = Nothing, iLen As Integer = 0
 
         Try
             Call Status("Antwort von der Hauptkasse erhalten, wird vom WLAN verarbeitet ...")
 
-            ' g_In.Mess starts as Nothing. The VB & operator treats Nothing as empty text, so the
+            ' _Empfang.Mess starts as Nothing. The VB & operator treats Nothing as empty text, so the
             ' first chunk needs no special case.
-            g_In.Mess = g_In.Mess & receiveData
+            _Empfang.Mess = _Empfang.Mess & receiveData
 
-            While g_In.Mess.Length > 0
+            While _Empfang.Mess.Length > 0
                 ' The terminator is the two literal characters "\" and "R". Text compare also
                 ' matches "\r".
-                iW = InStr(g_In.Mess, "\R", CompareMethod.Text)
-                If iW <= 0 Then Exit While
-                szVorsilbe = Mid(g_In.Mess, 1, 3)
-                ' Example: "502abc\R" gives iW = 7, code "502" and body "abc". If "\R" appears
+                nEndePos = InStr(_Empfang.Mess, "\R", CompareMethod.Text)
+                If nEndePos <= 0 Then Exit While
+                szVorsilbe = Mid(_Empfang.Mess, 1, 3)
+                ' Example: "502abc\R" gives nEndePos = 7, code "502" and body "abc". If "\R" appears
                 ' before position 4, the length becomes negative and Mid throws, which leaves the
                 ' buffer as it is.
-                sM = Mid(g_In.Mess, 4, iW - 4)
+                szDaten = Mid(_Empfang.Mess, 4, nEndePos - 4)
                 ' Drops everything up to and including both terminator characters. In the example,
                 ' 8 - 7 - 1 = 0 characters remain.
-                g_In.Mess = Strings.Right(g_In.Mess, Len(g_In.Mess) - iW - 1)
+                _Empfang.Mess = Strings.Right(_Empfang.Mess, Len(_Empfang.Mess) - nEndePos - 1)
 
                 iLen = 5 + g_Kasse.Maschine.Length + 2
 
@@ -889,27 +889,27 @@ Public Class frmSync
                         ' towards OK; the flag and the check mark are set once the routine returns.
                         Select Case szVorsilbe
                             Case "502"
-                                Call Synchron_Personal(sM)
+                                Call Synchron_Personal(szDaten)
                                 bChecked(0) = True
                                 ZeigeOK("Personaldaten" & szM22)
                             Case "505"
-                                Call Synchron_Stationen(sM)
+                                Call Synchron_Stationen(szDaten)
                                 bChecked(1) = True
                                 ZeigeOK("Stationen" & szM22)
                             Case "503"
-                                Call Synchron_Artikel(sM)
+                                Call Synchron_Artikel(szDaten)
                                 bChecked(2) = True
                                 ZeigeOK("Gerichte" & szM22)
                             Case "506"
-                                Call Synchron_StationsDetails(sM)
+                                Call Synchron_StationsDetails(szDaten)
                                 bChecked(3) = True
                                 ZeigeOK("Stations-Details" & szM22)
                             Case "507"
-                                Call Synchron_KurzTexte(sM)
+                                Call Synchron_KurzTexte(szDaten)
                                 bChecked(5) = True
                                 ZeigeOK("KurzTexte" & szM22)
                             Case "508"
-                                Call Synchron_Konfig(sM)
+                                Call Synchron_Konfig(szDaten)
                                 bChecked(4) = True
                                 ZeigeOK("Konfiguration" & szM22)
                         End Select
