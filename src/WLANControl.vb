@@ -13,7 +13,7 @@ Partial Public Class WLANControl
     <DllImport("coredll.dll")> _
     Private Shared Function DevicePowerNotify( _
     ByVal [name] As String, _
-    ByVal [ByValstate] As GlobaleVars.CEDEVICE_POWER_STATE, _
+    ByVal state As GlobaleVars.CEDEVICE_POWER_STATE, _
     ByVal flags As Integer) _
     As Integer
     End Function
@@ -57,7 +57,7 @@ Partial Public Class WLANControl
     Private _bShowTestAusschriften As Boolean = False
     Private Const _cW As String = "WLANCONTROL "
 
-    Dim mA As OpenNETCF.Net.Adapter = Nothing
+    Dim mWlanAdapter As OpenNETCF.Net.Adapter = Nothing
     ' WLANSTATUSIMAGEINDEX zeigt den Verbindungsstatus 
     'Wifi aus => -2, keine Verbindung => -1, WLANName falsch = 0, WLAN L I N K    steht =1, 
     'gültige Verbindung  inkl. der Sendestärke = 2,3,4,5 (max.)
@@ -86,7 +86,7 @@ Partial Public Class WLANControl
     ''' <summary>
     ''' Counts low-battery readings since start and is never reset.
     ''' </summary>
-    Private nEvents As Integer = 0
+    Private nAkkuWarnungen As Integer = 0
 
     ''' <summary>
     ''' nMaxShow caps the low-battery warnings; nShow counts the boxes already shown.
@@ -120,7 +120,7 @@ Partial Public Class WLANControl
     ''' Indexed by the signal rating 0 to 4; entry 0 is blank.
     ''' </summary>
     Private szStaerke As String() = New String(4) {"", "schlecht", "ausreichend", "gut", "sehr gut"}
-    Private frmTest As New frmWait
+    Private frmTcpOwner As New frmWait
     Private ThrWLAN As Thread = Nothing
 
     Private _IP As String = "255.255.255.0"
@@ -388,7 +388,7 @@ Partial Public Class WLANControl
                 cTCP = New clsTCP
                 With cTCP
                     .LineMode = False
-                    .Start(frmTest)
+                    .Start(frmTcpOwner)
                 End With
             Catch fehler As Exception
                 GlobaleVars.Protokoll(" ! ! ! " & _cW & "  " & fehler.Message)
@@ -645,10 +645,10 @@ Partial Public Class WLANControl
                             mbCorrectWLANName = True
 
                             m_nWLANStatusImageIndex = 1
-                            ' mA is assigned only when the association already matches, so
+                            ' mWlanAdapter is assigned only when the association already matches, so
                             ' CheckSignalStaerke reads the adapter found by the last check that
                             ' matched.
-                            mA = ad
+                            mWlanAdapter = ad
                             bRet = True
                             Exit While
                         End If
@@ -685,7 +685,7 @@ Partial Public Class WLANControl
     '#   Nach dem 1. bis 5. Meldung des Akkustandes, wird kontinuierlich jede Minute 
     '#   der Akkustand überprüft und angezeigt
     '#
-    '#   1. nEvents = Anzahl der Events 
+    '#   1. nAkkuWarnungen = Anzahl der Events 
     '    2. nMaxShow = 10
     '###########################################################################
     Private Function CheckWLANPower() As Boolean
@@ -713,11 +713,11 @@ Partial Public Class WLANControl
                 WLANStatusChangedImage()
 
 
-                nEvents += 1
-                ' With the 5000 ms timer, nEvents / 12 is a whole number once a minute. The
+                nAkkuWarnungen += 1
+                ' With the 5000 ms timer, nAkkuWarnungen / 12 is a whole number once a minute. The
                 ' warning box appears on the first low reading and again at readings 12, 24, 36,
                 ' 48 and 60, about one to five minutes later.
-                n = nEvents / 12
+                n = nAkkuWarnungen / 12
                 ' Once nShow exceeds nMaxShow (10), the check reports power off and returns here
                 ' without logging.
                 If nMaxShow >= nShow Then
@@ -727,7 +727,7 @@ Partial Public Class WLANControl
                     Exit Function
                 End If
 
-                If (nEvents = 1) Or (n = 1) Or (n = 2) Or (n = 3) Or (n = 4) Or (n = 5) Then
+                If (nAkkuWarnungen = 1) Or (n = 1) Or (n = 2) Or (n = 3) Or (n = 4) Or (n = 5) Then
 
                     ' MsgBox blocks this check until the user dismisses it. The OK/Cancel result
                     ' is not used.
@@ -776,8 +776,8 @@ Partial Public Class WLANControl
     Private Function CheckSignalStaerke() As Integer
         Dim nRet As Integer = 0
         Try
-            If Not mA Is Nothing Then
-                Select Case mA.SignalStrength.Strength
+            If Not mWlanAdapter Is Nothing Then
+                Select Case mWlanAdapter.SignalStrength.Strength
                     Case StrengthType.Excellent, StrengthType.VeryGood
                         nRet = 4
                     ' Low ranks together with Good here, above VeryLow.
@@ -923,7 +923,7 @@ Partial Public Class WLANControl
                             .Send("200~" & GlobaleVars.g_Kasse.Maschine & "~" & GlobaleVars.WLAN.IP & "~\R", "A")
                             'Antwort:   "201+Datum-Zeit\R"
 
-                        Catch sex As System.Net.Sockets.SocketException
+                        Catch exSock As System.Net.Sockets.SocketException
                             'Connection lost, sonst bestünde nach dem zweiten Einschalten keine Verbindung
                             bConnectionLost = True
                         End Try
@@ -945,7 +945,7 @@ Partial Public Class WLANControl
                                 .Send("200~" & GlobaleVars.g_Kasse.Maschine & "~" & GlobaleVars.WLAN.IP & "~\R", "A")
 
                                 'Antwort:   "201+Datum-Zeit\R"
-                            Catch skex As System.Net.Sockets.SocketException
+                            Catch exSock As System.Net.Sockets.SocketException
                                 m_bServerPingOk = False
                                 ' => CONNECTION LOST  schon verbunden, also nur PDAClient oder PDAServer-Socket
                             End Try
@@ -1172,19 +1172,19 @@ Partial Public Class WLANControl
     Public Sub ShowMessage(Optional ByVal bServerMsg As Boolean = False)
         Dim nCase As Int16 = 11
         Dim szT As String = " Aktueller Zustand WLAN "
-        Dim ob As Object = Me.szStatusMess
+        Dim szMeldung As String = Me.szStatusMess
 
         Try
-            If bServerMsg Then szT = " Erreichbarkeit PDA-Server " : ob = szStatusServerMess
+            If bServerMsg Then szT = " Erreichbarkeit PDA-Server " : szMeldung = szStatusServerMess
 
             If GlobaleVars.g_App.Demo Then
                 MsgBox("In der Demo-Version wird keine PDA-Server genutzt", MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, "Demo-Version")
-            ElseIf Len(CStr(ob)) = 0 Then
+            ElseIf Len(szMeldung) = 0 Then
                 If GlobaleVars.g_App.Demo Then nCase = 10 Else nCase = 11
                 MsgBox(Me.szStatusM(nCase), MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, szT)
                 Exit Sub
             Else
-                MsgBox(ob, MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, szT)
+                MsgBox(szMeldung, MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, szT)
             End If
         Catch ex As System.Exception
             GlobaleVars.Protokoll(_cW & ".ShowMessage : " & ex.Message, True)
