@@ -27,8 +27,8 @@ Public Class frmStation
 
     Friend clslb As clsLoadOrders
 
-    Private _lSbC As Color = Color.FromArgb(255, 255, 189)
-    Private _lSFt As Font = New Font("Tahoma", GlobaleVars.nFontSizeTxt, FontStyle.Regular)
+    Private _StationLabelBackColor As Color = Color.FromArgb(255, 255, 189)
+    Private _StationLabelFont As Font = New Font("Tahoma", GlobaleVars.nFontSizeTxt, FontStyle.Regular)
     Private mRGB() As String = New String(3) {}, _Stationen As New DataTable(), _Tische As New DataTable()
 
 
@@ -368,16 +368,16 @@ Public Class frmStation
 
     Private Function LoadStations() As Boolean
         Dim StationenRow As DataRow, nStations As Integer = 0
-        Dim cy As Single = 0, cx As Single, cdY As Single, cdx As Single, cStationW As Single
+        Dim nLabelHoehe As Single = 0, nStreifenHoehe As Single, nBildHoehe As Single, nLabelBreite As Single, cStationW As Single
         Dim tL, tL1 As Single, lSC As Color
         Dim cStation As String = "", StationID As Long = 0, FirstStation As String = ""
-        Dim Sta As clsStation = Nothing, pBS As PictureBox = Nothing
+        Dim Sta As clsStation = Nothing, pBStartStation As PictureBox = Nothing
         Dim nTickCount As Integer = 0
 
         ' With _nF = 1 a station picture is 47 x 55. The Single values are rounded to whole pixels
         ' when Size takes them.
         cStationW = 47 / GlobaleVars._nF
-        cdY = 55 / GlobaleVars._nF
+        nBildHoehe = 55 / GlobaleVars._nF
 
         nTickCount = Environment.TickCount
 
@@ -388,23 +388,23 @@ Public Class frmStation
             StationAnsicht()
             pStation.Controls.Clear()
 
-            cdx = 90
+            nLabelBreite = 90
 
-            cy = 28
-            cx = 135
+            nLabelHoehe = 28
+            nStreifenHoehe = 135
 
             If Not GlobaleVars.WLAN Is Nothing Then
                 If GlobaleVars.WLAN.StationHeight = 2 Then
-                    cy = 52
-                    cx = 155
+                    nLabelHoehe = 52
+                    nStreifenHoehe = 155
                 End If
             End If
 
             ' All sizes are given for _nF = 1 and divided by it. With StationHeight 2 the labels
             ' are 52 high instead of 28 and the station strip 155 instead of 135.
-            cy = cy / GlobaleVars._nF
-            cx = cx / GlobaleVars._nF
-            cdx = cdx / GlobaleVars._nF
+            nLabelHoehe = nLabelHoehe / GlobaleVars._nF
+            nStreifenHoehe = nStreifenHoehe / GlobaleVars._nF
+            nLabelBreite = nLabelBreite / GlobaleVars._nF
 
             For Each StationenRow In _Stationen.Rows
                 nStations += 1
@@ -415,7 +415,7 @@ Public Class frmStation
                     .Image = My.Resources.Station
 
                     .SizeMode = PictureBoxSizeMode.StretchImage
-                    .Size = New Size(cStationW, cdY)           ' 
+                    .Size = New Size(cStationW, nBildHoehe)           ' 
 
                     cStation = StationenRow("StationName").ToString
                     StationID = CLng(StationenRow("StationID"))
@@ -436,7 +436,7 @@ Public Class frmStation
                         GlobaleVars.g_Kasse.StationID = StationID
 
                         GlobaleVars.g_Kasse.StationHGColor = StationenRow("BGColor").ToString
-                        pBS = pBStation
+                        pBStartStation = pBStation
                     End If
                     If Not GlobaleVars.WLAN Is Nothing Then
                         If cStation = GlobaleVars.WLAN.StartStation Then
@@ -444,7 +444,7 @@ Public Class frmStation
                             GlobaleVars.g_Kasse.StationID = StationID
 
                             GlobaleVars.g_Kasse.StationHGColor = StationenRow("BGColor").ToString
-                            pBS = pBStation
+                            pBStartStation = pBStation
                         End If
                     Else
                         GlobaleVars.Protokoll(Space(30) & Now & " ! ! !   WLAN Is Nothing", False)
@@ -469,9 +469,9 @@ Public Class frmStation
 
                     .TextAlign = ContentAlignment.TopLeft
                     .Location = New Point(tL - (15 / GlobaleVars._nF), 5 + (60 / GlobaleVars._nF))
-                    .Size = New Size(cdx, cy)
-                    .Font = _lSFt
-                    .BackColor = _lSbC
+                    .Size = New Size(nLabelBreite, nLabelHoehe)
+                    .Font = _StationLabelFont
+                    .BackColor = _StationLabelBackColor
                     .Tag = pBStation
                 End With
                 pStation.Controls.Add(lblNStation)
@@ -479,7 +479,7 @@ Public Class frmStation
             Next
 
 
-            pStation.Height = CInt(cx)
+            pStation.Height = CInt(nStreifenHoehe)
             ' The table panel gets the height that is left over, and the station strip is placed
             ' below it. Example: a form 320 high with a 29-high header and a 135-high strip gives
             ' tables 156 high and a strip top of 185.
@@ -497,16 +497,16 @@ Public Class frmStation
 
             LoadStations = True
 
-            ' If no row matches StartStation, pBS still refers to the first station, and that one
+            ' If no row matches StartStation, pBStartStation still refers to the first station, and that one
             ' is selected. StationClick then sets the g_Kasse station fields from the station it
             ' is given.
-            If pBS Is Nothing Then
-                pBS = pBStation
+            If pBStartStation Is Nothing Then
+                pBStartStation = pBStation
             End If
 
             ' The result was already set to True above. StationClick catches its own exceptions,
             ' so it stays True even if selecting the station fails.
-            StationClick(pBS, Nothing)
+            StationClick(pBStartStation, Nothing)
         Catch ex As Exception
             LoadStations = False
             GlobaleVars.Protokoll("STATION.LoadStations " & ex.Message)
@@ -684,7 +684,7 @@ Public Class frmStation
     ''' open orders that screen reports.
     ''' </summary>
     Private Sub TischClick(ByVal sender As Object, ByVal strTischName As String, ByVal nBedienerID As Long)
-        Dim OffeneBestellungen As Short = 0, TischStatus As Integer = 0
+        Dim OffeneBestellungen As Short = 0, nNeuerStatus As Integer = GlobaleVars.TischStatus.frei
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -728,10 +728,10 @@ Public Class frmStation
             ' Any other result sets the table to status 0, whatever its status was before.
             If OffeneBestellungen <> 0 Then
                 ' Wenn Bestellungen auf Tisch vorliegen 
-                TischStatus = 2
+                nNeuerStatus = GlobaleVars.TischStatus.offen
             End If
 
-            CType(sender, Tisch).TischStatus = TischStatus
+            CType(sender, Tisch).TischStatus = nNeuerStatus
 
         Catch ex As Exception
             GlobaleVars.Protokoll("STATION.TischClick " & ex.ToString)
@@ -892,7 +892,7 @@ Public Class frmStation
     ''' and opens frmOldOrders.
     ''' </summary>
     Private Sub PruefeOldOrders()
-        Dim dTCntrl As String = "", fOOrd As frmOldOrders, dtOrd As New DataTable, rIO As DataRow
+        Dim szUeberfaellige As String = "", fOOrd As frmOldOrders, dtOrd As New DataTable, rIO As DataRow
 
         Try
             dtOrd = GlobaleVars.DB.ExecSQL("SELECT Datum, Anzahl, Datediff(mi, Datum, GETDATE()) as Diff, Name, Tisch, StationName " & _
@@ -900,25 +900,25 @@ Public Class frmStation
                                     "Datediff(mi, Datum, GETDATE()) > " & GlobaleVars.g_Kasse.OOInterval & ";", "STATION.PruefeOldOrders  ")
 
             For Each rIO In dtOrd.Rows
-                dTCntrl &= vbCrLf & rIO("Datum").ToString & " (" & rIO("Diff").ToString & " min)   " & _
+                szUeberfaellige &= vbCrLf & rIO("Datum").ToString & " (" & rIO("Diff").ToString & " min)   " & _
                                     rIO("Anzahl").ToString & "*" & rIO("Name").ToString & " an Tisch " & _
                                     rIO("Tisch").ToString & " - " & rIO("StationName").ToString
             Next
 
             ' When nothing is overdue, there is no log entry and no dialog.
-            If Len(dTCntrl) = 0 Then
+            If Len(szUeberfaellige) = 0 Then
                 Return
             End If
             GlobaleVars.Protokoll(vbCrLf & "Timer-Zeit " & GlobaleVars.g_Kasse.OOTimer & _
                                     " ms und Prüfung im Interval von " & GlobaleVars.g_Kasse.OOInterval & " ms " & vbCrLf & _
-                                  " ! ! ! überfällige Bestellungen - überpüft am " & Now & " ! ! ! " & vbCrLf & dTCntrl & vbCrLf, False)
+                                  " ! ! ! überfällige Bestellungen - überpüft am " & Now & " ! ! ! " & vbCrLf & szUeberfaellige & vbCrLf, False)
 
             ' The timer is off while the dialog is open, so no second check starts meanwhile. It
             ' is switched on again afterwards.
             OldOrderTimer.Enabled = False
 
             fOOrd = New frmOldOrders
-            fOOrd.Details = dTCntrl
+            fOOrd.Details = szUeberfaellige
             fOOrd.ShowDialog()
 
             OldOrderTimer.Enabled = True
@@ -980,7 +980,7 @@ Public Class frmStation
     ' --------------------------------------------------------------------------------------
     Private Sub TCP_TischStatus_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles TCP_TischStatus.ReceiveData
         ' Auswertung der ankommenden Meldungen ---------------------------------
-        Dim _300_Kontrolle As String = "", pos As Integer = 0
+        Dim szAntwortCode As String = "", pos As Integer = 0
         Const cLTS As String = "TISCHSTATUS"
 
         If Len(_receiveData) <= 0 Then
@@ -998,7 +998,7 @@ Public Class frmStation
                     Exit Do
                 End If
 
-                _300_Kontrolle = Mid(_szBuffer, 1, 3)
+                szAntwortCode = Mid(_szBuffer, 1, 3)
                 ' The payload starts at character 4, right after the three-digit code, and ends
                 ' just before the marker, which makes it pos - 4 characters long.
                 _szDataStream = Mid(_szBuffer, 4, pos - 4)
@@ -1009,7 +1009,7 @@ Public Class frmStation
                 ' pass.
                 _szBuffer = Strings.Right(_szBuffer, Len(_szBuffer) - pos - 1)
 
-                Select Case _300_Kontrolle
+                Select Case szAntwortCode
                     Case "100"
                         GlobaleVars.Protokoll(cLTS & " : Bei der Bearbeitung Ihrer TischStatus-Anfrage löste der Server einen Fehler aus." & Now, False)
                         TCP_TischStatus.Close()
@@ -1043,7 +1043,7 @@ Public Class frmStation
     ''' the Tisch control whose Name equals the table name.
     ''' </summary>
     Private Sub LoadTischStatus()
-        Dim mP As Tisch, PersonalID As Long = 0
+        Dim t As Tisch, PersonalID As Long = 0
 
         Dim dtOrd As New DataTable, rIO As DataRow
 
@@ -1059,8 +1059,8 @@ Public Class frmStation
                 End If
 
                 ' As in SaveTischStatus, pTische must contain only Tisch controls.
-                For Each mP In pTische.Controls
-                    With mP
+                For Each t In pTische.Controls
+                    With t
                         If .Name = rIO("TischName").ToString Then
                             .Bediener = PersonalID
                             .TischStatus = CInt(rIO("TischStatus"))
@@ -1084,30 +1084,30 @@ Public Class frmStation
     ''' </summary>
     Private Sub SaveTischStatus(Optional ByVal bReset As Boolean = False)
         Dim nStart As Long = Environment.TickCount, SQL As String = "", s As Integer = 0, t As Tisch
-        Dim _s() As String = Nothing, _s1() As String = Nothing
+        Dim szFelder() As String = Nothing, szSaetze() As String = Nothing
 
         Try
             ' Records are split by "{#}" and fields by "|" in the order table name, status,
             ' personal ID. Example: "T1|2|7{#}T2|0|0" sets T1 to status 2 owned by 7 and T2 to
             ' status 0 with owner 0. Empty or blank records are skipped; a record without the
             ' personal ID leaves the table's owner as it is.
-            _s1 = Split(_szDataStream, "{#}", -1, CompareMethod.Text)
-            For s = 0 To UBound(_s1)
-                If Len(Trim(_s1(s))) > 0 Then
-                    _s = Split(_s1(s), "|", -1, CompareMethod.Text)
-                    If UBound(_s) > 0 Then
+            szSaetze = Split(_szDataStream, "{#}", -1, CompareMethod.Text)
+            For s = 0 To UBound(szSaetze)
+                If Len(Trim(szSaetze(s))) > 0 Then
+                    szFelder = Split(szSaetze(s), "|", -1, CompareMethod.Text)
+                    If UBound(szFelder) > 0 Then
                         ' Val turns a non-numeric field into 0 instead of throwing.
-                        SQL = "UPDATE stationsdetails SET TischStatus = " & CLng(Val(_s(1)))
+                        SQL = "UPDATE stationsdetails SET TischStatus = " & CLng(Val(szFelder(1)))
                         ' A reset (reply 779) writes only the status to the database and leaves
                         ' the stored PersonalID as it is.
-                        If Not bReset AndAlso UBound(_s) > 1 Then
-                            SQL &= ", PersonalID = " & CLng(Val(_s(2)))
+                        If Not bReset AndAlso UBound(szFelder) > 1 Then
+                            SQL &= ", PersonalID = " & CLng(Val(szFelder(2)))
                         End If
 
                         ' Quotes in the table name are doubled so the name stays inside the SQL
                         ' literal. The StationID condition keeps tables of the same name in other
                         ' stations unchanged.
-                        SQL &= " WHERE TischName = '" & Replace(_s(0), "'", "''") & "' AND StationID = " & GlobaleVars.g_Kasse.StationID & ";"
+                        SQL &= " WHERE TischName = '" & Replace(szFelder(0), "'", "''") & "' AND StationID = " & GlobaleVars.g_Kasse.StationID & ";"
                         GlobaleVars.DB.ExecSQLNonQuery(SQL, "STATIONSaveTischStatus(Reset)")
 
                         ' Every control in pTische must be a Tisch, because the loop variable is
@@ -1115,9 +1115,9 @@ Public Class frmStation
                         ' this inner search.
                         For Each t In pTische.Controls
                             With t
-                                If .Name = _s(0) Then
-                                    If UBound(_s) > 1 Then .Bediener = CLng(_s(2))
-                                    .TischStatus = CInt(_s(1))
+                                If .Name = szFelder(0) Then
+                                    If UBound(szFelder) > 1 Then .Bediener = CLng(szFelder(2))
+                                    .TischStatus = CInt(szFelder(1))
                                     Exit For
                                 End If
                             End With
@@ -1132,7 +1132,7 @@ Public Class frmStation
 
         Finally
             SQL = Nothing
-            _s = Nothing : _s1 = Nothing
+            szFelder = Nothing : szSaetze = Nothing
         End Try
     End Sub
 
@@ -1190,7 +1190,7 @@ Public Class frmStation
 
     Private Sub Tcp_StatusReset_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles Tcp_StatusReset.ReceiveData
         ' Auswertung der ankommenden Meldungen
-        Dim _300_Kontrolle As String = "", pos As Integer = 0
+        Dim szAntwortCode As String = "", pos As Integer = 0
 
         If Len(_receiveData) <= 0 Then
             Return
@@ -1208,11 +1208,11 @@ Public Class frmStation
                     Exit Do
                 End If
 
-                _300_Kontrolle = Mid(_szBuffer, 1, 3)
+                szAntwortCode = Mid(_szBuffer, 1, 3)
                 _szDataStream = Mid(_szBuffer, 4, pos - 4)
                 _szBuffer = Strings.Right(_szBuffer, Len(_szBuffer) - pos - 1)
 
-                Select Case _300_Kontrolle
+                Select Case szAntwortCode
                     Case "100"
                         GlobaleVars.Protokoll("TISCHSTATUS: Bei der Bearbeitung Ihrer Anfrage löste der Server einen Fehler aus." & Now, False)
                         Tcp_StatusReset.Close()
