@@ -23,8 +23,8 @@ Public Class ShortCut
     Private _Menge As Integer
     Private _OldMenge As Short
     Private _FontSize As Long = 7
-    Private Const x As Long = 2
-    Private Const y As Long = 1
+    Private Const TextPosX As Long = 2
+    Private Const TextPosY As Long = 1
     Private nXMenge As Single = 0
     Private nYMenge As Single = 0
     Private rtMenge As Rectangle
@@ -122,8 +122,8 @@ Public Class ShortCut
 
             End Using
             ' With _nF = 2 the quantity sits at 2 + 22.5 − 2 = 22.5.
-            nXMenge = x + (45 / GlobaleVars._nF) - GlobaleVars._nF
-            nYMenge = y + (45 / GlobaleVars._nF) - GlobaleVars._nF
+            nXMenge = TextPosX + (45 / GlobaleVars._nF) - GlobaleVars._nF
+            nYMenge = TextPosY + (45 / GlobaleVars._nF) - GlobaleVars._nF
 
         Catch ex As Exception
             GlobaleVars.Protokoll("ShortCut.New : " & ex.Message, True, 0)
@@ -167,7 +167,7 @@ Public Class ShortCut
             ' If Gericht was never set, szArtikelName is Nothing. UBound then throws after the
             ' polygon is drawn, and the error is logged.
             For i As Integer = 0 To UBound(szArtikelName)
-                g.DrawString(szArtikelName(i), TextFont, TextBrush, x, y + (i * nAbstandLines))
+                g.DrawString(szArtikelName(i), TextFont, TextBrush, TextPosX, TextPosY + (i * nAbstandLines))
             Next
             If _Menge > 0 Then g.DrawString(_Menge, TextFontBold, MengenBrush, nXMenge, nYMenge)
             g = Nothing ' the paint's Graphics belongs to the caller
