@@ -45,7 +45,7 @@ Public Class Tisch
         Set(ByVal Value As Single)
             ' The getter returns the scaled value, not the one passed in. With _nF = 2, setting
             ' 100 stores and returns 50.
-            _Breite = CInt(CSng(Value / GlobaleVars._nF))
+            _Breite = CInt(Value / GlobaleVars._nF)
         End Set
     End Property
     Public Property Hoehe() As Single
@@ -53,7 +53,7 @@ Public Class Tisch
             Return _Hoehe
         End Get
         Set(ByVal Value As Single)
-            _Hoehe = CInt(CSng(Value / GlobaleVars._nF))
+            _Hoehe = CInt(Value / GlobaleVars._nF)
         End Set
     End Property
     Public WriteOnly Property Links() As Single

@@ -848,7 +848,7 @@ Partial Public Class WLANControl
 
                                     Case Else
                                         szF = szF & vbCrLf & " ! ! ! (1) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & objPingStatus.Status.ToString()
-                                        GlobaleVars.Protokoll(_cW & " .PingException 1 : der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
+                                        GlobaleVars.Protokoll(_cW & " .PingException 1 : der Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                                         m_bServerPingOk = False
                                         ' Exit Function inside the Try still runs the Finally
                                         ' block, so the server status is refreshed and False is
@@ -858,7 +858,7 @@ Partial Public Class WLANControl
                             Catch ex_ping As OpenNETCF.Net.NetworkInformation.PingException
                                 m_bServerPingOk = False
                                 szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & If(objPingStatus Is Nothing, "", objPingStatus.Status.ToString()) & vbCrLf & "   " & ex_ping.Message
-                                GlobaleVars.Protokoll(_cW & " .PingException 2 : der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
+                                GlobaleVars.Protokoll(_cW & " .PingException 2 : der Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                                 Exit Function
                             End Try
                             'wenn doch, => weiter zu connect
@@ -903,7 +903,7 @@ Partial Public Class WLANControl
 
                                 Case Else
                                     szF = szF & vbCrLf & " ! ! ! (1) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & objPingStatus.Status.ToString()
-                                    GlobaleVars.Protokoll(_cW & ".PingException 3: der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
+                                    GlobaleVars.Protokoll(_cW & ".PingException 3: der Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                                     m_bServerPingOk = False
                                     Exit Function
                             End Select
@@ -911,7 +911,7 @@ Partial Public Class WLANControl
                             GlobaleVars.Protokoll("CheckPDAServer: cTCP verbunden => beim 1. Ping-Versuch gescheitert " & CStr(Now()))
                             m_bServerPingOk = False
                             szF = szF & vbCrLf & " ! ! ! (2) " & _cW & " # Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & If(objPingStatus Is Nothing, "", objPingStatus.Status.ToString()) & vbCrLf & "   " & ex_ping.Message
-                            GlobaleVars.Protokoll(_cW & ".PingException 4 : der Rechner " & CStr(GlobaleVars.Server.Name) & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
+                            GlobaleVars.Protokoll(_cW & ".PingException 4 : der Rechner " & GlobaleVars.Server.Name & " mit dem PDA-Server per Ping nicht erreichbar " & CStr(Now()), False)
                             Exit Function
 
                         End Try
@@ -1067,8 +1067,8 @@ Partial Public Class WLANControl
         Finally
 
             ' The server name is appended in parentheses after whichever text was chosen.
-            szStatusServerMess = szStatusM(nIndex) & " (" & CStr(GlobaleVars.Server.Name) & ") "
-            If _bShowTestAusschriften Then GlobaleVars.Protokoll(Space(35) & " Textinhalt der Anzeige zum Server  " & CStr(szStatusServerMess))
+            szStatusServerMess = szStatusM(nIndex) & " (" & GlobaleVars.Server.Name & ") "
+            If _bShowTestAusschriften Then GlobaleVars.Protokoll(Space(35) & " Textinhalt der Anzeige zum Server  " & szStatusServerMess)
             nIndex = 0
         End Try
     End Sub

@@ -80,7 +80,7 @@ Public Class ctlNum
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call.
-        BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        BackColor = System.Drawing.Color.FromArgb(255, 255, 192)
         CountPanel.BackColor = Me.BackColor
 
         txtNum.Text = ""

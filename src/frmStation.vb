@@ -1175,7 +1175,7 @@ Public Class frmStation
                     ' Example with machine "PDA1", station 3 and table "T5":
                     ' "777{#}PDA1{#}3{#}T5\R". The 779 reply is handled in
                     ' Tcp_StatusReset_ReceiveData.
-                    .Send("777" & CSD & GlobaleVars.g_Kasse.Maschine & CSD & CStr(GlobaleVars.g_Kasse.StationID) & CSD & GlobaleVars.g_Kasse.Tisch & "\R", "A")
+                    .Send("777" & CSD & GlobaleVars.g_Kasse.Maschine & CSD & GlobaleVars.g_Kasse.StationID & CSD & GlobaleVars.g_Kasse.Tisch & "\R", "A")
                 End With
             End If
         Catch ex As Exception

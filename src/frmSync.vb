@@ -664,7 +664,7 @@ Public Class frmSync
             If IsNumeric(Fields(3)) Then g_Kasse.UseFreeExtras = CBool(Math.Abs(CInt(Fields(3))))
 
             g_Kasse.TotalView = "LEFT"
-            If Fields(4).ToString = "RIGHT" Then g_Kasse.TotalView = Fields(4).ToString
+            If Fields(4) = "RIGHT" Then g_Kasse.TotalView = Fields(4)
 
             g_Kasse.CountGuest = False
             If IsNumeric(Fields(5)) Then g_Kasse.CountGuest = CBool(Math.Abs(CInt(Fields(5))))
