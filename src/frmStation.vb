@@ -143,7 +143,7 @@ Public Class frmStation
     End Sub
 
     Private Sub frmStation_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Dim txt As New TextBox
+        Dim txt As TextBox
 
         Try
             pStation.Controls.Clear()
@@ -369,8 +369,8 @@ Public Class frmStation
     Private Function LoadStations() As Boolean
         Dim StationenRow As DataRow, nStations As Integer = 0
         Dim nLabelHoehe As Single = 0, nStreifenHoehe As Single, nBildHoehe As Single, nLabelBreite As Single, cStationW As Single
-        Dim tL, tL1 As Single, lSC As Color
-        Dim cStation As String = "", StationID As Long = 0, FirstStation As String = ""
+        Dim tL As Single
+        Dim cStation As String = "", StationID As Long = 0
         Dim Sta As clsStation = Nothing, pBStartStation As PictureBox = Nothing
         Dim nTickCount As Integer = 0
 
@@ -529,7 +529,6 @@ Public Class frmStation
     End Sub
 
     Private Sub StationClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim StationClickDauer As New OpenNETCF.Diagnostics.Stopwatch
         Dim ctrl As Control
         Dim st As clsStation = Nothing
         ' Code InitLayout: Sender.Tag enthält die Pointer auf das darunter liegende Label.lblStation, welches das ForeColor hat
@@ -546,7 +545,6 @@ Public Class frmStation
             pTische.Refresh()
 
             nStationKlicks += 1
-            StationClickDauer.Start()
             If GlobaleVars.bShowAllMemoryTests Then
                 GlobaleVars.MemoryTest(True, "  StationClick.Anfang  ")
             End If
@@ -568,10 +566,6 @@ Public Class frmStation
 
             CType(sender, PictureBox).Image = My.Resources.SelectedStation
 
-            If Not st Is Nothing Then
-                st = Nothing
-            End If
-            st = New clsStation
             ' The sender must be a station PictureBox whose Tag holds a clsStation, as set in
             ' LoadStations.
             st = CType(CType(sender, PictureBox).Tag, clsStation)
@@ -588,7 +582,6 @@ Public Class frmStation
             ' Start Preload of Orders before read the heck out of the server
             clslb.Start(Me)
 
-            OpenNETCF.Diagnostics.Stopwatch.StartNew()
 
             LoadTische(GlobaleVars.g_Kasse.StationID)
             If GlobaleVars.cLogLevel.LogEXTRAS Then
@@ -615,10 +608,9 @@ Public Class frmStation
     ''' sized from the data. StationClick clears the panel before calling this.
     ''' </summary>
     Private Sub LoadTische(ByVal StationID As Long)
-        Dim tL, [tO], tW, tH As Integer, t As Tisch, tDr() As DataRow, td As DataRow
+        Dim tW, tH As Integer, t As Tisch, tDr() As DataRow, td As DataRow
         Dim nTickCounter As Integer = 0
 
-        tL = 0 : [tO] = 0
         nTickCounter = Environment.TickCount
 
         Try
@@ -640,9 +632,6 @@ Public Class frmStation
                         ' give the point (100, 25), because Oben gets 5 added after the division.
                         tW = td("Breite") / 6
                         tH = td("Hoehe") / 6
-                        If Not t Is Nothing Then
-                            t = Nothing
-                        End If
                         t = New Tisch
                         With t
                             .Location = New Point(td("Links") / 6 / GlobaleVars._nF, CInt(td("Oben") / 6 + 5) / GlobaleVars._nF)
@@ -837,7 +826,6 @@ Public Class frmStation
     End Sub
 
     Private Sub SendeRechnungen()
-        Dim REController As String = Nothing
 
         Try
             GlobaleVars.clsSR = New clsSendRechnungen
@@ -892,7 +880,7 @@ Public Class frmStation
     ''' and opens frmOldOrders.
     ''' </summary>
     Private Sub PruefeOldOrders()
-        Dim szUeberfaellige As String = "", fOOrd As frmOldOrders, dtOrd As New DataTable, rIO As DataRow
+        Dim szUeberfaellige As String = "", fOOrd As frmOldOrders, dtOrd As DataTable, rIO As DataRow
 
         Try
             dtOrd = GlobaleVars.DB.ExecSQL("SELECT Datum, Anzahl, Datediff(mi, Datum, GETDATE()) as Diff, Name, Tisch, StationName " & _
@@ -1045,7 +1033,7 @@ Public Class frmStation
     Private Sub LoadTischStatus()
         Dim t As Tisch, PersonalID As Long = 0
 
-        Dim dtOrd As New DataTable, rIO As DataRow
+        Dim dtOrd As DataTable, rIO As DataRow
 
         Try
             dtOrd = GlobaleVars.DB.ExecSQL("SELECT TischStatus, TischName, PersonalID " & _
@@ -1083,7 +1071,7 @@ Public Class frmStation
     ''' controls. Reply 798 calls it with owners included, and reply 779 calls it with bReset set.
     ''' </summary>
     Private Sub SaveTischStatus(Optional ByVal bReset As Boolean = False)
-        Dim nStart As Long = Environment.TickCount, SQL As String = "", s As Integer = 0, t As Tisch
+        Dim SQL As String = "", s As Integer = 0, t As Tisch
         Dim szFelder() As String = Nothing, szSaetze() As String = Nothing
 
         Try
@@ -1284,10 +1272,9 @@ Partial Class frmStation
      ByVal e As OpenNETCF.ComponentModel.DoWorkEventArgs)
 
         Dim i As Integer = 0
-        Dim dtP As New DataTable
+        Dim dtP As DataTable
 
         Try
-            i = 0
             ' Clears slots 0 to 32 so course names from an earlier load do not remain.
             While i <= 32
                 GlobaleVars.aGang(i) = ""

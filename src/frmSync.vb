@@ -795,7 +795,7 @@ Public Class frmSync
     ''' partial tail in _Empfang.Mess.
     ''' </summary>
     Private Sub TCP_ReceiveData(ByVal sender As Object, ByVal receiveData As String) Handles _TCP.ReceiveData
-        Dim szDaten As String = "", nEndePos As Integer = Nothing, szVorsilbe As String = Nothing, iLen As Integer = 0
+        Dim szDaten As String = "", nEndePos As Integer = Nothing, szVorsilbe As String = Nothing
 
         Try
             Call Status("Antwort von der Hauptkasse erhalten, wird vom WLAN verarbeitet ...")
@@ -818,7 +818,6 @@ Public Class frmSync
                 ' 8 - 7 - 1 = 0 characters remain.
                 _Empfang.Mess = Strings.Right(_Empfang.Mess, Len(_Empfang.Mess) - nEndePos - 1)
 
-                iLen = 5 + g_Kasse.Maschine.Length + 2
 
                 If cLogLevel.LogDBKONFIG Then
                     Protokoll("Sync._TCPSync.ReceiveData  ankommendes Protokoll " & szVorsilbe, False, 0)
