@@ -66,7 +66,7 @@ Public Class frmKasseTotal
     ''' <summary>
     ''' Reloads orders after a split; its Complete event runs OrdersComplete.
     ''' </summary>
-    Dim clsLB3 As New clsLoadOrders
+    Dim clsLB_Total As New clsLoadOrders
 
     '........................................................Bearbeitungsteil..................................................
     Public ReadOnly Property VorhandeneBestellungen() As Int16        ' Gesamtzahl aller InRechnung- und InBestellung-Positionen
@@ -79,16 +79,16 @@ Public Class frmKasseTotal
     '........................................................Form..............................................................................
     Private Sub frmKasseTotal_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim t1 As Long
-        Dim sglAnteil As Single = 0
+        Dim nTabIndex As Integer = 0
         Dim fntX As Font = New Font("Tahoma", WLAN.ListFontSize, FontStyle.Regular)
         Dim nW(3) As Integer
         Dim szKey As String = ""
         Dim szSQL As String
 
         Dim lPDAID As Long                            '  Erfordert Privilege P_Ka
-        Dim nInRechnung As Int16
-        Dim nParameter As Int16
-        Dim bFall As Boolean
+        Dim nAltInRechnung As Int16
+        Dim nNeuInRechnung As Int16
+        Dim bNurGast As Boolean
 
         t1 = Environment.TickCount
         Try
@@ -182,40 +182,40 @@ Public Class frmKasseTotal
             cmdP1.Visible = False
             cmdP2.Visible = False
 
-            AddHandler clsLB3.Complete, AddressOf OrdersComplete
+            AddHandler clsLB_Total.Complete, AddressOf OrdersComplete
             If _Testausschriften Then Protokoll(_cT & " Sichtbarkeit der Tabs einstellen dauert" & "  " & CStr(Environment.TickCount - t1) & "  ms ", False, 4)
 
             '+++++++++++++++++++++ Abrechnung! Total ++++++++++++++++++++++++++++++
-            nInRechnung = 0
-            nParameter = 1
-            bFall = False
+            nAltInRechnung = 0
+            nNeuInRechnung = 1
+            bNurGast = False
 
             ' With "LEFT", every item of the table already in the bill goes back to the open
             ' orders and the order tab opens. Otherwise only the open items of guest g_Kasse.Gast
             ' go into the bill and the bill tab opens.
             If g_Kasse.TotalView = "LEFT" Then
-                sglAnteil = 0!
-                nParameter = 0
-                nInRechnung = 1
+                nTabIndex = 0
+                nNeuInRechnung = 0
+                nAltInRechnung = 1
             Else
-                sglAnteil = 1!
-                nParameter = 1
-                nInRechnung = 0
-                bFall = True
+                nTabIndex = 1
+                nNeuInRechnung = 1
+                nAltInRechnung = 0
+                bNurGast = True
             End If
 
             ' Single quotes in the table name are doubled so the name stays one SQL string
             ' literal. Every query in this form does the same.
-            szSQL = "UPDATE Bestellung SET InRechnung = " & CStr(nParameter) & " WHERE InRechnung = " & CStr(nInRechnung) & " AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "'"
+            szSQL = "UPDATE Bestellung SET InRechnung = " & CStr(nNeuInRechnung) & " WHERE InRechnung = " & CStr(nAltInRechnung) & " AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "'"
 
             ' Gast is appended without quotes, so it has to be numeric text.
-            If bFall Then szSQL += " AND Gast = " & g_Kasse.Gast
-            ' If the update touched no rows, sglAnteil drops to 0 and the order tab is shown. The
+            If bNurGast Then szSQL += " AND Gast = " & g_Kasse.Gast
+            ' If the update touched no rows, nTabIndex drops to 0 and the order tab is shown. The
             ' value is used directly as the tab index: 0 for orders, 1 for the bill.
-            If DB.ExecSQLNonQuery(szSQL & ";", _cT & ".Load  ") = 0 Then sglAnteil = 0!
+            If DB.ExecSQLNonQuery(szSQL & ";", _cT & ".Load  ") = 0 Then nTabIndex = 0
             '+++++++++++++++++++++ Abrechnung! Total ++++++++++++++++++++++++++++++
 
-            tbAbrechnung.SelectedIndex = CInt(sglAnteil)
+            tbAbrechnung.SelectedIndex = nTabIndex
             If _Testausschriften Then Protokoll(_cT & "KZ setzen für InRechnung dauert" & "  " & CStr(Environment.TickCount - t1) & "  ms ", False, 4)
 
             lvwBestellung.Height = CInt(PgBestellung.Height - cmdAllR.Height - 14 / _nF)
@@ -423,40 +423,40 @@ Public Class frmKasseTotal
     ''' Tag holds the row ID, and sub-items are added in column order. Side dish rows carry the
     ''' parent ID at index 7 and have no guest column.
     ''' </summary>
-    Private Sub FillView(ByVal mdtR As DataRow, ByVal bBeilage As Boolean, ByVal strArt As String)
+    Private Sub FillView(ByVal mdR As DataRow, ByVal bBeilage As Boolean, ByVal strArt As String)
         Dim lvi As New ListViewItem
         Dim szB As String = ""
         Dim szBID As String = ""
 
         Try
             With lvi
-                .Tag = (mdtR.Item(0))
+                .Tag = (mdR.Item(0))
                 .Checked = False
                 If bBeilage = True Then
                     .ForeColor = Color.Blue
                     szB = "TRUE"
                     ' Field 3 of the side dish query is BeilageZurOrderID, the ID of the main item
                     ' it belongs to.
-                    szBID = CStr(CLng(mdtR.Item(3)))
+                    szBID = CStr(CLng(mdR.Item(3)))
                 End If
                 With .SubItems
-                    .Add(mdtR.Item(0).ToString)     ' LokalBestellID
+                    .Add(mdR.Item(0).ToString)     ' LokalBestellID
                     If bBeilage Then
-                        .Add("+je " & mdtR.Item(2).ToString & "*" & mdtR.Item(1).ToString)              'Gericht (Beilage)
+                        .Add("+je " & mdR.Item(2).ToString & "*" & mdR.Item(1).ToString)              'Gericht (Beilage)
                         ' Side dish price is MengeOrderID times Anzahl times Preis; for example, 2
                         ' * 1 * 1.50 = 3.00.
-                        .Add(Format((CInt(mdtR.Item(6)) * CInt(mdtR.Item(2))) * CDbl(mdtR.Item(4)), "##,##0.00"))
+                        .Add(Format((CInt(mdR.Item(6)) * CInt(mdR.Item(2))) * CDbl(mdR.Item(4)), "##,##0.00"))
                     Else
-                        .Add(mdtR.Item(2).ToString & "*" & mdtR.Item(1).ToString)                      'Menge und Name des Gerichtes
+                        .Add(mdR.Item(2).ToString & "*" & mdR.Item(1).ToString)                      'Menge und Name des Gerichtes
                         ' Main item price is quantity times unit price; for example, 3 * 4.20 =
                         ' 12.60.
-                        .Add(Format(CInt(mdtR.Item(2)) * CDbl(mdtR.Item(4)), "##,##0.00"))         'Preis des Gerichtes
+                        .Add(Format(CInt(mdR.Item(2)) * CDbl(mdR.Item(4)), "##,##0.00"))         'Preis des Gerichtes
                     End If
                     .Add(szB)
-                    .Add(CStr(CInt(mdtR.Item(2))))                'Anzahl
-                    .Add(CStr(CLng(mdtR.Item(5))))               ' ServerID
+                    .Add(CStr(CInt(mdR.Item(2))))                'Anzahl
+                    .Add(CStr(CLng(mdR.Item(5))))               ' ServerID
                     .Add(szBID)                                   ' BesteillungsID
-                    If Not bBeilage Then .Add(mdtR.Item(6).ToString)               'Gästekennzeichen
+                    If Not bBeilage Then .Add(mdR.Item(6).ToString)               'Gästekennzeichen
                 End With
             End With
             If strArt = "B" Then
@@ -506,21 +506,21 @@ Public Class frmKasseTotal
 
     '........................................................ListViews.............................................
     Private Sub lvwAbrechnung_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles lvwAbrechnung.ItemCheck
-        Dim nID As Integer = -1
+        Dim nIndex As Integer = -1
 
         Try
             ' ItemCheck fires before the box changes, so e.NewValue is the state being set. This
             ' flag stops the checks made inside Markierung from starting another pass.
             If bMarkierung Then Exit Sub
 
-            nID = e.Index
+            nIndex = e.Index
             With lvwAbrechnung
                 ' A side dish row passes its parent ID, so the parent and all of its side dishes
                 ' follow. A main row passes its own ID.
-                If .Items.Item(nID).SubItems.Item(4).Text = "TRUE" Then     ' Beilage -> Haupttext ist suchbar
-                    Markierung(lvwAbrechnung, CBool(e.NewValue), .Items(nID).SubItems.Item(7).Text, True)
+                If .Items.Item(nIndex).SubItems.Item(4).Text = "TRUE" Then     ' Beilage -> Haupttext ist suchbar
+                    Markierung(lvwAbrechnung, CBool(e.NewValue), .Items(nIndex).SubItems.Item(7).Text, True)
                 Else
-                    Markierung(lvwAbrechnung, CBool(e.NewValue), .Items(nID).SubItems.Item(1).Text, False)
+                    Markierung(lvwAbrechnung, CBool(e.NewValue), .Items(nIndex).SubItems.Item(1).Text, False)
                 End If
             End With
 
@@ -606,7 +606,7 @@ Public Class frmKasseTotal
 
     Private Sub cmdAllR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAllR.Click
         Dim LviP As ListViewItem
-        Dim nZ As Integer = 0
+        Dim nMarkiert As Integer = 0
         Dim t1 As Long = Environment.TickCount
 
         Try
@@ -620,13 +620,13 @@ Public Class frmKasseTotal
             ' bill.
             For Each LviP In lvwBestellung.Items
                 If LviP.Checked = True And LviP.SubItems.Item(4).Text <> "TRUE" Then
-                    nZ += 1
+                    nMarkiert += 1
                     DB.ExecSQLNonQuery("UPDATE Bestellung SET InRechnung = 1 WHERE InStorno = 0 AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "' AND ID = " & LviP.Tag & ";", _cT & ".cmdAllR ")
                 End If
             Next
             If _Testausschriften Then Protokoll(_cT & " Zählen dauert ", False, 4)
 
-            If nZ = 0 Then
+            If nMarkiert = 0 Then
                 DB.ExecSQLNonQuery("UPDATE Bestellung SET InRechnung = 1 WHERE InStorno = 0 AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".cmdAllR ")
             End If
 
@@ -645,7 +645,7 @@ Public Class frmKasseTotal
 
     Private Sub cmdAllB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAllB.Click
         Dim LviP As ListViewItem
-        Dim nZ As Integer = 0
+        Dim nMarkiert As Integer = 0
         Dim t1 As Long = Environment.TickCount
 
         Try
@@ -658,13 +658,13 @@ Public Class frmKasseTotal
             ' go back to the open orders.
             For Each LviP In lvwAbrechnung.Items
                 If LviP.Checked = True And LviP.SubItems.Item(4).Text <> "TRUE" Then
-                    nZ += 1
+                    nMarkiert += 1
                     DB.ExecSQLNonQuery("UPDATE Bestellung SET InRechnung = 0 WHERE InStorno = 0 AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "' AND ID = " & LviP.Tag & ";", _cT & ".cmdAllB ")
                 End If
             Next
             If _Testausschriften Then Protokoll(_cT & " Zählen dauert ", False, 4)
 
-            If nZ = 0 Then
+            If nMarkiert = 0 Then
                 DB.ExecSQLNonQuery("UPDATE Bestellung SET InRechnung = 0 WHERE InStorno = 0 AND StationID=" & CStr(g_Kasse.StationID) & " AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".cmdAllB ")
             End If
 
@@ -685,26 +685,26 @@ Public Class frmKasseTotal
     ''' timer calls this every 3000 ms, so their state is recomputed then.
     ''' </summary>
     Private Sub TotalButtonShow()
-        Dim bHide As Boolean = False
+        Dim bServerOkay As Boolean = False
         Dim nCase As Int16 = 0
 
         Try
             If WLAN IsNot Nothing Then
                 nCase = 1
                 nCase = 1
-                bHide = CBool(WLAN.PDAServer_KomplettOkay)
+                bServerOkay = CBool(WLAN.PDAServer_KomplettOkay)
                 nCase = 1
             End If
             ' A pending printer choice keeps the billing buttons off (StartTotalSend), and a split
             ' candidate of one portion keeps Split off (SplitDatenBereitstellen).
-            cmdBon.Enabled = bHide AndAlso Not cmdP0.Visible
-            cmdRechnung.Enabled = bHide AndAlso Not cmdP0.Visible
-            cmdWithOutBon.Enabled = bHide AndAlso Not cmdP0.Visible
-            cmdSplit.Enabled = bHide AndAlso g_Split.Anzahl > 1
+            cmdBon.Enabled = bServerOkay AndAlso Not cmdP0.Visible
+            cmdRechnung.Enabled = bServerOkay AndAlso Not cmdP0.Visible
+            cmdWithOutBon.Enabled = bServerOkay AndAlso Not cmdP0.Visible
+            cmdSplit.Enabled = bServerOkay AndAlso g_Split.Anzahl > 1
         Catch ex As Exception
             Protokoll(_cT & ".TotalButtonShow bei Schritt " & CStr(nCase) & " => " & ex.ToString, True)
         Finally
-            bHide = False
+            bServerOkay = False
             nCase = 0
         End Try
     End Sub
@@ -775,7 +775,7 @@ Public Class frmKasseTotal
                 End If
             End If
 
-            cmdAll(False, False)                    ' Läßt dieses Tab auf dem Screen
+            SetAbrechnungsButtons(False, False)                    ' Läßt dieses Tab auf dem Screen
             ' For an invoice with printer choice, billing waits for one of the three printer
             ' buttons, and the billing buttons stay disabled until then.
             If g_cash.AbrechnungsArt = "R" And g_Kasse.WahlPrinterRe Then '  Drucker wählbar
@@ -785,7 +785,7 @@ Public Class frmKasseTotal
             Else
                 Abrechnung(g_cash.AbrechnungsArt, "BON")                'Drucker-Typ
 
-                cmdAll(True, False)
+                SetAbrechnungsButtons(True, False)
             End If
 
         Catch ex As Exception
@@ -800,11 +800,11 @@ Public Class frmKasseTotal
         Dim nSts As Integer
         Dim nMode As Integer
 
-        Dim strKZ As String = "B"                           ' Bar
+        Dim szZahlArt As String = "B"                           ' Bar
         Dim Grant As String = ""
         Dim GrantH As String = ""
         Dim gKey As Integer = 0
-        Dim oKey As Integer = 0
+        Dim nOffeneGerichte As Integer = 0
         Dim nGuests As Integer = 0
 
         dTR = New DataTable
@@ -812,11 +812,11 @@ Public Class frmKasseTotal
             Cursor.Current = Cursors.WaitCursor
 
             ' Card wins over debtor. With neither checked, the type stays "B" for cash.
-            If optZAKarte.Checked = True Then strKZ = "K" Else If optZADeb.Checked = True Then strKZ = "D"
+            If optZAKarte.Checked = True Then szZahlArt = "K" Else If optZADeb.Checked = True Then szZahlArt = "D"
             ' Header fields are joined by "{#}": code 652, machine, staff ID, station, table,
             ' payment type, receipt type, printer and guest count. Example:
             ' "652{#}M1{#}7{#}3{#}12{#}B{#}O{#}BON{#}1".
-            strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & strKZ & "{#}" & CStr(szBonArt) & "{#}" & CStr(szPrinter) & "{#}" & CStr(g_cash.nGuests)
+            strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & szZahlArt & "{#}" & CStr(szBonArt) & "{#}" & CStr(szPrinter) & "{#}" & CStr(g_cash.nGuests)
 
             ' Without clsSR the bill cannot be sent (outside demo mode), so nothing is deleted.
             If clsSR Is Nothing AndAlso Not g_App.Demo Then
@@ -852,9 +852,9 @@ Public Class frmKasseTotal
             ' LoadBestellung returns the number of open main items. 0 means nothing is left to
             ' bill, so the table gets status 1 and the form closes; otherwise the order tab is
             ' shown again.
-            oKey = LoadBestellung()
+            nOffeneGerichte = LoadBestellung()
 
-            If oKey = 0 Then                    ' Tisch abrechnen
+            If nOffeneGerichte = 0 Then                    ' Tisch abrechnen
                 DB.ExecSQLNonQuery("UPDATE stationsdetails SET TischStatus = 1 WHERE StationID=" & CStr(g_Kasse.StationID) & " AND TischName = '" & Replace(g_Kasse.Tisch, "'", "''") & "';", _cT & ".Abrechnung ")
                 DialogResult = DialogResult.OK
                 Me.Close()
@@ -877,50 +877,50 @@ Public Class frmKasseTotal
     Private Sub cmdP0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdP0.Click
         ' "BON", "A5" and "A4" are the printer values sent in the 652 header.
         Abrechnung("R", "BON")                     ' Drucker-Typ
-        cmdAll(True, False)
+        SetAbrechnungsButtons(True, False)
     End Sub
 
     Private Sub cmdP1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdP1.Click
         Abrechnung("R", "A5")                     ' Drucker-Typ
-        cmdAll(True, False)
+        SetAbrechnungsButtons(True, False)
     End Sub
 
     Private Sub cmdP2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdP2.Click
         Abrechnung("R", "A4")                       ' Drucker-Typ
-        cmdAll(True, False)
+        SetAbrechnungsButtons(True, False)
     End Sub
 
     ''' <summary>
-    ''' bWert1 enables the three billing buttons; bWert2 shows the three printer buttons.
+    ''' bAbrechnen enables the three billing buttons; bDruckerWahl shows the three printer buttons.
     ''' </summary>
-    Private Sub cmdAll(ByVal bWert1 As Boolean, ByVal bWert2 As Boolean)
-        cmdRechnung.Enabled = bWert1
-        cmdBon.Enabled = bWert1
-        cmdWithOutBon.Enabled = bWert1
+    Private Sub SetAbrechnungsButtons(ByVal bAbrechnen As Boolean, ByVal bDruckerWahl As Boolean)
+        cmdRechnung.Enabled = bAbrechnen
+        cmdBon.Enabled = bAbrechnen
+        cmdWithOutBon.Enabled = bAbrechnen
 
-        cmdP0.Visible = bWert2
-        cmdP1.Visible = bWert2
-        cmdP2.Visible = bWert2
+        cmdP0.Visible = bDruckerWahl
+        cmdP1.Visible = bDruckerWahl
+        cmdP2.Visible = bDruckerWahl
     End Sub
 
     Private Sub cmdSplit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSplit.Click
         Dim szMessage As String = " können Sie keine Buchungen splitten."
         Dim strData As String = ""
-        Dim bNot As Boolean = False
+        Dim bGesperrt As Boolean = False
 
         Try
             cmdSplit.Enabled = False
 
             If g_App.Demo Then
-                bNot = True
+                bGesperrt = True
                 szMessage = "Im DEMO-Modus" & szMessage
             End If
 
             If Not WLAN.PDAServer_KomplettOkay Then
-                bNot = True
+                bGesperrt = True
                 szMessage = "Außerhalb des WLAN-Bereiches" & szMessage
             End If
-            If bNot = True Then
+            If bGesperrt = True Then
                 MsgBox(szMessage & vbNewLine & vbNewLine & "Begeben Sie sich dazu in den WLAN-Bereich.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, "TOTAL Splitten von Buchungen")
                 cmdSplit.Enabled = True
                 Exit Sub
@@ -965,8 +965,8 @@ Public Class frmKasseTotal
     End Sub
 
     Private Sub TCP_Split_ReceiveData(ByVal sender As System.Object, ByVal _receiveData As System.String) Handles TCP_Split.ReceiveData
-        Dim szM As String = ""                                ' Kontrollnummer der Message aus dem Buffer
-        Dim n1 As Integer = 0                                 ' Long ID des Gerichtes
+        Dim szCode As String = ""                              ' Kontrollnummer der Message aus dem Buffer
+        Dim nEndePos As Integer = 0                           ' Position der Ende-Kennung \R
         Dim szDSKEY As String = ""
         Dim bComp As Boolean = False
         Dim strData() As String = Nothing
@@ -981,31 +981,31 @@ Public Class frmKasseTotal
                 ' Each message ends in the literal two characters backslash and R, not a carriage
                 ' return. Text comparison also matches "\r". Until a terminator arrives, the
                 ' partial data stays in szInMess for the next chunk.
-                n1 = InStr(szInMess, "\R", CompareMethod.Text)
-                If n1 <= 0 Then
+                nEndePos = InStr(szInMess, "\R", CompareMethod.Text)
+                If nEndePos <= 0 Then
                     Exit Do
                 End If
 
-                szM = Mid(szInMess, 1, 3)
-                _szDataStream = Mid(szInMess, 4, n1 - 4)        '  !! jetzt: Länge des Datagramms ohne Code und "\R"
-                ' Worked example: for "679abc\R", n1 is 7, the code is "679", the payload is
+                szCode = Mid(szInMess, 1, 3)
+                _szDataStream = Mid(szInMess, 4, nEndePos - 4)        '  !! jetzt: Länge des Datagramms ohne Code und "\R"
+                ' Worked example: for "679abc\R", nEndePos is 7, the code is "679", the payload is
                 ' "abc", and 8 - 7 - 1 = 0 characters remain in the buffer.
-                szInMess = Microsoft.VisualBasic.Right(szInMess, Microsoft.VisualBasic.Len(szInMess) - n1 - 1)
+                szInMess = Microsoft.VisualBasic.Right(szInMess, Microsoft.VisualBasic.Len(szInMess) - nEndePos - 1)
 
-                Select Case szM
+                Select Case szCode
                     ' "100" reports a server error and ends the connection. "101" is accepted
                     ' without any action.
                     Case "100", "101"
-                        If szM = "100" Then
+                        If szCode = "100" Then
                             Protokoll(" ! ! ! SERVER_SPLITT ANTWORT: Bei der Bearbeitung Ihrer Anfrage löste der Server einen Fehler aus.", False)
                             TCP_Split.Close()
                         End If
                     Case "679"                                                 ' Ende
                         ' The server has finished the split. The connection is closed and the
-                        ' orders are fetched again through clsLB3, whose Complete event runs
+                        ' orders are fetched again through clsLB_Total, whose Complete event runs
                         ' OrdersComplete.
                         TCP_Split.Close()
-                        clsLB3.Start(Me)
+                        clsLB_Total.Start(Me)
                 End Select
             Loop
         Catch ex As Exception
@@ -1014,10 +1014,10 @@ Public Class frmKasseTotal
     End Sub
 
     Private Sub OrdersComplete(ByVal sender As Object, ByVal bComplete As Boolean, ByVal mStationID As Long, ByVal mTischName As String, ByVal mAnzahl As Short)
-        ' Runs when clsLB3 finishes after a split: it redraws the order list from the local table,
+        ' Runs when clsLB_Total finishes after a split: it redraws the order list from the local table,
         ' then stops the loader.
         LoadBestellung()
-        clsLB3.Stopp()
+        clsLB_Total.Stopp()
     End Sub
 
     Private Sub cNUm_InputClose(ByVal nInput As Integer) Handles cNUm.InputClose
