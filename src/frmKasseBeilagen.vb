@@ -9,17 +9,17 @@ Public Class frmKasseBeilagen
   End Property
   Public WriteOnly Property InOptionen() As String
     Set(ByVal Value As String)
-      mAllOptionen = Value
+      mErlaubteBeilagen = Value
     End Set
   End Property
   Public Property OutOption() As String
     Get
-      Return mOption
+      Return mAuswahl
     End Get
     Set(ByVal Value As String)
-      mOption = Value
+      mAuswahl = Value
       ' Setting this also records the starting value. Deactivate raises ChangedBeilagen only when
-      ' the rebuilt mOption differs from it (or from the value it last reported), so callers must
+      ' the rebuilt mAuswahl differs from it (or from the value it last reported), so callers must
       ' set OutOption before the form is shown.
       IncomingData = Value
     End Set
@@ -30,8 +30,8 @@ Public Class frmKasseBeilagen
     End Set
   End Property
 
-  Private mAllOptionen As String
-  Private mOption As String
+  Private mErlaubteBeilagen As String
+  Private mAuswahl As String
   Private mbBeilage As Boolean
   Private mForceUseOne As Boolean = False
   Private IncomingData As String = "" 'Eingehende bzw ausgehende Optionen
@@ -94,7 +94,7 @@ Public Class frmKasseBeilagen
 
   End Sub
 
-  Private Sub frmKasseOptionen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub frmKasseBeilagen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Dim l As Long = Environment.TickCount
     Dim bEnabled As Boolean = False
     Dim i As Integer = 1
@@ -159,10 +159,10 @@ Public Class frmKasseBeilagen
 #Region "Form Deactivate"
   Private Sub frmKasseBeilagen_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
     Try
-      If IncomingData <> mOption Then
-        Call Protokoll(Space(150) & " # # # Änderungen in den Beilagen erkannt => Event auslösen" & vbCrLf & "eingehend " & IncomingData & " =?=  ausgehend " & mOption, False, 0)
-        RaiseEvent ChangedBeilagen(mOption)
-        IncomingData = mOption
+      If IncomingData <> mAuswahl Then
+        Call Protokoll(Space(150) & " # # # Änderungen in den Beilagen erkannt => Event auslösen" & vbCrLf & "eingehend " & IncomingData & " =?=  ausgehend " & mAuswahl, False, 0)
+        RaiseEvent ChangedBeilagen(mAuswahl)
+        IncomingData = mAuswahl
       End If
       ' The Anzeige column is removed from the shared dtBeilagen whenever the form loses focus.
       Call dtBeilagenAddDelView(False)
@@ -307,7 +307,7 @@ Public Class frmKasseBeilagen
 
     Dim freieBeilageFound As DataRow = Nothing
     Dim strPLUsBeilagen As String = ""
-    Dim ArrString() As String
+    Dim aErlaubtePLUs() As String
     Try
       Call Protokoll(Space(100) & " # # #  LoadBeilagenView  # # # " & dtBeilagen.Rows.Count, False, 0)
 
@@ -315,14 +315,14 @@ Public Class frmKasseBeilagen
       ' this, marks from an earlier filter would hide rows from the free-side query below.
       Call dtBeilagenAddDelView(False)
       Call dtBeilagenAddDelView(True)
-      ' mAllOptionen holds the PLUs allowed for the dish, separated by "|".
-      ArrString = Split(mAllOptionen, "|")
+      ' mErlaubteBeilagen holds the PLUs allowed for the dish, separated by "|".
+      aErlaubtePLUs = Split(mErlaubteBeilagen, "|")
       If Len(szWGFilter) > 0 Then bFilter = True
       dtLeft.Rows.Clear()
       Dim im As Short
-      For im = 0 To CType(UBound(ArrString), Short)
+      For im = 0 To CType(UBound(aErlaubtePLUs), Short)
         r1 = Nothing
-        r1 = dtBeilagen.Rows.Find(ArrString(im))
+        r1 = dtBeilagen.Rows.Find(aErlaubtePLUs(im))
         Try
           If r1 IsNot Nothing Then
             bAdd = True
@@ -331,7 +331,7 @@ Public Class frmKasseBeilagen
             End If
             If bAdd Then
               With dtLeft.Rows
-                ' Guards against a PLU listed twice in mAllOptionen, which would otherwise break
+                ' Guards against a PLU listed twice in mErlaubteBeilagen, which would otherwise break
                 ' the PLU primary key.
                 If Not .Contains(r1.Item("PLU")) Then
                   .Add(New Object() {r1.Item("Name"), _
@@ -392,7 +392,7 @@ Public Class frmKasseBeilagen
       Call Protokoll(Space(100) & " bei " & CStr(dtLeft.Rows.Count) & _
                      " Beilagen insgesamt  " & CStr(Environment.TickCount - l) & "  ms", False, 0)
       r1 = Nothing
-      ArrString = Nothing
+      aErlaubtePLUs = Nothing
       r1 = Nothing
       l = Nothing
       r2 = Nothing
@@ -407,15 +407,15 @@ Public Class frmKasseBeilagen
     Dim drToS As DataRow = Nothing
     Dim arBeilagen(), arPLUselected() As String
     Try
-      ' Expects the same "Anzahl*PLU|..." format that pBClose_Click writes. An empty mOption is
+      ' Expects the same "Anzahl*PLU|..." format that pBClose_Click writes. An empty mAuswahl is
       ' skipped because Split would return one empty entry.
-      arBeilagen = Split(mOption, "|")
+      arBeilagen = Split(mAuswahl, "|")
       dtRight.Rows.Clear()
-      If Len(mOption) > 0 Then
+      If Len(mAuswahl) > 0 Then
         For i As Short = 0 To CType(UBound(arBeilagen), Short)
           arPLUselected = Split(arBeilagen(i), "*")
           dr = Nothing
-          ' A PLU missing from dtBeilagen is dropped here. Closing rebuilds mOption from dtRight,
+          ' A PLU missing from dtBeilagen is dropped here. Closing rebuilds mAuswahl from dtRight,
           ' so that PLU also disappears from the outgoing value.
           dr = dtBeilagen.Rows.Find(arPLUselected(1))
           If dr IsNot Nothing Then
@@ -442,18 +442,18 @@ Public Class frmKasseBeilagen
   Private Sub pBClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pBClose.Click
     Dim bHalt As Boolean = True
     Try
-      mOption = ""
-      ' When mbBeilage is False, mOption stays empty. Closing then clears any incoming choice, and
+      mAuswahl = ""
+      ' When mbBeilage is False, mAuswahl stays empty. Closing then clears any incoming choice, and
       ' Deactivate reports a change whenever the incoming value was not empty.
       If mbBeilage Then
         Dim dr As DataRow
         For Each dr In dtRight.Rows
           ' Builds "Anzahl*PLU" pairs joined by "|". For example, 2 of PLU 100 and 1 of PLU 205
           ' give "2*100|1*205" once the trailing "|" is cut.
-          mOption = mOption & dr.Item("Anzahl") & "*" & dr.Item("PLU") & "|"
+          mAuswahl = mAuswahl & dr.Item("Anzahl") & "*" & dr.Item("PLU") & "|"
         Next
-        If Strings.Right(mOption, 1) = "|" Then
-          mOption = Mid(mOption, 1, Len(mOption) - 1)
+        If Strings.Right(mAuswahl, 1) = "|" Then
+          mAuswahl = Mid(mAuswahl, 1, Len(mAuswahl) - 1)
         End If
       End If
 
@@ -477,7 +477,7 @@ Public Class frmKasseBeilagen
     Catch ex As Exception
       Protokoll("frmKasseBeilagen.pBClose_Click " & ex.Message, True, 0)
     Finally
-      Call Protokoll(Space(150) & " # # #   frmKasseBeilagen.pBClose => Auswahl = " & mOption, False, 0)
+      Call Protokoll(Space(150) & " # # #   frmKasseBeilagen.pBClose => Auswahl = " & mAuswahl, False, 0)
       ' This runs in Finally, so an exception above still closes the form.
       If bHalt = True Then Me.Close()
     End Try
@@ -613,8 +613,8 @@ Public Class frmKasseBeilagen
 
   Private Sub SelBeilageToAddOrder(ByVal nAnzahl As Short)
     Dim row As DataRow = Nothing
-    Dim str1 As String = Nothing
-    Dim str2 As String = Nothing
+    Dim szPLU As String = Nothing
+    Dim szName As String = Nothing
 
     Dim index As Short = -1
     Try
@@ -622,14 +622,14 @@ Public Class frmKasseBeilagen
         index = CType(.CurrentCell.RowNumber, Short)
         ' Column 1 of the left grid is the hidden PLU and column 0 is the name, following the
         ' column order set in Datenbindung. Reordering those columns swaps the two values.
-        str1 = CType(.Item(index, 1), String)
-        str2 = CType(.Item(index, 0), String)
+        szPLU = CType(.Item(index, 1), String)
+        szName = CType(.Item(index, 0), String)
       End With
       row = dtRight.NewRow
       row.Item("Anzahl") = nAnzahl
-      row.Item("Name") = nAnzahl & " * " & str2
-      row.Item("PLU") = str1
-      row.Item("OriginalName") = str2
+      row.Item("Name") = nAnzahl & " * " & szName
+      row.Item("PLU") = szPLU
+      row.Item("OriginalName") = szName
       Call AddBeilagenToOrder(row)
 
     Catch ex As Exception
@@ -640,13 +640,13 @@ Public Class frmKasseBeilagen
   End Sub
 
   Private Sub AddBeilagenToOrder(ByVal NewRow As DataRow)
-    Dim tmp As DataRow = Nothing
+    Dim drVorhanden As DataRow = Nothing
     Try
-      tmp = CheckExistBeilagenOrder(CType(NewRow.Item("PLU"), String))
-      If tmp Is Nothing Then
+      drVorhanden = CheckExistBeilagenOrder(CType(NewRow.Item("PLU"), String))
+      If drVorhanden Is Nothing Then
         dtRight.Rows.Add(NewRow)
       Else
-        With tmp
+        With drVorhanden
           ' The PLU key keeps one row per side, so repeated picks add up. Picking 2 and then 3 of
           ' the same side gives Anzahl 5 and the text "5 * " plus the name. Anzahl is a string
           ' column and is converted here.
@@ -662,15 +662,15 @@ Public Class frmKasseBeilagen
   End Sub
 
   Private Function CheckExistBeilagenOrder(ByVal strPLU As String) As DataRow
-    Dim tmp As DataRow = Nothing
+    Dim drVorhanden As DataRow = Nothing
     Try
       ' Returns Nothing for a missing PLU or on any error, and the caller then adds the row as
       ' new.
-      If strPLU IsNot Nothing Then tmp = dtRight.Rows.Find(strPLU)
+      If strPLU IsNot Nothing Then drVorhanden = dtRight.Rows.Find(strPLU)
     Catch ex As Exception
-      tmp = Nothing
+      drVorhanden = Nothing
     Finally
-      CheckExistBeilagenOrder = tmp
+      CheckExistBeilagenOrder = drVorhanden
     End Try
   End Function
 #End Region

@@ -45,7 +45,7 @@ Public Class frmKasseOptionen
         Dim mGes As String = ""
         Dim PLU As String = ""
         Dim nStart As Long = Environment.TickCount
-        Dim dtMwst As New DataTable()
+        Dim dtBeilagenKopie As New DataTable()
         Try
             '------------Design
 
@@ -69,11 +69,11 @@ Public Class frmKasseOptionen
                 .Height = Me.Height - Me.StationPanel.Height
             End With
 
-            dtMwst = GlobaleVars.dtBeilagen.Copy
-            dtMwst.Columns.Add("Auswahl", GetType(Boolean))
-            dtMwst.Columns.Add("Menge", GetType(Integer))
+            dtBeilagenKopie = GlobaleVars.dtBeilagen.Copy
+            dtBeilagenKopie.Columns.Add("Auswahl", GetType(Boolean))
+            dtBeilagenKopie.Columns.Add("Menge", GetType(Integer))
             Dim xRow As DataRow
-            For Each xRow In dtMwst.Rows
+            For Each xRow In dtBeilagenKopie.Rows
                 xRow(3) = False
                 xRow(4) = 1
             Next
@@ -134,7 +134,7 @@ Public Class frmKasseOptionen
 
     Private Sub pBClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pBClose.Click
         Dim lvLine As ListViewItem
-        Dim i As Integer = 0
+        Dim bGefunden As Boolean = False
         Dim bOK As Boolean = True
         Dim mVal As String = " Option "
         Try
@@ -145,7 +145,7 @@ Public Class frmKasseOptionen
             For Each lvLine In lvwOption.Items
                 If lvLine.Selected = True Then
                     mOption = lvLine.Text
-                    i = 1
+                    bGefunden = True
                     Exit For
                 End If
             Next
@@ -154,7 +154,7 @@ Public Class frmKasseOptionen
         Finally
             lvLine = Nothing
             If mForceUseOne Then
-                If i = 0 Then
+                If Not bGefunden Then
                     ' The dialog stays open after either OK or Cancel, and OutOption keeps its
                     ' empty value until a row is selected.
                     MsgBox("Zu diesem Gericht muss eine  " & mVal & "  ausgewählt werden.", vbInformation + vbOKCancel, "Auswahl " & mVal)

@@ -164,7 +164,7 @@ Public Class frmKasseZusatz
         Dim KT As KurzText
         Try
             Dim nIndex As Long
-            Dim nSchrittweite As Long
+            Dim nOffset As Long
             Dim nHigh As Long
             Dim j As Long
 
@@ -174,7 +174,7 @@ Public Class frmKasseZusatz
 
             ' The Collection is 1-based. Button j shows item j + nMin - 1, so nMin = 10 shows
             ' items 10 to 18.
-            nSchrittweite = nMin - 1
+            nOffset = nMin - 1
             nHigh = nMin + 8
             ' With 12 texts and nMin = 10, nHigh becomes 12. Buttons 4 to 9 then stay hidden by
             ' the loop above.
@@ -185,7 +185,7 @@ Public Class frmKasseZusatz
             nMaxButtonNr = CInt(nHigh)
 
             For j = 1 To 9
-                nIndex = j + nSchrittweite
+                nIndex = j + nOffset
                 If nIndex <= cKurzTexte.Count And nIndex >= 1 Then
                     With cmdTxt(CInt(j))
                         KT = CType(cKurzTexte.Item(CObj(nIndex)), KurzText)
