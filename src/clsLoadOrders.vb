@@ -58,7 +58,6 @@ Public Class clsLoadOrders
     Private bStopped As Boolean = False
     Private nStatus As Int32 = 0
     Private _Owner As Form
-    Private fStation As New Form
     Private szInMess As String = ""
     Private g_Out As OutGoing
     Private _szDataStream As String
@@ -205,21 +204,21 @@ Public Class clsLoadOrders
 
     Private Sub Tcp_LoadOrder_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles Tcp_LoadOrder.ReceiveData
         Dim Code As String = ""
-        Dim nPosk As Integer = 0
+        Dim nEndePos As Integer = 0
         Dim szZeile As String = ""
         Try
             ' Text is kept across calls until its \R end marker has arrived.
             szInMess = szInMess & _receiveData
             While szInMess.Length > 0
                 ' mit  F e r t i g  -  M a r k e nach Komplettheit der Übertragung suchen
-                nPosk = InStr(szInMess, "\R", CompareMethod.Text)
-                If nPosk > 0 Then
+                nEndePos = InStr(szInMess, "\R", CompareMethod.Text)
+                If nEndePos > 0 Then
                     Code = Mid(szInMess, 1, 3)
-                    ' Worked example: "651abc\R" gives nPosk 7, code "651" and data Mid(4, 3) =
+                    ' Worked example: "651abc\R" gives nEndePos 7, code "651" and data Mid(4, 3) =
                     ' "abc". The remainder is Right(8 - 7 - 1) = "", which drops the two marker
                     ' characters.
-                    _szDataStream = Mid(szInMess, 4, nPosk - 4)
-                    szInMess = Microsoft.VisualBasic.Right(szInMess, Microsoft.VisualBasic.Len(szInMess) - nPosk - 1)
+                    _szDataStream = Mid(szInMess, 4, nEndePos - 4)
+                    szInMess = Microsoft.VisualBasic.Right(szInMess, Microsoft.VisualBasic.Len(szInMess) - nEndePos - 1)
                 Else
                     'TESTAUSSCHRIFTEN
                     If _Testausschriften = True Then Protokoll(Microsoft.VisualBasic.Space(100) & _cO & ".TCP_LoadOrder.ReceiveData : " _
@@ -282,7 +281,7 @@ Public Class clsLoadOrders
         Dim g As Int32
         Dim lngBestellNummer As Int64
         Dim szPLU As String = "", szSQL_PDA As String = ""
-        Dim mSzBestellung As String
+        Dim szLokaleID As String
         Dim aBestellzeilen() As String = Nothing
         Dim aBestelldaten() As String = Nothing
         Dim aDaten() As String = Nothing
@@ -343,13 +342,13 @@ Public Class clsLoadOrders
                             ' A leading "B" marks a side dish. The letter is not part of the PLU.
                             If Microsoft.VisualBasic.Mid(szPLU, 1, 1) = "B" Then
                                 szPLU = Microsoft.VisualBasic.Mid$(szPLU, 2)
-                                mSzBestellung = aBestelldaten(10)
+                                szLokaleID = aBestelldaten(10)
                                 ' A line that names this machine and a numeric local ID first
                                 ' removes the local row with that ID, then the server's copy is
                                 ' inserted.
-                                If aBestelldaten(9) = g_Kasse.Maschine And IsNumeric(mSzBestellung) Then
+                                If aBestelldaten(9) = g_Kasse.Maschine And IsNumeric(szLokaleID) Then
                                     DB.ExecSQLNonQuery("DELETE FROM bestellungbeilagen WHERE StationID = " & nStationID & _
-                                                       " AND Tisch = '" & SqlText(szTischName) & "' AND ID = " & CLng(mSzBestellung) & ";", _cO & ".LoadOrderInPDA ")
+                                                       " AND Tisch = '" & SqlText(szTischName) & "' AND ID = " & CLng(szLokaleID) & ";", _cO & ".LoadOrderInPDA ")
                                 End If
                                 lngBestellNummer = CLng(aBestelldaten(7))
                                 dtB = DB.ExecSQL("SELECT ID FROM bestellung WHERE SOrderID = " & lngBestellNummer & ";", _cO & ".LoadOrderInPDA ")
@@ -371,12 +370,12 @@ Public Class clsLoadOrders
                                     & SqlZahl(Replace$(aBestelldaten(3), ",", ".")) & ", " & lngBestellNummer & ", " & SqlZahl(aBestelldaten(8)) & ", " _
                                     & SqlZahl(aBestelldaten(10)) & ", " & SqlZahl(aBestelldaten(11)) & ");"
                             Else
-                                mSzBestellung = aBestelldaten(11)
-                                If aBestelldaten(9) = g_Kasse.Maschine And IsNumeric(mSzBestellung) Then
+                                szLokaleID = aBestelldaten(11)
+                                If aBestelldaten(9) = g_Kasse.Maschine And IsNumeric(szLokaleID) Then
                                     DB.ExecSQLNonQuery("DELETE FROM bestellung WHERE StationID = " & nStationID & _
-                                                       " AND Tisch = '" & SqlText(szTischName) & "' AND ID = " & CLng(mSzBestellung) & ";", _cO & ".LoadOrderInPDA ")
+                                                       " AND Tisch = '" & SqlText(szTischName) & "' AND ID = " & CLng(szLokaleID) & ";", _cO & ".LoadOrderInPDA ")
                                     Protokoll("&&&&&&&  DELETE FROM bestellung WHERE StationID = " & nStationID & _
-                                                       " AND Tisch = '" & szTischName & "' AND ID = " & CLng(mSzBestellung) & ";", False, 0)
+                                                       " AND Tisch = '" & szTischName & "' AND ID = " & CLng(szLokaleID) & ";", False, 0)
                                 End If
                                 szSQL_PDA = "INSERT INTO bestellung (PLU, Anzahl, Name, Tisch, StationID, IsSending, SOrderID, Preis, " _
                                     & "Beilage, DiffTag, DiffMin, Druck, Gast, Gang, PersonalID) VALUES ('" _
@@ -448,7 +447,6 @@ Public Class clsLoadOrders
     Private Sub clsLoadOrders_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         Try
             _Owner = Nothing
-            fStation = Nothing
             g_Out = Nothing
             _szDataStream = Nothing
 

@@ -430,13 +430,13 @@ Public Class clsSendOrder
                 ' Success replies separate IDs with "#", failure replies with "*". "12#B7#13"
                 ' touches bestellung 12, bestellungbeilagen 7 and bestellung 13; parts that are
                 ' not numbers are skipped.
-                Dim mCol() As String = Split(szID, sSign)
-                If cLogLevel.LogORDERS Then Protokoll("  clsSendOrder : ankommende DS-Zahl " & mCol.Length & "    Inhalt: " & szID, False, 0)
-                If mCol.Length > 0 Then
-                    For x = 0 To UBound(mCol)
-                        szLog = szLog & Space(60) & "# UPDATEORDERS: abzuarbeitende ID " & mCol(x) & vbCrLf
-                        If Mid(mCol(x), 1, 1) = "B" Then
-                            If Not Long.TryParse(Mid(mCol(x), 2), nID) Then Continue For
+                Dim aIDs() As String = Split(szID, sSign)
+                If cLogLevel.LogORDERS Then Protokoll("  clsSendOrder : ankommende DS-Zahl " & aIDs.Length & "    Inhalt: " & szID, False, 0)
+                If aIDs.Length > 0 Then
+                    For x = 0 To UBound(aIDs)
+                        szLog = szLog & Space(60) & "# UPDATEORDERS: abzuarbeitende ID " & aIDs(x) & vbCrLf
+                        If Mid(aIDs(x), 1, 1) = "B" Then
+                            If Not Long.TryParse(Mid(aIDs(x), 2), nID) Then Continue For
                             If bDelete Then
                                 strSQL = "DELETE FROM bestellungbeilagen " & _
                                   "WHERE ID = " & nID & cE
@@ -445,7 +445,7 @@ Public Class clsSendOrder
                                             "WHERE ID = " & nID & cE
                             End If
                         Else
-                            If Not Long.TryParse(mCol(x), nID) Then Continue For
+                            If Not Long.TryParse(aIDs(x), nID) Then Continue For
                             If bDelete Then
                                 strSQL = "DELETE FROM bestellung WHERE ID = " & nID & cE
                             Else
@@ -477,15 +477,15 @@ Public Class clsSendOrder
     ''' </summary>
     Private Sub SleepIntermittently(ByVal totalTime As Integer)
         ' We want to wait for totalTime milliseconds.
-        Dim Beginn As Integer = 0
+        Dim elapsedTime As Integer = 0
         '-----------------------------------------------------------------------
-        Dim Maximum As Integer = 500    'VB2010
+        Dim sleepInterval As Integer = 500    'VB2010
 
-        While Not bStopped And Beginn < totalTime
+        While Not bStopped And elapsedTime < totalTime
             ' Do something that takes an notable amount of time. 
-            System.Threading.Thread.Sleep(Maximum)
+            System.Threading.Thread.Sleep(sleepInterval)
 
-            Beginn = Beginn + Maximum
+            elapsedTime = elapsedTime + sleepInterval
         End While
     End Sub
 
@@ -501,7 +501,7 @@ Public Class clsSendOrder
     Private Sub TCP_SendOrder_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles TCP_SendOrder.ReceiveData
         Dim InTyp As String = ""
         Dim InInhalt As String = ""
-        Dim InStart As Integer = 0
+        Dim InEnde As Integer = 0
 
         Try
 
@@ -513,13 +513,13 @@ Public Class clsSendOrder
                 ' InStr is 1-based and CompareMethod.Text ignores case, so "\r" also ends a
                 ' message. A reply is a 3-character type, a body and "\R"; for "601B5#7\R" the
                 ' marker is at 8, the body is Mid(4, 4) = "B5#7" and 0 characters remain.
-                InStart = InStr(_InMess, "\R", CompareMethod.Text)
-                If InStart > 0 Then
+                InEnde = InStr(_InMess, "\R", CompareMethod.Text)
+                If InEnde > 0 Then
                     InTyp = Mid(_InMess, 1, 3)
-                    InInhalt = Mid(_InMess, 4, InStart - 4)
+                    InInhalt = Mid(_InMess, 4, InEnde - 4)
 
                     ' Drops the parsed message plus the two marker characters.
-                    _InMess = Right(_InMess, Len(_InMess) - InStart - 1)
+                    _InMess = Right(_InMess, Len(_InMess) - InEnde - 1)
                     If cLogLevel.LogORDERS Then Protokoll(vbCrLf & "clsSendOrder.TCP_SendOrder.ReceiveData Antwort vom Server eingetroffen mit Nummer: " & InTyp & "zu verarbeitende Meldung " & InInhalt, False, 0)
                     Select Case InTyp
                         Case "100"

@@ -95,8 +95,8 @@ Public Class clsSendRechnungen
     End Sub
 
     Private Sub TCPReceiveData(ByVal sender As Object, ByVal _receiveData As String)
-        Dim m_lngPos As Integer = 0
-        Dim m_strSplit() As String = Nothing
+        Dim nEndePos As Integer = 0
+        Dim aFelder() As String = Nothing
         Dim sMeldungsNummer As String = ""
         Dim b As Boolean = False
         Try
@@ -107,23 +107,23 @@ Public Class clsSendRechnungen
             While (szInMess.Length > 0)
                 ' The terminator is the two characters backslash and R; Text comparison also
                 ' matches a lowercase r.
-                m_lngPos = InStr(szInMess, "\R", CompareMethod.Text)
-                If m_lngPos <= 0 Then Exit While
+                nEndePos = InStr(szInMess, "\R", CompareMethod.Text)
+                If nEndePos <= 0 Then Exit While
                 ' Layout is a three-digit code, the payload, then the terminator. For "653A#B#C\R"
                 ' the terminator is at 9, the payload is Mid(4, 5) = "A#B#C", and 10 characters
                 ' are dropped.
                 sMeldungsNummer = Mid(szInMess, 1, 3)
-                _szDataStream = Mid(szInMess, 4, m_lngPos - 4)
-                szInMess = Right(szInMess, Len(szInMess) - m_lngPos - 1)
+                _szDataStream = Mid(szInMess, 4, nEndePos - 4)
+                szInMess = Right(szInMess, Len(szInMess) - nEndePos - 1)
                 If cLogLevel.LogORDERS Then Protokoll(vbNewLine & szM & "Antwort vom Server eingetroffen mit Nummer: " & sMeldungsNummer & vbNewLine & "zu verarbeitende Meldung " & _szDataStream, False, 0)
 
                 Select Case (sMeldungsNummer)
                     Case "100"
                         ' Field 0 is not read; this reply needs at least three '#'-separated
                         ' fields.
-                        m_strSplit = _szDataStream.Split(Chr(35))
-                        _Tisch = UCase(m_strSplit(2))
-                        _Station = UCase(m_strSplit(1))
+                        aFelder = _szDataStream.Split(Chr(35))
+                        _Tisch = UCase(aFelder(2))
+                        _Station = UCase(aFelder(1))
                         ' State is set before the event so handlers reading IsCompleted already
                         ' see the result.
                         _bComplete = False
@@ -138,10 +138,10 @@ Public Class clsSendRechnungen
                         End If
                     Case "653"
                         ' Needs at least four fields; field 3 is the bill number.
-                        m_strSplit = _szDataStream.Split(Chr(35))
-                        _RechnungsID = UCase(m_strSplit(3))
-                        _Tisch = UCase(m_strSplit(2))
-                        _Station = UCase(m_strSplit(1))
+                        aFelder = _szDataStream.Split(Chr(35))
+                        _RechnungsID = UCase(aFelder(3))
+                        _Tisch = UCase(aFelder(2))
+                        _Station = UCase(aFelder(1))
                         _bComplete = True
                         Sub_Complete(True)
                         If cLogLevel.LogORDERS Then
@@ -165,7 +165,7 @@ Public Class clsSendRechnungen
 
     Private Sub SendperTCP()
 
-        Dim b As Boolean = False
+        Dim bSocketException As Boolean = False
         Dim count As Integer = 0
 
         Try
@@ -197,11 +197,11 @@ Public Class clsSendRechnungen
                     Catch SockEx As System.Net.Sockets.SocketException
                         Protokoll(" ! ! ! StartTCPControl : SocketException bei der Verbindungs-Anfrage an den Server " & _
                                  SockEx.Message, False, 0)
-                        b = True
+                        bSocketException = True
                     End Try
 
                     ' One retry only: reconnect and send again; a second failure is just logged.
-                    If b Then
+                    If bSocketException Then
                         ' Lets the UI process pending messages before reconnecting.
                         System.Windows.Forms.Application.DoEvents()
                         Try

@@ -52,17 +52,17 @@ Public Class clsTCP
 #End Region
 
     ''' <summary>
-    ''' Both lock objects are Shared, so every instance uses the same locks. _dummy guards the
+    ''' Both lock objects are Shared, so every instance uses the same locks. _propertySyncObj guards the
     ''' properties. _socketSyncObj serializes Poll, Available, Send and Close across all instances.
     ''' </summary>
-    Private Shared _dummy As New ArrayList
+    Private Shared _propertySyncObj As New ArrayList
     Private Shared _socketSyncObj As New ArrayList
     Private _mySocket As Socket
     Private _packetSize As Integer = 4096
     Private _lineMode As Boolean = True
     Private _eolChar As Char = vbLf
     Private _ascii As New ASCIIEncoding
-    Private _syncObject As System.Windows.Forms.Form
+    Private _ownerForm As System.Windows.Forms.Form
 
     Public Event ReceiveData(ByVal sender As Object, ByVal _receiveData As String)
     Private Delegate Sub RaiseReceive_DelegateObject(ByVal _receiveData As String)
@@ -73,8 +73,8 @@ Public Class clsTCP
     Private Sub Sub_RaiseReceive(ByVal _receiveData As String)
         'Called by Event-Thread from "ReceiveCallBack"
 
-        If _syncObject.InvokeRequired Then
-            _syncObject.Invoke(New RaiseReceive_DelegateObject(AddressOf Sub_RaiseReceive), New Object() {_receiveData})
+        If _ownerForm.InvokeRequired Then
+            _ownerForm.Invoke(New RaiseReceive_DelegateObject(AddressOf Sub_RaiseReceive), New Object() {_receiveData})
         Else
             RaiseEvent ReceiveData(Me, _receiveData)
         End If
@@ -87,8 +87,8 @@ Public Class clsTCP
     ''' </summary>
     Private Sub Sub_RaiseConnected(ByVal _connected As Boolean)
         Try
-            If _syncObject.InvokeRequired Then
-                _syncObject.Invoke(New RaiseConnectedEvent_DelegateObject(AddressOf Sub_RaiseConnected), New Object() {_connected})
+            If _ownerForm.InvokeRequired Then
+                _ownerForm.Invoke(New RaiseConnectedEvent_DelegateObject(AddressOf Sub_RaiseConnected), New Object() {_connected})
             Else
                 RaiseEvent Connected(Me, _connected)
             End If
@@ -100,11 +100,11 @@ Public Class clsTCP
     Private Delegate Sub RaiseExceptionEvent_DelegateObject(ByVal _ex As Exception)
     Private Sub Sub_RaiseException(ByVal _ex As Exception)
         Try
-            If _syncObject.InvokeRequired Then
-                If _syncObject Is Nothing Then
+            If _ownerForm.InvokeRequired Then
+                If _ownerForm Is Nothing Then
                 Else
                     'Called by Event-Thread from "ReceiveCallBack"
-                    _syncObject.Invoke(New RaiseExceptionEvent_DelegateObject(AddressOf Sub_RaiseException), New Object() {_ex})
+                    _ownerForm.Invoke(New RaiseExceptionEvent_DelegateObject(AddressOf Sub_RaiseException), New Object() {_ex})
                 End If
             Else
                 RaiseEvent Exception(Me, _ex)
@@ -117,7 +117,7 @@ Public Class clsTCP
     ''' Call before Connect, because every event is routed through this form.
     ''' </summary>
     Public Sub Start(ByVal Owner As System.Windows.Forms.Form)
-        _syncObject = Owner
+        _ownerForm = Owner
     End Sub
 
     ''' <summary>
@@ -163,21 +163,21 @@ Public Class clsTCP
     ''' </summary>
     Public Sub Connect(ByVal endPoint As System.Net.IPEndPoint)
 
-        Dim dTickCount As Long = Environment.TickCount
+        Dim nStartTicks As Long = Environment.TickCount
 
         Me._mySocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-        Dim _tmpSocket As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+        Dim _probeSocket As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
         Try
-            _tmpSocket.Blocking = False
-            Dim result As IAsyncResult = _tmpSocket.BeginConnect(endPoint, Nothing, _tmpSocket)
+            _probeSocket.Blocking = False
+            Dim result As IAsyncResult = _probeSocket.BeginConnect(endPoint, Nothing, _probeSocket)
             Dim success As Boolean = result.AsyncWaitHandle.WaitOne(1000, False)
             ' The probe socket is closed whatever the outcome and never carries data.
-            _tmpSocket.Close()
+            _probeSocket.Close()
 
             If success Then
                 _mySocket.Connect(endPoint)
-                If cLogLevel.LogWLAN Then Protokoll("nach dem mySocket.connect " & (Environment.TickCount - dTickCount).ToString & "  ms  das Ergebnis ist " & success, False, 0)
+                If cLogLevel.LogWLAN Then Protokoll("nach dem mySocket.connect " & (Environment.TickCount - nStartTicks).ToString & "  ms  das Ergebnis ist " & success, False, 0)
             Else
                 Me._mySocket.Close()
                 Me._mySocket = Nothing
@@ -187,9 +187,9 @@ Public Class clsTCP
 
             ' The time is measured from entry, so it covers probe plus connect. Going over 6000 ms
             ' only shows a message and logs; the connection is kept.
-            If Environment.TickCount - dTickCount > 6000 Then
+            If Environment.TickCount - nStartTicks > 6000 Then
                 MsgBox("Ihr Netzwerk ist sehr langsam und/oder der PDA-Server ist unter der IP  " & endPoint.Address.ToString & "  nicht erreichbar.", MsgBoxStyle.Information + MsgBoxStyle.OkCancel, "Netzwerk-Verbindung")
-                Call Protokoll("Ihr Netzwerk ist sehr langsam und/oder der PDA-Server ist unter der IP  " & endPoint.Address.ToString & "  nicht erreichbar. Verb.zeit betrug " & (Environment.TickCount - dTickCount).ToString & " ms", False, 0)
+                Call Protokoll("Ihr Netzwerk ist sehr langsam und/oder der PDA-Server ist unter der IP  " & endPoint.Address.ToString & "  nicht erreichbar. Verb.zeit betrug " & (Environment.TickCount - nStartTicks).ToString & " ms", False, 0)
             End If
             If Me.IsConnected Then
                 Call Sub_RaiseConnected(True)
@@ -260,14 +260,14 @@ Public Class clsTCP
                 Return returnVal
             End If
 
-            Dim part2 As Integer
+            Dim nAvailable As Integer
             SyncLock _socketSyncObj
                 If _mySocket IsNot Nothing Then
-                    part2 = Me._mySocket.Available
+                    nAvailable = Me._mySocket.Available
                 End If
             End SyncLock
 
-            If returnVal And part2 = 0 Then
+            If returnVal And nAvailable = 0 Then
                 returnVal = False
             Else
                 returnVal = True
@@ -441,12 +441,12 @@ Public Class clsTCP
     ''' </summary>
     Public Property EOLChar() As Char
         Get
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Return Me._eolChar
             End SyncLock
         End Get
         Set(ByVal Value As Char)
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Me._eolChar = Value
             End SyncLock
         End Set
@@ -454,12 +454,12 @@ Public Class clsTCP
 
     Public Property LineMode() As Boolean
         Get
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Return Me._lineMode
             End SyncLock
         End Get
         Set(ByVal Value As Boolean)
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Me._lineMode = Value
             End SyncLock
         End Set
@@ -467,12 +467,12 @@ Public Class clsTCP
 
     Public Property PacketSize() As Integer
         Get
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Return Me._packetSize
             End SyncLock
         End Get
         Set(ByVal Value As Integer)
-            SyncLock _dummy
+            SyncLock _propertySyncObj
                 Me._packetSize = Value
             End SyncLock
         End Set
