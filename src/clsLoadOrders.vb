@@ -310,7 +310,7 @@ Public Class clsLoadOrders
                         Sub_WorkingStatus(1)
 
                         nStationID = CInt(aBestelldaten(1))
-                        szTischName = aBestelldaten(2).ToString()
+                        szTischName = aBestelldaten(2)
 
                         ' Only rows with IsSending above 2 are removed. Loaded rows are written
                         ' with IsSending 4, so earlier loads are replaced while rows at 2 or below
@@ -338,7 +338,7 @@ Public Class clsLoadOrders
 
                             ' Splitting a CR LF stream on CR leaves the LF at the start of the
                             ' next line.
-                            szPLU = CStr(aBestelldaten(0).Trim(CChar(vbLf)))
+                            szPLU = aBestelldaten(0).Trim(CChar(vbLf))
                             ' A leading "B" marks a side dish. The letter is not part of the PLU.
                             If Microsoft.VisualBasic.Mid(szPLU, 1, 1) = "B" Then
                                 szPLU = Microsoft.VisualBasic.Mid$(szPLU, 2)

@@ -41,7 +41,7 @@ Public Class frmKasseBeilagen
   Private OrderItem As ListViewItem
   Private nOrderIndex As Long
   Private bMustCalculate As Boolean = False
-  Private nHeightAbzug As Long = 0
+  Private nHeightAbzug As Integer = 0
 
   Private ArrWG() As Button = {cmdWG0, cmdWG1, cmdWG2, cmdWG3, cmdWG4, cmdWG5, cmdWG6}
   '----------------------------------------------------------------
@@ -76,15 +76,15 @@ Public Class frmKasseBeilagen
         .Top = pButton.Top + pButton.Height
         .Left = 0
         .Width = CInt(240 / _nF)
-        .Height = CInt(Me.Height - nHeightAbzug)
-        .Font = New Font("Tahoma", CType(WLAN.ListFontSize, Single), FontStyle.Regular)
+        .Height = Me.Height - nHeightAbzug
+        .Font = New Font("Tahoma", WLAN.ListFontSize, FontStyle.Regular)
       End With
       With GEAuswahl
         .Top = GEBeilagen.Top
         ' The right grid starts where the left grid ends, and both have the same width.
         .Left = CInt(240 / _nF)
         .Width = CInt(240 / _nF)
-        .Height = CInt(Me.Height - nHeightAbzug)
+        .Height = Me.Height - nHeightAbzug
         .Font = GEBeilagen.Font
       End With
 
@@ -116,7 +116,7 @@ Public Class frmKasseBeilagen
             ' The caption is cut to 15 characters, while Tag keeps the full group name used as the
             ' filter value.
             .Text = Mid(sg, 1, 15)
-            .Tag = CObj(sg)
+            .Tag = sg
             .Visible = True
             .Refresh()
             i += 1
@@ -127,7 +127,7 @@ Public Class frmKasseBeilagen
         If .Columns.Contains("Anzeige") = False Then
           Using myC As DataColumn = New DataColumn("Anzeige")
             myC.DataType = GetType(Boolean)
-            myC.DefaultValue = CObj(False)
+            myC.DefaultValue = False
             .Columns.Add(myC)
           End Using
         End If
@@ -682,7 +682,7 @@ Public Class frmKasseBeilagen
         If .Contains("Anzeige") = False Then
           Using col As DataColumn = New DataColumn("Anzeige")
             col.DataType = GetType(Boolean)
-            col.DefaultValue = CObj(False)
+            col.DefaultValue = False
             .Add(col)
           End Using
         End If

@@ -189,7 +189,7 @@ Public Class frmKasseFreierArtikel
             If Not IsNumeric(cmbMwst.Text) Then
                 MsgBox("Die Mwst.-Angabe muss numerisch sein.")
                 ' Resets the box to 16 and keeps the focus here until a number is entered.
-                cmbMwst.Text = CStr(16)
+                cmbMwst.Text = "16"
                 cmbMwst.Focus()
             Else
                 If bTxtMwstChanged Then

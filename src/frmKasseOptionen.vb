@@ -12,7 +12,7 @@ Public Class frmKasseOptionen
     Private mbBeilage As Boolean
     Private mForceUseOne As Boolean = True
     Private nButton As Integer = 0
-    Private cWG As Color = System.Drawing.Color.FromArgb(CType(239, Byte), CType(229, Byte), CType(206, Byte))
+    Private cWG As Color = System.Drawing.Color.FromArgb(239, 229, 206)
 
 
     Public WriteOnly Property ForceUseOne() As Boolean
@@ -49,7 +49,7 @@ Public Class frmKasseOptionen
         Try
             '------------Design
 
-            Me.StationPanel.BackColor = System.Drawing.Color.FromArgb(CType(75, Byte), CType(91, Byte), CType(151, Byte))
+            Me.StationPanel.BackColor = System.Drawing.Color.FromArgb(75, 91, 151)
             Me.lvwOption.Font = New System.Drawing.Font("Tahoma", GlobaleVars.WLAN.ListFontSize, System.Drawing.FontStyle.Regular)
             Me.pBClose.Image = My.Resources.cmdBeilagen
             Me.LblHeadTitel.Text = "Optionen auswählen ..."

@@ -692,7 +692,7 @@ Public Class frmKasseTotal
             If WLAN IsNot Nothing Then
                 nCase = 1
                 nCase = 1
-                bServerOkay = CBool(WLAN.PDAServer_KomplettOkay)
+                bServerOkay = WLAN.PDAServer_KomplettOkay
                 nCase = 1
             End If
             ' A pending printer choice keeps the billing buttons off (StartTotalSend), and a split
@@ -816,7 +816,7 @@ Public Class frmKasseTotal
             ' Header fields are joined by "{#}": code 652, machine, staff ID, station, table,
             ' payment type, receipt type, printer and guest count. Example:
             ' "652{#}M1{#}7{#}3{#}12{#}B{#}O{#}BON{#}1".
-            strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & szZahlArt & "{#}" & CStr(szBonArt) & "{#}" & CStr(szPrinter) & "{#}" & CStr(g_cash.nGuests)
+            strData = "652{#}" & g_Kasse.Maschine & "{#}" & CStr(g_Kasse.PersonalID) & "{#}" & CStr(g_Kasse.StationID) & "{#}" & g_Kasse.Tisch & "{#}" & szZahlArt & "{#}" & szBonArt & "{#}" & szPrinter & "{#}" & CStr(g_cash.nGuests)
 
             ' Without clsSR the bill cannot be sent (outside demo mode), so nothing is deleted.
             If clsSR Is Nothing AndAlso Not g_App.Demo Then
@@ -1022,7 +1022,7 @@ Public Class frmKasseTotal
 
     Private Sub cNUm_InputClose(ByVal nInput As Integer) Handles cNUm.InputClose
         ' The count from the number pad becomes the guest field of the 652 message.
-        g_cash.nGuests = CInt(nInput)
+        g_cash.nGuests = nInput
         StartTotalSend()
     End Sub
 

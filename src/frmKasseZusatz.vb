@@ -163,13 +163,13 @@ Public Class frmKasseZusatz
     Private Sub LoadButton(ByVal nMin As Short)
         Dim KT As KurzText
         Try
-            Dim nIndex As Long
-            Dim nOffset As Long
-            Dim nHigh As Long
-            Dim j As Long
+            Dim nIndex As Integer
+            Dim nOffset As Integer
+            Dim nHigh As Integer
+            Dim j As Integer
 
             For j = 1 To 9
-                cmdTxt(CInt(j)).Visible = False
+                cmdTxt(j).Visible = False
             Next
 
             ' The Collection is 1-based. Button j shows item j + nMin - 1, so nMin = 10 shows
@@ -182,13 +182,13 @@ Public Class frmKasseZusatz
             nMinButtonNr = nMin
             ' UpDownClick uses this as the last item actually shown to find the start of the next
             ' page.
-            nMaxButtonNr = CInt(nHigh)
+            nMaxButtonNr = nHigh
 
             For j = 1 To 9
                 nIndex = j + nOffset
                 If nIndex <= cKurzTexte.Count And nIndex >= 1 Then
-                    With cmdTxt(CInt(j))
-                        KT = CType(cKurzTexte.Item(CObj(nIndex)), KurzText)
+                    With cmdTxt(j)
+                        KT = CType(cKurzTexte.Item(nIndex), KurzText)
                         .Tag = KT
                         .Text = KT.KTexte
                         .Visible = True
