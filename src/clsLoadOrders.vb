@@ -228,7 +228,7 @@ Public Class clsLoadOrders
                 End If
 
                 ' damit es nicht mehr im Finally abgezogen wird
-                szZeile = "" & vbNewLine & " # PDAORDER: Antwort vom Server eingetroffen mit Nummer: " & Code & vbNewLine & "zu verarbeitende Meldung " & szInMess
+                szZeile = vbNewLine & " # PDAORDER: Antwort vom Server eingetroffen mit Nummer: " & Code & vbNewLine & "zu verarbeitende Meldung " & szInMess
 
                 Select Case Code
                     Case "100"
@@ -288,7 +288,6 @@ Public Class clsLoadOrders
 
         szTischName = ""
         nStationID = 0
-        dtB = New DataTable
         nAnzahl = 0
         Try
             If Microsoft.VisualBasic.Len(strEingehendeDaten) = 0 Then Exit Sub

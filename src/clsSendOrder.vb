@@ -192,7 +192,7 @@ Public Class clsSendOrder
         ' copied to _nRecords.
         Dim nRecords As Integer = 0
 
-        Dim tblBestellung As New DataTable
+        Dim tblBestellung As DataTable
 
         Dim ColBeilagen As String
         Dim ColBeilagenAnzahl As Short = 0

@@ -33,8 +33,7 @@ Public Class clsSendRechnungen
     Private Sub Sub_Complete(ByVal bComplete As Boolean)
         If _Owner.InvokeRequired Then
             Dim d As New Complete_DelegateObject(AddressOf Sub_Complete)
-            Dim A() As Object = {bComplete}
-            _Owner.Invoke(d, A)
+            _Owner.Invoke(d, New Object() {bComplete})
         Else
             RaiseEvent Complete(Me, bComplete)
         End If
@@ -166,7 +165,6 @@ Public Class clsSendRechnungen
     Private Sub SendperTCP()
 
         Dim bSocketException As Boolean = False
-        Dim count As Integer = 0
 
         Try
 

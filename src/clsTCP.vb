@@ -376,8 +376,6 @@ Public Class clsTCP
                 ReDim Preserve buffer(readBytes - 1)
                 Dim data As String = System.Text.Encoding.Default.GetString(buffer, 0, readBytes)
 
-                Dim receiveData(0) As Object
-
                 If Me._lineMode Then
                     Dim chars() As Char = {Me.EOLChar}
                     Dim dataGroups() As String = data.Split(chars)
@@ -385,26 +383,22 @@ Public Class clsTCP
 
                     For i = 0 To dataGroups.Length - 1
                         If i = dataGroups.Length - 1 Then
-                            receiveData(0) = dataGroups(i)
+                            Call Sub_RaiseReceive(dataGroups(i))
                         Else
-                            receiveData(0) = dataGroups(i) & Me.EOLChar
+                            Call Sub_RaiseReceive(dataGroups(i) & Me.EOLChar)
                         End If
-                        Call Sub_RaiseReceive(receiveData(0).ToString)
 
                     Next
 
                 Else
-                    receiveData(0) = data
-                    Call Sub_RaiseReceive(receiveData(0).ToString)
+                    Call Sub_RaiseReceive(data)
                 End If
 
             End If
 
             ' Once the socket no longer reports connected, the loop ends and is not re-armed.
             If Not Me.IsConnected Then
-                Dim cbData(0) As Object
-                cbData(0) = False
-                Call Sub_RaiseConnected(cbData(0))
+                Call Sub_RaiseConnected(False)
                 Exit Sub
             End If
 

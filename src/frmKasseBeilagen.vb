@@ -95,11 +95,9 @@ Public Class frmKasseBeilagen
   End Sub
 
   Private Sub frmKasseBeilagen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    Dim l As Long = Environment.TickCount
     Dim bEnabled As Boolean = False
     Dim i As Integer = 1
 
-    bEnabled = False
     Dim Buttons() As Button = {cmdWG0, cmdWG1, cmdWG2, cmdWG3, cmdWG4, cmdWG5, cmdWG6}
     Try
       If bShowAllMemoryTests Then Call MemoryTest(True, _cB)
@@ -303,10 +301,8 @@ Public Class frmKasseBeilagen
     Dim bAdd As Boolean
 
     Dim r1 As DataRow
-    Dim r2 As DataRow
 
     Dim freieBeilageFound As DataRow = Nothing
-    Dim strPLUsBeilagen As String = ""
     Dim aErlaubtePLUs() As String
     Try
       Call Protokoll(Space(100) & " # # #  LoadBeilagenView  # # # " & dtBeilagen.Rows.Count, False, 0)
@@ -321,7 +317,6 @@ Public Class frmKasseBeilagen
       dtLeft.Rows.Clear()
       Dim im As Short
       For im = 0 To CType(UBound(aErlaubtePLUs), Short)
-        r1 = Nothing
         r1 = dtBeilagen.Rows.Find(aErlaubtePLUs(im))
         Try
           If r1 IsNot Nothing Then
@@ -393,9 +388,6 @@ Public Class frmKasseBeilagen
                      " Beilagen insgesamt  " & CStr(Environment.TickCount - l) & "  ms", False, 0)
       r1 = Nothing
       aErlaubtePLUs = Nothing
-      r1 = Nothing
-      l = Nothing
-      r2 = Nothing
       freieBeilageFound = Nothing
 
     End Try
@@ -414,7 +406,6 @@ Public Class frmKasseBeilagen
       If Len(mAuswahl) > 0 Then
         For i As Short = 0 To CType(UBound(arBeilagen), Short)
           arPLUselected = Split(arBeilagen(i), "*")
-          dr = Nothing
           ' A PLU missing from dtBeilagen is dropped here. Closing rebuilds mAuswahl from dtRight,
           ' so that PLU also disappears from the outgoing value.
           dr = dtBeilagen.Rows.Find(arPLUselected(1))

@@ -46,7 +46,7 @@ Public Class frmKasseFreierArtikel
 #End Region
 
     Private Sub frmKasseFreierArtikel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim objVal As New Object
+        Dim objVal As Object
 
         'Combo-, Drucker- und Mwst-Namensbox mit Werten füllen
         With cmbArtikel
@@ -156,7 +156,7 @@ Public Class frmKasseFreierArtikel
     End Sub
 
     Private Sub cmbArtikel_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbArtikel.LostFocus
-        Dim objVal As New Object
+        Dim objVal As Object
 
         If cmbArtikel.Text = "" Then
             MsgBox("Sie müssen die Auslage bzw. den freien Artikel benennen.")
@@ -180,7 +180,7 @@ Public Class frmKasseFreierArtikel
     End Sub
 
     Private Sub cmbMwst_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbMwst.LostFocus
-        Dim objVal As New Object
+        Dim objVal As Object
 
         If cmbMwst.Text = "" Then
             MsgBox("Sie müssen einen Wert für die Mwst. angeben.")

@@ -40,12 +40,8 @@ Public Class frmKasseOptionen
 
     Private Sub frmKasseOptionen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim oFormAddValues As ListViewItem
-        Dim nCount As Integer = 0
         Dim i As Integer = 0
-        Dim mGes As String = ""
-        Dim PLU As String = ""
-        Dim nStart As Long = Environment.TickCount
-        Dim dtBeilagenKopie As New DataTable()
+        Dim dtBeilagenKopie As DataTable
         Try
             '------------Design
 

@@ -82,10 +82,8 @@ Public Class frmKasseTotal
         Dim nTabIndex As Integer = 0
         Dim fntX As Font = New Font("Tahoma", WLAN.ListFontSize, FontStyle.Regular)
         Dim nW(3) As Integer
-        Dim szKey As String = ""
         Dim szSQL As String
 
-        Dim lPDAID As Long                            '  Erfordert Privilege P_Ka
         Dim nAltInRechnung As Int16
         Dim nNeuInRechnung As Int16
         Dim bNurGast As Boolean
@@ -279,7 +277,7 @@ Public Class frmKasseTotal
     Private Function LoadBestellung() As Integer            ' Holt alle Bestellungen des aktuellen Tisches
         ' Lists open, not cancelled items of the table, each main item followed by its side
         ' dishes. Returns the count of main items only, or 0 after an error.
-        Dim mdtR As New DataTable
+        Dim mdtR As DataTable
         Dim mdR As DataRow
         Dim nCounter As Integer = 0
         Dim t1 As Long = Environment.TickCount
@@ -331,7 +329,7 @@ Public Class frmKasseTotal
     End Function
 
     Private Sub LoadBeilagen(ByVal BOID As Long, ByVal kzBR As String)        ' Holt alle Beilagen der Aktuellen BestellID
-        Dim mdtR As New DataTable
+        Dim mdtR As DataTable
         Dim mdR As DataRow
         Dim szSQL As String
 
@@ -366,7 +364,7 @@ Public Class frmKasseTotal
     ''' </summary>
     Private Function LoadRechnung() As Integer                  ' Holt alle Positionen der aktuellen Rechnung
         Dim strSQL As String
-        Dim mdtR As New DataTable
+        Dim mdtR As DataTable
         Dim mdR As DataRow
         Dim nCounter As Integer = 0
         Dim t1 As Long = Environment.TickCount
@@ -691,9 +689,7 @@ Public Class frmKasseTotal
         Try
             If WLAN IsNot Nothing Then
                 nCase = 1
-                nCase = 1
                 bServerOkay = WLAN.PDAServer_KomplettOkay
-                nCase = 1
             End If
             ' A pending printer choice keeps the billing buttons off (StartTotalSend), and a split
             ' candidate of one portion keeps Split off (SplitDatenBereitstellen).
@@ -796,18 +792,10 @@ Public Class frmKasseTotal
     Private Sub Abrechnung(ByVal szBonArt As String, Optional ByVal szPrinter As String = "BON")
         Dim strData As String = ""
         Dim dTR As DataTable
-        Dim nAnz As Integer
-        Dim nSts As Integer
-        Dim nMode As Integer
 
         Dim szZahlArt As String = "B"                           ' Bar
-        Dim Grant As String = ""
-        Dim GrantH As String = ""
-        Dim gKey As Integer = 0
         Dim nOffeneGerichte As Integer = 0
-        Dim nGuests As Integer = 0
 
-        dTR = New DataTable
         Try
             Cursor.Current = Cursors.WaitCursor
 
@@ -831,7 +819,6 @@ Public Class frmKasseTotal
             For Each mdr As DataRow In dTR.Rows
                 strData &= vbNewLine
                 strData &= mdr("SOrderID") & "{#}"
-                nAnz = nAnz + 1
 
                 If Len(mdr(1)) > 0 Then                                                             ' Beilage vorhanden
                     DB.ExecSQLNonQuery("DELETE FROM BestellungBeilagen WHERE StationID=" & CStr(g_Kasse.StationID) & " " & "AND Tisch='" & Replace(g_Kasse.Tisch, "'", "''") & "' AND BeilageZurOrderID=" & mdr("ID") & ";", _cT & ".Abrechnung ")
@@ -967,11 +954,6 @@ Public Class frmKasseTotal
     Private Sub TCP_Split_ReceiveData(ByVal sender As System.Object, ByVal _receiveData As System.String) Handles TCP_Split.ReceiveData
         Dim szCode As String = ""                              ' Kontrollnummer der Message aus dem Buffer
         Dim nEndePos As Integer = 0                           ' Position der Ende-Kennung \R
-        Dim szDSKEY As String = ""
-        Dim bComp As Boolean = False
-        Dim strData() As String = Nothing
-        Dim nCount As Integer = 0
-        Dim nSplit As Int16 = 0
 
         Try
             ' Data can arrive split across chunks, or with several messages in one chunk. It is

@@ -311,7 +311,7 @@ Public Class frmKasseZusatz
     End Sub
 
     Private Sub KurzTextClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim KT As KurzText = Nothing
+        Dim KT As KurzText
         KT = CType(CType(sender, Button).Tag, KurzText)
         ' The button shows the short text but appends the long text, always with a leading space.
         txtZusatz.Text &= " " & KT.LTexte
