@@ -241,13 +241,13 @@ Public Class clsSendOrder
                 strRecords = strRecords & Brow("Tisch") & "{#}"
                 strRecords = strRecords & Brow("Gast") & "{#}"
 
-                strRecords = strRecords & Brow("PLU").ToString & "{#}"                           ' #003
-                strRecords = strRecords & Brow("Anzahl").ToString & "{#}"                       ' #004
-                strRecords = strRecords & Brow("Name").ToString & "{#}"                         ' #005
+                strRecords = strRecords & Brow("PLU").ToString & "{#}"
+                strRecords = strRecords & Brow("Anzahl").ToString & "{#}"
+                strRecords = strRecords & Brow("Name").ToString & "{#}"
                 strRecords = strRecords & "{#}"
-                strRecords = strRecords & Brow("PersonalID").ToString & "{#}"                   ' #006
+                strRecords = strRecords & Brow("PersonalID").ToString & "{#}"
                 strRecords = strRecords & "{#}" '{#}{#}
-                strRecords = strRecords & Brow("Preis") & "{#}"                               ' #011
+                strRecords = strRecords & Brow("Preis") & "{#}"
                 strRecords = strRecords & Brow("Steuersatz") & "{#}"
                 strRecords = strRecords & Brow("Drucker") & "{#}"
                 strRecords = strRecords & "{#}"
@@ -295,15 +295,15 @@ Public Class clsSendOrder
 
                 ' The "B" prefix marks a side-dish record; UpdateOrder likewise routes IDs
                 ' starting with "B" to bestellungbeilagen.
-                strRecords = strRecords & "B" & Brow("PLU").ToString & "{#}"                          ' #003
-                strRecords = strRecords & Brow("Anzahl").ToString & "{#}"                             ' #004
-                strRecords = strRecords & Brow("Name").ToString & "{#}"                         ' #005)
+                strRecords = strRecords & "B" & Brow("PLU").ToString & "{#}"
+                strRecords = strRecords & Brow("Anzahl").ToString & "{#}"
+                strRecords = strRecords & Brow("Name").ToString & "{#}"
                 strRecords = strRecords & "{#}"
                 strRecords = strRecords & Brow("PersonalID").ToString & "{#}"
                 '--------------------------------------------------------------------------
                 strRecords = strRecords & "{#}" '{#}{#}
-                strRecords = strRecords & Brow("BeilageZurOrderID") & "{#}"                                       ' #007
-                strRecords = strRecords & Brow("ID") & "{#}"                                       ' #008
+                strRecords = strRecords & Brow("BeilageZurOrderID") & "{#}"
+                strRecords = strRecords & Brow("ID") & "{#}"
                 strRecords = strRecords & Brow("MengeOrderID") & "{#}"
                 strRecords = strRecords & Brow("InRabatt") & "{#}"
                 strRecords = strRecords & Brow("RabattArt") & "{#}"

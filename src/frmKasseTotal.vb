@@ -835,7 +835,7 @@ Public Class frmKasseTotal
                 clsSR.OutgoingData = strData
             End If
 
-            LoadRechnung()                                  ' onString)
+            LoadRechnung()
             ' LoadBestellung returns the number of open main items. 0 means nothing is left to
             ' bill, so the table gets status 1 and the form closes; otherwise the order tab is
             ' shown again.
@@ -908,7 +908,7 @@ Public Class frmKasseTotal
                 szMessage = "Außerhalb des WLAN-Bereiches" & szMessage
             End If
             If bGesperrt = True Then
-                MsgBox(szMessage & vbNewLine & vbNewLine & "Begeben Sie sich dazu in den WLAN-Bereich.", MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, "TOTAL Splitten von Buchungen")
+                MsgBox(szMessage & vbNewLine & vbNewLine & messWLAN, MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, "TOTAL Splitten von Buchungen")
                 cmdSplit.Enabled = True
                 Exit Sub
             End If
