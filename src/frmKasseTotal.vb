@@ -277,7 +277,7 @@ Public Class frmKasseTotal
     Private Function LoadBestellung() As Integer            ' Holt alle Bestellungen des aktuellen Tisches
         ' Lists open, not cancelled items of the table, each main item followed by its side
         ' dishes. Returns the count of main items only, or 0 after an error.
-        Dim mdtR As DataTable
+        Dim mdtR As New DataTable
         Dim mdR As DataRow
         Dim nCounter As Integer = 0
         Dim t1 As Long = Environment.TickCount
@@ -364,7 +364,7 @@ Public Class frmKasseTotal
     ''' </summary>
     Private Function LoadRechnung() As Integer                  ' Holt alle Positionen der aktuellen Rechnung
         Dim strSQL As String
-        Dim mdtR As DataTable
+        Dim mdtR As New DataTable
         Dim mdR As DataRow
         Dim nCounter As Integer = 0
         Dim t1 As Long = Environment.TickCount
