@@ -197,16 +197,16 @@ Partial Public Class frmKasse
         Dim drArtikel As DataRow = Nothing
         Dim oGerichtOrderExistBefore As clsOrder 'Sammelgericht 
         Dim oGerichtOrder As clsOrder 'Sammelgericht
-        Dim sArtikelGerichte As String = ""
         Dim sGewaehlteOption As String = ""
+        Dim sMoeglicheOptionen As String = ""
         Dim llPID As Long = 0
 
-        Dim bCleanUp As Boolean = False
+        Dim bZurBestellungWechseln As Boolean = False
         Try
             If Len(strPLU) = 0 Then Exit Sub
             ' This is read before booking. If it is false, the form switches to the first tab
             ' after booking.
-            bCleanUp = Not WLAN.ChangeOne
+            bZurBestellungWechseln = Not WLAN.ChangeOne
             Call Protokoll("ArtikelClick mit PLU " & strPLU & "  BeilagenZwang ? " & bBeilagenZwang & "   Optionen ? " & bOptionenExist, False, 0)
             nTimeArtikelKlick = Environment.TickCount
             ' A non-numeric quantity box leaves the default of 1.
@@ -245,12 +245,12 @@ Partial Public Class frmKasse
                 'Nur Option
                 If bOptionenExist Then
                     If Not IsDBNull(drArtikel.Item("ArtikelOption")) Then
-                        sGewaehlteOption = Trim(CStr(drArtikel.Item("ArtikelOption")))
-                        If Len(sGewaehlteOption) > 0 Then
-                            Call Protokoll(Space(30) & "KASSE.cmdEnter Artikel mit Optionen " & sGewaehlteOption, False, 0)
-                            sArtikelGerichte = sGewaehlteOption
+                        sMoeglicheOptionen = Trim(CStr(drArtikel.Item("ArtikelOption")))
+                        If Len(sMoeglicheOptionen) > 0 Then
+                            Call Protokoll(Space(30) & "KASSE.cmdEnter Artikel mit Optionen " & sMoeglicheOptionen, False, 0)
+                            sGewaehlteOption = sMoeglicheOptionen
                             Dim froKO As frmKasseOptionen = Me.frmKO
-                            froKO.InOptionen = sGewaehlteOption
+                            froKO.InOptionen = sMoeglicheOptionen
                             Cursor.Current = Cursors.Default
                             ' OutOption is cleared before showing the form. A dialog that sets
                             ' nothing therefore leaves the order with an empty option string, not
@@ -264,12 +264,12 @@ Partial Public Class frmKasse
                             Call Protokoll("---------------------  nach ShowDialog Optionen  -----------------", False, 0)
                             ' Anders als bei Beilage hier
                             ' Wir speichern jetzt schon, da 2 Hauptgerichte auswählbar
-                            sArtikelGerichte = froKO.OutOption
+                            sGewaehlteOption = froKO.OutOption
                             froKO = Nothing
                         End If
                     End If
                 End If
-                Call Protokoll(Space(30) & " zum Artikel gewählte Optionen " & sArtikelGerichte, False, 0)
+                Call Protokoll(Space(30) & " zum Artikel gewählte Optionen " & sGewaehlteOption, False, 0)
                 With oGerichtOrder
                     ' Single quotes in the name are doubled here, so the stored Name is already in
                     ' SQL literal form.
@@ -278,7 +278,7 @@ Partial Public Class frmKasse
                     .IsBeilage = False 'Is wahr ==> frnBeilagen ==> Drucker = 5 ==> In Order ID ist Hauptgericht sichtbar
                     .MoeglicheBeilagen = drArtikel.Item(3).ToString
                     .GewaehlteBeilagen = ""
-                    .GewaehlteOption = sArtikelGerichte
+                    .GewaehlteOption = sGewaehlteOption
                     .MengeOrderID = nMengeOrderID
                     .Gast = g_Kasse.Gast
                     ' Guest 0 is booked as guest 1.
@@ -318,7 +318,7 @@ Partial Public Class frmKasse
                 End If
             End If
             orderColl = Nothing
-            If bCleanUp Then
+            If bZurBestellungWechseln Then
                 Me.TabControl1.SelectedIndex = 0
             End If
         Catch ex As Exception
@@ -328,25 +328,25 @@ Partial Public Class frmKasse
             oGerichtOrder = Nothing
             oGerichtOrderExistBefore = Nothing
             drArray = Nothing
+            sMoeglicheOptionen = Nothing
             sGewaehlteOption = Nothing
-            sArtikelGerichte = Nothing
         End Try
     End Sub
 #End Region
 
 #Region "-------------- Gruppen ---------------"
     Private Sub GruppeClick(ByVal nButtonIndex As Integer)
-        Dim Pfeile As Pfeil = CType(Me.cmdPageGroups.Controls(0), Pfeil)
+        Dim PfeilUpG As Pfeil = CType(Me.cmdPageGroups.Controls(0), Pfeil)
         Try
             ' The button index counts from the visible page. The arrow control's GroupIndex adds
             ' the page offset, and the shortcut page is reset to 0.
-            GroupIndex = nButtonIndex + Pfeile.GroupIndex
+            GroupIndex = nButtonIndex + PfeilUpG.GroupIndex
             nShortCutPageNumber = 0
             Call LoadShortCuts(GroupIndex, 0)
         Catch ex As Exception
             Call Protokoll("KASSE.GruppeClick " & ex.Message, True, 0)
         Finally
-            Pfeile = Nothing
+            PfeilUpG = Nothing
         End Try
     End Sub
 #End Region
@@ -401,9 +401,9 @@ Partial Public Class frmKasse
     End Sub
 
 
-    Private Sub LoadShortCuts(ByVal GruppenIndex As Integer, ByVal ButtonIndex As Integer)
+    Private Sub LoadShortCuts(ByVal GruppenIndex As Integer, ByVal nPageIndex As Integer)
         Dim Asplit(3) As String
-        ' There are 32 buttons per page, so ButtonIndex must be 0 to 7. For example, ButtonIndex 2
+        ' There are 32 buttons per page, so nPageIndex must be 0 to 7. For example, nPageIndex 2
         ' loads Number 64 to 95, and Number 70 lands on Artikel(6).
         Dim nStart() As Integer = {0, 32, 64, 96, 128, 160, 192, 224}
         Dim dtShortCuts As New DataTable
@@ -428,9 +428,9 @@ Partial Public Class frmKasse
                 End With
             Next
 
-            dtShortCuts = DB.ExecSQL("SELECT * FROM ShortCut WHERE GroupNumber = " & GruppenIndex & " AND Number >= " & nStart(ButtonIndex) & " AND Number <= " & nStart(ButtonIndex) + 31 & " ORDER BY Number;", "KASSELoadShortCuts")
+            dtShortCuts = DB.ExecSQL("SELECT * FROM ShortCut WHERE GroupNumber = " & GruppenIndex & " AND Number >= " & nStart(nPageIndex) & " AND Number <= " & nStart(nPageIndex) + 31 & " ORDER BY Number;", "KASSELoadShortCuts")
             For Each drShortCut In dtShortCuts.Rows
-                With Artikel(CInt(drShortCut.Item(1)) - nStart(ButtonIndex))
+                With Artikel(CInt(drShortCut.Item(1)) - nStart(nPageIndex))
                     bOption = False
                     .Gericht = drShortCut.Item(2).ToString
                     .PLU = drShortCut.Item(3).ToString
@@ -469,7 +469,7 @@ Partial Public Class frmKasse
         Dim fRabatt As frmKasseRabatt
         Dim nValue As Integer = 0 '0 = Ohne Rabatt  1 =  Betrag  2 = Pozentsatz
         Dim nMode As Int16 '0 = Totalpreis   1 = Mehrwertsteuer
-        Dim sAliasDB As String = "bestellung"
+        Dim sTabelle As String = "bestellung"
         Dim sRabattRec As String = ""
         Try
             ' Demo mode and missing discount rights both end the click before any dialog opens.
@@ -487,7 +487,7 @@ Partial Public Class frmKasse
                 If .SelectedIndices.Count = 0 Then Exit Sub
                 ' Side dishes live in bestellungbeilagen, so the update goes to that table.
                 If SelOrder.IsBeilage Then
-                    sAliasDB = "bestellungbeilagen"
+                    sTabelle = "bestellungbeilagen"
                 End If
             End With
             fRabatt = New frmKasseRabatt
@@ -506,7 +506,7 @@ Partial Public Class frmKasse
                 Me.lvwOrder.Items(g_Last.lvwIndex).SubItems(2).Text = sRabattRec
                 ' A decimal comma becomes a point so the SQL literal parses. For example, 2,5 is
                 ' written as 2.5.
-                DB.ExecSQLNonQuery("UPDATE " & sAliasDB & " SET Preis = " & Replace(CStr(.Preis), ",", ".") & ", InRabatt = 1, RabattArt = " & .Art & " WHERE ID = " & SelOrder.PDAID & ";", "KASSE.cmdRabatt_Click  ")
+                DB.ExecSQLNonQuery("UPDATE " & sTabelle & " SET Preis = " & Replace(CStr(.Preis), ",", ".") & ", InRabatt = 1, RabattArt = " & .Art & " WHERE ID = " & SelOrder.PDAID & ";", "KASSE.cmdRabatt_Click  ")
             End With
             fRabatt = Nothing
         Catch ex As Exception

@@ -17,7 +17,7 @@ Partial Class frmKasse
         Me.cmdRabatt = New System.Windows.Forms.Button
         Me.cmdStorno = New System.Windows.Forms.Button
         Me.cmdBeilage = New System.Windows.Forms.Button
-        Me.pGG = New System.Windows.Forms.Panel
+        Me.pGangGast = New System.Windows.Forms.Panel
         Me.cmdAll = New System.Windows.Forms.Button
         Me.txtGang = New System.Windows.Forms.TextBox
         Me.txtGuest = New System.Windows.Forms.TextBox
@@ -74,7 +74,7 @@ Partial Class frmKasse
         Me.TabControl1.SuspendLayout()
         Me.Order.SuspendLayout()
         Me.pExtraButton.SuspendLayout()
-        Me.pGG.SuspendLayout()
+        Me.pGangGast.SuspendLayout()
         Me.CountPanel.SuspendLayout()
         Me.pGuest.SuspendLayout()
         Me.ShortCuts.SuspendLayout()
@@ -99,7 +99,7 @@ Partial Class frmKasse
         '
         Me.Order.BackColor = System.Drawing.Color.White
         Me.Order.Controls.Add(Me.pExtraButton)
-        Me.Order.Controls.Add(Me.pGG)
+        Me.Order.Controls.Add(Me.pGangGast)
         Me.Order.Controls.Add(Me.CountPanel)
         Me.Order.Controls.Add(Me.lvwOrder)
         Me.Order.Location = New System.Drawing.Point(0, 0)
@@ -172,17 +172,17 @@ Partial Class frmKasse
         Me.cmdBeilage.TabIndex = 22
         Me.cmdBeilage.Text = "Beilage"
         '
-        'pGG
+        'pGangGast
         '
-        Me.pGG.BackColor = System.Drawing.Color.Transparent
-        Me.pGG.Controls.Add(Me.cmdAll)
-        Me.pGG.Controls.Add(Me.txtGang)
-        Me.pGG.Controls.Add(Me.txtGuest)
-        Me.pGG.Controls.Add(Me.cmdGang)
-        Me.pGG.Controls.Add(Me.cmdGuest)
-        Me.pGG.Location = New System.Drawing.Point(0, 145)
-        Me.pGG.Name = "pGG"
-        Me.pGG.Size = New System.Drawing.Size(240, 25)
+        Me.pGangGast.BackColor = System.Drawing.Color.Transparent
+        Me.pGangGast.Controls.Add(Me.cmdAll)
+        Me.pGangGast.Controls.Add(Me.txtGang)
+        Me.pGangGast.Controls.Add(Me.txtGuest)
+        Me.pGangGast.Controls.Add(Me.cmdGang)
+        Me.pGangGast.Controls.Add(Me.cmdGuest)
+        Me.pGangGast.Location = New System.Drawing.Point(0, 145)
+        Me.pGangGast.Name = "pGangGast"
+        Me.pGangGast.Size = New System.Drawing.Size(240, 25)
         '
         'cmdAll
         '
@@ -656,7 +656,7 @@ Partial Class frmKasse
         Me.TabControl1.ResumeLayout(False)
         Me.Order.ResumeLayout(False)
         Me.pExtraButton.ResumeLayout(False)
-        Me.pGG.ResumeLayout(False)
+        Me.pGangGast.ResumeLayout(False)
         Me.CountPanel.ResumeLayout(False)
         Me.pGuest.ResumeLayout(False)
         Me.ShortCuts.ResumeLayout(False)

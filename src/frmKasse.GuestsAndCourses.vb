@@ -20,12 +20,12 @@ Partial Public Class frmKasse
     Private Sub TCP_Storno_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles TCP_Storno.ReceiveData
         Dim MsgAnfang As String = ""
         Dim nPosEnde As Integer = 0
-        Dim [cstr]() As String = Nothing
+        Dim szFelder() As String = Nothing
         Dim MsgText As String = Nothing
         Dim Antwort As String = "Fehler beim Storno."
-        Dim szIDs As String = ""
+        Dim szStornoArtikel As String = ""
 
-        Dim ArtI As MsgBoxStyle = 16
+        Dim msgStyle As MsgBoxStyle = 16
         Dim nResult As Integer = 0
         Dim DT As New DataTable
 
@@ -73,9 +73,9 @@ Partial Public Class frmKasse
                         ' The text needs at least one "#", and field 1 must be numeric. UCase
                         ' leaves it a string that is converted to Long, so anything else throws,
                         ' the loop ends and any further messages stay in szInMess.
-                        [cstr] = MsgText.Split("#")
+                        szFelder = MsgText.Split("#")
                         ' Sofern die Meldung vom Server korrekt empfangen, kann Nachricht in Server-DB gelöscht werden
-                        _IDOkay = UCase([cstr](1))      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
+                        _IDOkay = UCase(szFelder(1))      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
 
                         If cLogLevel.LogEXTRAS Then
                             Protokoll("KASSE.TCP_Storno.ReceiveData  Stornos ordentlich erledigt für die ID " & _IDOkay & " => kann gelöscht werden")
@@ -85,11 +85,11 @@ Partial Public Class frmKasse
                         Dim nPDAID As Long = 0          ' lokale ID der bestätigten Bestellung
                         Try
                             ' Errors in this block are swallowed, so the confirmation and the
-                            ' local deletes below still run, with szIDs left empty.
+                            ' local deletes below still run, with szStornoArtikel left empty.
                             nResult = 0
                             DT = DB.ExecSQL("SELECT Name, Tisch, Anzahl FROM bestellung WHERE SOrderID = " & _IDOkay & ";", "KASSE.TCP_Storno.ReceiveData ")
                             If DT.Rows.Count > 0 Then
-                                szIDs = vbCrLf & DT.Rows(0)(2).ToString & " * " & DT.Rows(0)(0).ToString
+                                szStornoArtikel = vbCrLf & DT.Rows(0)(2).ToString & " * " & DT.Rows(0)(0).ToString
                             End If
                             For Each dr As DataRow In DB.ExecSQL("SELECT ID, SOrderID FROM bestellung WHERE InStorno = 1;", "KASSE.TCP_Storno.ReceiveData ").Rows
                                 If CLng(dr("SOrderID")) = _IDOkay Then nPDAID = CLng(dr("ID"))
@@ -104,11 +104,11 @@ Partial Public Class frmKasse
 
                         ' 64 is MsgBoxStyle.Information. Only this case shows a box, so the
                         ' default style and the error text in Antwort are not displayed.
-                        ArtI = 64
-                        Antwort = "Storno korrekt erstellt" & szIDs
+                        msgStyle = 64
+                        Antwort = "Storno korrekt erstellt" & szStornoArtikel
 
                         If WLAN.ShowInfos Then
-                            MsgBox(Antwort, ArtI, " Storno ")
+                            MsgBox(Antwort, msgStyle, " Storno ")
                         End If
 
                         ' Both deletes match the local ID of the confirmed order, the side dishes
@@ -144,7 +144,7 @@ Partial Public Class frmKasse
         Finally
             DT = Nothing
             MsgText = Nothing
-            [cstr] = Nothing
+            szFelder = Nothing
         End Try
     End Sub
 
@@ -158,7 +158,7 @@ Partial Public Class frmKasse
     Private Sub TCP_Gast_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles TCP_Gast.ReceiveData
         Dim MsgAnfang As String = ""
         Dim nPosEnde As Integer = 0
-        Dim [cstr]() As String = Nothing
+        Dim szFelder() As String = Nothing
         Dim MsgText As String = Nothing
 
         Try
@@ -190,17 +190,17 @@ Partial Public Class frmKasse
                         Thread.Sleep(100)
                     Case "808"
                         ' Alle werden übertragen
-                        [cstr] = MsgText.Split("#")
+                        szFelder = MsgText.Split("#")
                         If cLogLevel.LogEXTRAS Then
                             Protokoll(Space(50) & " # GAST_UMBUCHUNG: " & MsgText)
                         End If
 
                         ' Sofern die Meldung vom Server korrekt empfangen, kann Nachricht in Server-DB gelöscht werden
-                        For i As Integer = 0 To UBound([cstr])
-                            Protokoll(Space(50) & i & " : empfangenes Detail " & [cstr](i))
+                        For i As Integer = 0 To UBound(szFelder)
+                            Protokoll(Space(50) & i & " : empfangenes Detail " & szFelder(i))
                             _IDOkay = 0
-                            If Len([cstr](i)) > 0 Then
-                                _IDOkay = CLng([cstr](i))      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
+                            If Len(szFelder(i)) > 0 Then
+                                _IDOkay = CLng(szFelder(i))      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
                             End If
                             If _IDOkay > 0 Then
                                 DB.ExecSQLNonQuery("DELETE FROM GastChange WHERE ID = " & _IDOkay & ";", "KASSETCP_Gast.ReceiveData")
@@ -220,7 +220,7 @@ Partial Public Class frmKasse
             Protokoll("KASSETCP_Gast.ReceiveData" & ex.Message, True)
         Finally
             MsgText = Nothing
-            [cstr] = Nothing
+            szFelder = Nothing
         End Try
     End Sub
 
@@ -375,7 +375,7 @@ Partial Public Class frmKasse
     ''' </summary>
     Private Sub SetGuestColor(ByVal bGuestUse As Boolean)
         ' aktivieren
-        Dim GuestColor As Color = colorN
+        Dim GuestColor As Color = colorTasten
         Try
             If bGuestUse Then
                 GuestColor = colorGuest
@@ -411,7 +411,7 @@ Partial Public Class frmKasse
     ''' </summary>
     Private Sub cmdSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSet.Click
         Dim nGast As Integer = 1
-        Dim nError As Integer = 0
+        Dim nRowsAffected As Integer = 0
         Dim szSQL As String
         Try
 
@@ -448,10 +448,10 @@ Partial Public Class frmKasse
                     ' they are.
                     If nGast <> 0 Then szSQL = szSQL & "AND Gast=" & SelOrder.Gast & " "
                     szSQL = szSQL & "AND ID=" & SelOrder.PDAID & ";"
-                    nError = DB.ExecSQLNonQuery(szSQL)
+                    nRowsAffected = DB.ExecSQLNonQuery(szSQL)
 
                     ' wenn Update erfolgreich, update auch für den Server sichern
-                    If nError > 0 Then
+                    If nRowsAffected > 0 Then
                         ' Only orders known to the server (ServerID <> 0) get a GastChange row,
                         ' and local-only orders are just updated. SelOrder.Gast still holds the
                         ' previous guest here, so it goes in as OldGast.
@@ -459,8 +459,8 @@ Partial Public Class frmKasse
                             With SelOrder
                                 szSQL = "INSERT INTO GastChange (SID, PID, OldGast, NewGast, IsSending) VALUES (" & .ServerID & ", " & .PDAID & ", " & SelOrder.Gast & ", " & nGast & ", 0);"
                             End With
-                            nError = DB.ExecSQLNonQuery(szSQL)
-                            If nError > 0 Then
+                            nRowsAffected = DB.ExecSQLNonQuery(szSQL)
+                            If nRowsAffected > 0 Then
                                 ' In demo mode the row is queued but not sent.
                                 If Not g_App.Demo Then
                                     LoadDataGastChange()        ' Gastumbuchung aufzeichnen und versenden
@@ -475,7 +475,7 @@ Partial Public Class frmKasse
                             szSQL = szSQL & "AND Gast=" & SelOrder.Gast & " "
                         End If
                         szSQL = szSQL & "AND BeilageZurOrderID=" & SelOrder.PDAID & ";"
-                        nError = DB.ExecSQLNonQuery(szSQL)
+                        nRowsAffected = DB.ExecSQLNonQuery(szSQL)
                     End If
 
                 End If
@@ -581,7 +581,7 @@ Partial Public Class frmKasse
 
                         bRechteSperreTischZugriff = True
 
-                        DeactivateAllButton(False)
+                        EnableAllButtons(False)
                     End If
                 End If
             End If
@@ -606,7 +606,7 @@ Partial Public Class frmKasse
     ''' </summary>
     Private Sub NaechsterGang()
         Dim nMaxGang As Integer = 0       ' in Registry die max Anzahl der GangTabs
-        Dim nError As Integer = 0       ' Ergebnis des Updates in Datenbank
+        Dim nRowsAffected As Integer = 0       ' Ergebnis des Updates in Datenbank
 
         Dim sGang As String                 ' verwendet als Zwischenwariable beim Durchlaufen der Array-Elemente der Gänge
         Dim i As Integer
@@ -635,8 +635,8 @@ Partial Public Class frmKasse
                         ' success.
                         SelOrder.Gang = sGang
                         Protokoll("Update-Befehl Gang: UPDATE bestellung SET Gang = '" & sGang & "' WHERE OrderID = " & SelOrder.PDAID & ";")
-                        nError = DB.ExecSQLNonQuery("UPDATE bestellung SET Gang = '" & Replace(sGang, "'", "''") & "' WHERE ID = " & SelOrder.PDAID & ";", "KASSE.NaechsterGang ")
-                        If nError > 0 Then
+                        nRowsAffected = DB.ExecSQLNonQuery("UPDATE bestellung SET Gang = '" & Replace(sGang, "'", "''") & "' WHERE ID = " & SelOrder.PDAID & ";", "KASSE.NaechsterGang ")
+                        If nRowsAffected > 0 Then
                             ' Aufgrund "Eindeutigkeit" Labeltext als Vergleich zwischen DB und Listview
                             txtGang.Text = sGang
                             ' SelOrder.LvwIndex must still be the row of this order in lvwOrder.
@@ -651,7 +651,7 @@ Partial Public Class frmKasse
         Catch ex As Exception
             Protokoll("KASSE.NaechsterGang " & ex.Message, True)
         Finally
-            nError = 0
+            nRowsAffected = 0
         End Try
     End Sub
 

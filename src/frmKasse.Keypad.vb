@@ -77,7 +77,7 @@ Partial Public Class frmKasse
     ''' </summary>
     Private _AX() As Single = {2, 82, 162, 242, 322, 402, 482, 562}
     Private _GY() As Single = {2, 76, 150, 224, 298, 372, 446, 520}
-    Private nSortArtikel() As String = {"PLU ASC", "PLU DESC", "Name ASC", "Name DESC"}
+    Private szSortArtikel() As String = {"PLU ASC", "PLU DESC", "Name ASC", "Name DESC"}
     ''' <summary>
     ''' The upper bound is 31, giving 32 shortcut slots.
     ''' </summary>
@@ -93,7 +93,7 @@ Partial Public Class frmKasse
 
 #Region " Properties "
     Private colorGuest As Color = Color.FromArgb(239, 229, 206)
-    Private colorN As Color = Color.FromArgb(201, 227, 233)
+    Private colorTasten As Color = Color.FromArgb(201, 227, 233)
 
 #End Region
 

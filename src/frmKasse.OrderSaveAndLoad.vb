@@ -21,9 +21,9 @@ Partial Public Class frmKasse
 
     Private Sub TCP_NextOrder_ReceiveData(ByVal sender As Object, ByVal _receiveData As String) Handles TCP_NextOrder.ReceiveData
         Dim szBefehl As String = ""
-        Dim x As Integer = 0
-        Dim nValStr() As String = Nothing
-        Dim s As String = Nothing
+        Dim nPosEnde As Integer = 0
+        Dim aIDs() As String = Nothing
+        Dim MsgText As String = Nothing
 
         Try
             If bShowAllMemoryTests = True Then MemoryTest(True, "TCP_NextOrder_ReceiveData")
@@ -34,16 +34,16 @@ Partial Public Class frmKasse
             Do While szInMess.Length > 0
                 ' Each message ends in the two characters "\R". Text without a marker stays in
                 ' szInMess and is completed by a later call.
-                x = InStr(szInMess, "\R", CompareMethod.Text)
-                If x <= 0 Then Exit Do
+                nPosEnde = InStr(szInMess, "\R", CompareMethod.Text)
+                If nPosEnde <= 0 Then Exit Do
                 ' The first three characters are the command code.
                 szBefehl = Mid(szInMess, 1, 3)
-                ' The payload runs from position 4 up to the marker; for "80812#13\R" x is 9, so
+                ' The payload runs from position 4 up to the marker; for "80812#13\R" nPosEnde is 9, so
                 ' Mid(4, 5) gives "12#13".
-                s = Mid(szInMess, 4, x - 4)
+                MsgText = Mid(szInMess, 4, nPosEnde - 4)
                 ' Drops the command, payload and the two-character marker; "808" + "12#13" + "\R"
-                ' has length 10 and x = 9, so Right keeps 10 - 9 - 1 = 0 characters.
-                szInMess = Microsoft.VisualBasic.Right(szInMess, Len(szInMess) - x - 1)
+                ' has length 10 and nPosEnde = 9, so Right keeps 10 - 9 - 1 = 0 characters.
+                szInMess = Microsoft.VisualBasic.Right(szInMess, Len(szInMess) - nPosEnde - 1)
                 Select Case szBefehl
                     Case "100"
                         Protokoll(" # GAST_UMBUCHUNG: Bei der Bearbeitung Ihrer Anfrage löste der Server einen Fehler aus.")
@@ -58,12 +58,12 @@ Partial Public Class frmKasse
                     Case "808"
                         ' Code 808 confirms transfers; the payload is a list of GastChange IDs
                         ' separated by '#'.
-                        nValStr = s.Split("#"c)
-                        If cLogLevel.LogORDERS = True Then Protokoll(Space(50) & "TCP_NEXTORDER:" & s)
+                        aIDs = MsgText.Split("#"c)
+                        If cLogLevel.LogORDERS = True Then Protokoll(Space(50) & "TCP_NEXTORDER:" & MsgText)
                         Dim z As Integer
 
-                        For z = 0 To UBound(nValStr)
-                            _IDOkay = nValStr(z)
+                        For z = 0 To UBound(aIDs)
+                            _IDOkay = aIDs(z)
                             ' Each confirmed ID removes its pending GastChange row.
                             If Len(_IDOkay) <> 0 Then DB.ExecSQLNonQuery("DELETE FROM GastChange WHERE ID = " & _IDOkay & ";", "KASSETCP_NextOrder.Datenempfang ")
                         Next
@@ -78,15 +78,15 @@ Partial Public Class frmKasse
         Catch ex As Exception
             Protokoll("KASSETCP_NEXTORDER:.Datenempfang " & ex.Message, True)
         Finally
-            nValStr = Nothing
-            s = Nothing
+            aIDs = Nothing
+            MsgText = Nothing
         End Try
     End Sub
 
     ''' <summary>
     ''' With the default True every control is switched on; pass False to lock the screen.
     ''' </summary>
-    Private Sub DeactivateAllButton(Optional ByVal bAktiv As Boolean = True)
+    Private Sub EnableAllButtons(Optional ByVal bAktiv As Boolean = True)
         Try
             cmdRabatt.Enabled = bAktiv
             cmdZusatz.Enabled = bAktiv
@@ -107,11 +107,11 @@ Partial Public Class frmKasse
             ' The layout is measured only on the first call, and later calls reuse those values.
             If nKorrektHeightLvwOrder = 0 Then
 
-                nKorrektHeightLvwOrder = CountPanel.Top - pGG.Height - 1
-                nKorrektTopGastPanel = CountPanel.Top - pGG.Height + (4 / _nF)
+                nKorrektHeightLvwOrder = CountPanel.Top - pGangGast.Height - 1
+                nKorrektTopGastPanel = CountPanel.Top - pGangGast.Height + (4 / _nF)
             End If
 
-            pGG.Top = nKorrektTopGastPanel
+            pGangGast.Top = nKorrektTopGastPanel
             With lvwOrder
                 .Height = nKorrektHeightLvwOrder
             End With
@@ -156,11 +156,11 @@ Partial Public Class frmKasse
             dtWarengruppen = Nothing
             dtB = Nothing
             dtBB = Nothing
-            nSortArtikel = Nothing
+            szSortArtikel = Nothing
             Artikel = Nothing
 
             colorGuest = Nothing
-            colorN = Nothing
+            colorTasten = Nothing
             colorNormal = Nothing
             colorWait = Nothing
             g_Last = Nothing
@@ -281,13 +281,13 @@ Partial Public Class frmKasse
     End Sub
 
     Private Sub ShortCutOrderSave()
-        Dim szB As String = ""
+        Dim szGewaehlteOption As String = ""
         Dim drA() As DataRow = Nothing
         Dim drAR As DataRow = Nothing
         Dim cOrder As New clsOrder
         Dim nMengeFuerJeden As Integer = 1
         Dim sw As New Stopwatch()
-        Dim szO As String = ""
+        Dim szMoeglicheOptionen As String = ""
         Try
             If Not cShortCutOrders Is Nothing Then
                 If cShortCutOrders.Count = 0 Then Exit Sub
@@ -315,19 +315,19 @@ Partial Public Class frmKasse
                         Continue For
                     End If
 
-                    szO = ""
+                    szMoeglicheOptionen = ""
                     If Not IsDBNull(drAR(4).ToString) Then
-                        szO = Trim(drAR(4).ToString)
-                        ' Only dishes with option text show the option dialog. szB then holds the
+                        szMoeglicheOptionen = Trim(drAR(4).ToString)
+                        ' Only dishes with option text show the option dialog. szGewaehlteOption then holds the
                         ' chosen option.
-                        If Len(szO) > 0 Then
-                            szB = szO
+                        If Len(szMoeglicheOptionen) > 0 Then
+                            szGewaehlteOption = szMoeglicheOptionen
                             With frmKO
-                                .InOptionen = szO
+                                .InOptionen = szMoeglicheOptionen
                                 .OutOption = ""
                                 ' Shown on the form's thread, since this also runs on the ShortCutOrder thread.
                                 Me.Invoke(New MethodInvoker(AddressOf .ShowDialog))
-                                szB = .OutOption
+                                szGewaehlteOption = .OutOption
                             End With
                         End If
                     End If
@@ -340,7 +340,7 @@ Partial Public Class frmKasse
                         .IsBeilage = False
                         .MoeglicheBeilagen = drAR(3).ToString
                         .GewaehlteBeilagen = ""
-                        .GewaehlteOption = szB
+                        .GewaehlteOption = szGewaehlteOption
                         .MengeOrderID = cOrder.Menge
                         .Gast = g_Kasse.Gast
                         ' Guest 0 means the whole table when orders are loaded, so a booked order
@@ -391,8 +391,8 @@ Partial Public Class frmKasse
             ' The thread ends itself once the queue is done or fails; new quick-key orders need
             ' CreateThread again.
             If Not ShortCutOrder Is Nothing Then ShortCutOrder.Abort()
-            szB = Nothing
-            szO = Nothing
+            szGewaehlteOption = Nothing
+            szMoeglicheOptionen = Nothing
             drA = Nothing
             drAR = Nothing
             cOrder = Nothing
@@ -419,7 +419,7 @@ Partial Public Class frmKasse
         Dim szO As String = ""
         Dim nCountRow As Integer = 0
         Dim sw As New Stopwatch
-        Dim szSQlKeyRows As String = ""
+        Dim szSQLGaeste As String = ""
         Dim dt As New DataTable
         Try
             sw.Start()
@@ -441,25 +441,25 @@ Partial Public Class frmKasse
                 szSQl = szSQl & "AND Gast = " & g_Kasse.Gast & " ORDER BY IsSending ASC, Gast ASC, ID DESC;"
             End If
 
-            szSQlKeyRows = "SELECT Gast FROM bestellung WHERE StationID = " & g_Kasse.StationID & " AND Tisch = '" & SqlText(g_Kasse.Tisch) & "' AND InRechnung = 0 AND InStorno = 0 "
+            szSQLGaeste = "SELECT Gast FROM bestellung WHERE StationID = " & g_Kasse.StationID & " AND Tisch = '" & SqlText(g_Kasse.Tisch) & "' AND InRechnung = 0 AND InStorno = 0 "
             If g_Kasse.Gast = 0 Then
-                szSQlKeyRows = szSQlKeyRows & " GROUP BY Gast;"    ' alle Gasterstellten Bestellungen
+                szSQLGaeste = szSQLGaeste & " GROUP BY Gast;"    ' alle Gasterstellten Bestellungen
             Else
-                szSQlKeyRows = szSQlKeyRows & "AND Gast = " & g_Kasse.Gast & "  GROUP BY Gast;"
+                szSQLGaeste = szSQLGaeste & "AND Gast = " & g_Kasse.Gast & "  GROUP BY Gast;"
             End If
 
             ' With exactly one guest nGast ends as that guest; with none or several it stays -1
             ' and bGlichGast is True.
             nGast = -1
 
-            dt = DB.ExecSQL(szSQlKeyRows, "KASSEbwLoadOrders_DoWork ")
-            Dim nAnzahlKeyRows As Integer = 0
+            dt = DB.ExecSQL(szSQLGaeste, "KASSEbwLoadOrders_DoWork ")
+            Dim nAnzahlGaeste As Integer = 0
             Dim drKR As DataRow
             For Each drKR In dt.Rows
                 nGast = drKR("Gast")
-                nAnzahlKeyRows = nAnzahlKeyRows + 1
+                nAnzahlGaeste = nAnzahlGaeste + 1
             Next
-            If nAnzahlKeyRows > 1 Then nGast = -1
+            If nAnzahlGaeste > 1 Then nGast = -1
 
 
             If nGast = -1 Then
@@ -520,19 +520,19 @@ Partial Public Class frmKasse
 
 #Region "BackroundWorker RunWorkerCOmpleted ==> Bestellungen anzeigen und ggf cmdTotal aktivieren"
     Private Sub bwLoadOrders_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
-        Dim bO As Boolean = True
+        Dim bServerOkay As Boolean = True
         Try
             ' The items built in DoWork are displayed here.
             ShowListViewOrder()
             nWithOutServerID = e.Result
 
             ' Total is allowed only when every order has a server ID and WLAN reports the server
-            ' complete. Without WLAN bO stays True.
+            ' complete. Without WLAN bServerOkay stays True.
             If nWithOutServerID > 0 Then
                 cmdTotal.Enabled = False
             Else
-                If Not WLAN Is Nothing Then bO = WLAN.PDAServer_KomplettOkay
-                cmdTotal.Enabled = bO
+                If Not WLAN Is Nothing Then bServerOkay = WLAN.PDAServer_KomplettOkay
+                cmdTotal.Enabled = bServerOkay
             End If
 
             ' Demo mode always allows Total.

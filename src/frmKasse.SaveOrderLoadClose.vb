@@ -66,8 +66,8 @@ Partial Public Class frmKasse
                         End Select
                     End With
                     'EINSETZEN der Bestellung
-                    Dim b As New clsOrder
-                    With b
+                    Dim oFreierArtikel As New clsOrder
+                    With oFreierArtikel
                         .PLU = strPLU
                         .Menge = nMenge
                         .Name = frm.ArtikelName
@@ -77,7 +77,7 @@ Partial Public Class frmKasse
                         ' Guest 0 is never stored; it is booked as guest 1.
                         If g_Kasse.Gast = 0 Then .Gast = 1
                         .Preis = CDbl(decPreis)
-                        .PDAID = PDABestellung(b)
+                        .PDAID = PDABestellung(oFreierArtikel)
                     End With
                     frm.Dispose()
                     EingabeExit()

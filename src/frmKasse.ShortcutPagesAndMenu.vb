@@ -122,8 +122,8 @@ Partial Public Class frmKasse
   End Sub
   Private Sub LoadPfeile()
 
-    Dim P, B As Pfeil ' Artikel Page -> UP - Down
-    Dim PG, BG As Pfeil ' Gruppen Page -> UP - Down
+    Dim PfeilUp, PfeilDown As Pfeil ' Artikel Page -> UP - Down
+    Dim PfeilUpG, PfeilDownG As Pfeil ' Gruppen Page -> UP - Down
     Dim Font As System.Drawing.Font
     Dim nY As Integer
     Try
@@ -137,28 +137,28 @@ Partial Public Class frmKasse
         With .Controls
           .Clear()
           ' (2) ADD UP AND DOWN ARROWS
-          P = New Pfeil()
-          With P
+          PfeilUp = New Pfeil()
+          With PfeilUp
             .Name = "UP"
             .Left = 1
             .Top = CInt(5 / _nF)
             .Kurve = PfeilUpPoints
             .Status = "U"
           End With
-          .Add(P)
+          .Add(PfeilUp)
           ' UpDownClick tells the arrows apart only by the Name "UP". Any other name pages down.
-          AddHandler P.Click, AddressOf UpDownClick
+          AddHandler PfeilUp.Click, AddressOf UpDownClick
 
-          B = New Pfeil()
-          With B
+          PfeilDown = New Pfeil()
+          With PfeilDown
             .Name = "Down"
             .Left = 1
             .Top = nY
             .Kurve = PfeilDownPoints
             .Status = "D"
           End With
-          .Add(B)
-          AddHandler B.Click, AddressOf UpDownClick
+          .Add(PfeilDown)
+          AddHandler PfeilDown.Click, AddressOf UpDownClick
 
           With lblPage
             .ForeColor = Color.Black
@@ -178,8 +178,8 @@ Partial Public Class frmKasse
         With .Controls
           .Clear()
           ' (2) ADD UP AND DOWN ARROWS
-          PG = New Pfeil()
-          With PG
+          PfeilUpG = New Pfeil()
+          With PfeilUpG
             .Name = "UpG"
             .Left = 1
             .Top = CInt(5 / _nF)
@@ -189,11 +189,11 @@ Partial Public Class frmKasse
             ' plus 8.
             .GroupIndex = 0
           End With
-          .Add(PG)
-          AddHandler PG.Click, AddressOf UpDownGClick
+          .Add(PfeilUpG)
+          AddHandler PfeilUpG.Click, AddressOf UpDownGClick
 
-          BG = New Pfeil()
-          With BG
+          PfeilDownG = New Pfeil()
+          With PfeilDownG
             .Name = "DownG"
             .Left = 1
             .Top = nY
@@ -201,8 +201,8 @@ Partial Public Class frmKasse
             .Status = "D"
             .GroupIndex = 7
           End With
-          .Add(BG)
-          AddHandler BG.Click, AddressOf UpDownGClick
+          .Add(PfeilDownG)
+          AddHandler PfeilDownG.Click, AddressOf UpDownGClick
 
           With lGroup
             .ForeColor = Color.Black
@@ -224,7 +224,7 @@ Partial Public Class frmKasse
       pcmdPage.ResumeLayout()
       cmdPageGroups.ResumeLayout()
 
-      P = Nothing : B = Nothing : PG = Nothing : BG = Nothing
+      PfeilUp = Nothing : PfeilDown = Nothing : PfeilUpG = Nothing : PfeilDownG = Nothing
       Cursor.Current = Cursors.Default
     End Try
 
@@ -255,7 +255,7 @@ Partial Public Class frmKasse
   Private Sub UpDownGClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     Dim bIsDown As Boolean = False
-    Dim S, P, B As Pfeil
+    Dim PfeilGeklickt, PfeilDownG, PfeilUpG As Pfeil
     Dim nGroupIndex As Integer = 0
 
 
@@ -263,24 +263,24 @@ Partial Public Class frmKasse
       With cmdPageGroups.Controls
         ' This depends on LoadPfeile adding UpG first and DownG second. Inserting another control
         ' before them would swap the arrows.
-        B = CType(.Item(0), Pfeil) ' UpG
-        P = CType(.Item(1), Pfeil) ' DownG
+        PfeilUpG = CType(.Item(0), Pfeil) ' UpG
+        PfeilDownG = CType(.Item(1), Pfeil) ' DownG
       End With
 
-      S = CType(sender, Pfeil)
-      If S.Status = "D" Then
+      PfeilGeklickt = CType(sender, Pfeil)
+      If PfeilGeklickt.Status = "D" Then
         bIsDown = True ' Down
       End If
       If bIsDown Then
         ' Groups page in steps of 8. With UpG at 8, down gives 16 and up gives 0.
-        nGroupIndex = CInt(B.GroupIndex + 8)
+        nGroupIndex = CInt(PfeilUpG.GroupIndex + 8)
       Else
-        nGroupIndex = CInt(B.GroupIndex - 8)
+        nGroupIndex = CInt(PfeilUpG.GroupIndex - 8)
       End If
       ' Paging up from the first page stays at 0.
       If nGroupIndex < 0 Then nGroupIndex = 0
-      B.GroupIndex = nGroupIndex
-      P.GroupIndex = nGroupIndex + 8
+      PfeilUpG.GroupIndex = nGroupIndex
+      PfeilDownG.GroupIndex = nGroupIndex + 8
       LoadGruppen(nGroupIndex)
       ' A new group page always starts at article page 0.
       LoadShortCuts(nGroupIndex, 0)
@@ -288,9 +288,9 @@ Partial Public Class frmKasse
     Catch ex As Exception
       Protokoll("KASSE.UpDownGroupClick" & ex.Message, True)
     Finally
-      S = Nothing
-      B = Nothing
-      P = Nothing
+      PfeilGeklickt = Nothing
+      PfeilUpG = Nothing
+      PfeilDownG = Nothing
     End Try
   End Sub
   Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged

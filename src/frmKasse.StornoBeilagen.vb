@@ -13,7 +13,7 @@ Partial Public Class frmKasse
 #End Region
 
     Private Sub CheckGastGang(ByVal bMoreGuests As Boolean, ByVal OneGuestNumber As Integer)
-        Dim nOrder As clsOrder = Nothing
+        Dim oOrder As clsOrder = Nothing
         Try
             If bMoreGuests = False Then
                 txtGuest.Text = OneGuestNumber.ToString()
@@ -21,7 +21,7 @@ Partial Public Class frmKasse
 
             If lvwOrder.SelectedIndices.Count > 0 Then
                 Try
-                    nOrder = lvwOrder.Items(lvwOrder.SelectedIndices(0)).Tag
+                    oOrder = lvwOrder.Items(lvwOrder.SelectedIndices(0)).Tag
                 Catch ex As Exception
                     Protokoll("KASSE.CheckGastGang TAG-Object ist leer" & ex.ToString, True, 0)
                 End Try
@@ -29,9 +29,9 @@ Partial Public Class frmKasse
 
             ' With no selection or an unreadable Tag the fields are cleared. The guest box falls
             ' back to OneGuestNumber only when bMoreGuests is False.
-            If Not nOrder Is Nothing Then
-                txtGuest.Text = nOrder.Gast.ToString
-                txtGang.Text = nOrder.Gang
+            If Not oOrder Is Nothing Then
+                txtGuest.Text = oOrder.Gast.ToString
+                txtGang.Text = oOrder.Gang
             Else
                 txtGuest.Text = ""
                 txtGang.Text = ""
@@ -42,7 +42,7 @@ Partial Public Class frmKasse
         Catch ex As Exception
             Protokoll("KASSE.CheckGastGang " & ex.Message, True, 0)
         Finally
-            nOrder = Nothing
+            oOrder = Nothing
         End Try
     End Sub
 
@@ -182,17 +182,17 @@ Partial Public Class frmKasse
         End Try
     End Sub
     Private Function LoadStornoDaten() As String
-        Dim dsStorno As String ' Storno-String für Server
+        Dim szStorno As String ' Storno-String für Server
         Dim dtList As New DataTable 'Lokale Liste der Daten
         Dim oOR As DataRow
         ' Storno-Befehl absetzen, erst einmal Storno Datenbank auf der PDA-Seite updaten markieren
-        dsStorno = ""
+        szStorno = ""
         Try
             ' Cancel message layout: "597" and the header fields, each ended by {#}, then CRLF,
             ' then one SORDERID plus {#} per flagged row, then \R. With Maschine 3, PersonalID 12,
             ' StationID 2, Tisch "5" and orders 101 and 102 it reads "5973{#}12{#}2{#}5{#}" CRLF
             ' "101{#}102{#}\R".
-            dsStorno = "597" & g_Kasse.Maschine & "{#}" & _
+            szStorno = "597" & g_Kasse.Maschine & "{#}" & _
            g_Kasse.PersonalID & "{#}" & _
            g_Kasse.StationID & "{#}" & _
            g_Kasse.Tisch & "{#}" & vbCrLf
@@ -201,44 +201,44 @@ Partial Public Class frmKasse
             dtList = GlobaleVars.DB.ExecSQL("SELECT SORDERID FROM Bestellung WHERE StationID = " & _
                                        g_Kasse.StationID & " AND Tisch = '" & SqlText(g_Kasse.Tisch) & "' AND InStorno = 1 AND SORDERID <> 0;", "KASSE.LoadStornoDaten")
             For Each oOR In dtList.Rows
-                dsStorno &= oOR("SORDERID").ToString & "{#}"
+                szStorno &= oOR("SORDERID").ToString & "{#}"
             Next
             ' VB has no escape sequences, so "\R" is the two literal characters backslash and R,
             ' used as the end marker of the message. It is not a carriage return.
-            dsStorno &= "\R"
+            szStorno &= "\R"
             ' With no flagged rows the result is "", and on any error it is also "". The caller
             ' sends nothing in either case.
             If dtList.Rows.Count = 0 Then
                 ' Wenn keine Order gefunden wurde, wird nichts gesendet
-                dsStorno = ""
+                szStorno = ""
             End If
         Catch ex As Exception
             Protokoll("KASSELoadStornoDaten " & ex.Message, True, 0)
-            dsStorno = ""
+            szStorno = ""
         Finally
-            LoadStornoDaten = dsStorno
-            dsStorno = Nothing
+            LoadStornoDaten = szStorno
+            szStorno = Nothing
             dtList = Nothing
         End Try
     End Function
 
     Private Sub SendNextOrderBon()
-        Dim dsStorno As String = ""
+        Dim szNextOrderBon As String = ""
         Try
             ' Same header layout as the cancel message, but with "798", no CRLF and no order
             ' lines. The message ends right after the table with \R.
-            dsStorno = "798" & g_Kasse.Maschine & "{#}" & _
+            szNextOrderBon = "798" & g_Kasse.Maschine & "{#}" & _
            g_Kasse.PersonalID & "{#}" & _
            g_Kasse.StationID & "{#}" & _
            g_Kasse.Tisch & "{#}\R"
             With TCP_Storno
                 .Start(Me)
                 .Connect(Server.Name, Server.Port)
-                .Send(dsStorno, "A")
+                .Send(szNextOrderBon, "A")
             End With
         Catch ex As Exception
             Protokoll("KASSE.SendNextOrderBon " & ex.Message, False, 0)
-            dsStorno = ""
+            szNextOrderBon = ""
         End Try
     End Sub
 
@@ -359,7 +359,7 @@ Partial Public Class frmKasse
 
     Private Sub LoadGerichtByWarenGruppe(ByVal szWarenGruppe As String, Optional ByVal bNoPreLoad As Boolean = True)
         Dim oNR As DataRow = Nothing
-        Dim szSort As String = ""
+        Dim szSelect As String = ""
         Dim nSort As Integer
         Dim dtList As New DataTable
         Dim oRows As DataRowCollection
@@ -372,13 +372,13 @@ Partial Public Class frmKasse
             oRows.Clear()
             nSort = WLAN.SortArtikel
             ' hier kein CDbl notwendig, da Artikelgruppen auch Buchstaben sind
-            szSort = "SELECT PLU, Name FROM Gerichte WHERE WarenGruppe='" & SqlText(szWarenGruppe) & "'"
-            ' Only SortArtikel 0 to 3 index nSortArtikel. Any other value leaves the query
+            szSelect = "SELECT PLU, Name FROM Gerichte WHERE WarenGruppe='" & SqlText(szWarenGruppe) & "'"
+            ' Only SortArtikel 0 to 3 index szSortArtikel. Any other value leaves the query
             ' unsorted.
             If nSort >= 0 And nSort <= 3 Then
-                szSort = szSort & " ORDER BY " & nSortArtikel(nSort) & ";"
+                szSelect = szSelect & " ORDER BY " & szSortArtikel(nSort) & ";"
             End If
-            dtList = DB.ExecSQL(szSort, "KASSE.LoadGerichtByWarenGruppe")
+            dtList = DB.ExecSQL(szSelect, "KASSE.LoadGerichtByWarenGruppe")
             For Each oOR As DataRow In dtList.Rows
                 ' New Article, Fill Properties
                 oNR = dtKarte.NewRow
@@ -487,11 +487,11 @@ Partial Public Class frmKasse
 
     Private Sub SaveBeilagenInDB()
         Dim sz As String = SelOrder.GewaehlteBeilagen
-        Dim szTT() As String
-        Dim sNS() As String
+        Dim szMengePLU() As String
+        Dim szEintraege() As String
         Dim a As Integer
         Dim [oR] As DataRow
-        Dim bO As clsOrder
+        Dim oBeilage As clsOrder
 
         Try
             With SelOrder
@@ -510,13 +510,13 @@ Partial Public Class frmKasse
                     ' GewaehlteBeilagen holds "|"-separated entries of the form "Menge*PLU". For
                     ' example "2*105|1*230" gives two rows: quantity 2 of PLU 105 and quantity 1
                     ' of PLU 230.
-                    sNS = Split(sz, "|")
-                    For a = 0 To UBound(sNS)
+                    szEintraege = Split(sz, "|")
+                    For a = 0 To UBound(szEintraege)
                         ' Datensatz in BESTELLUNGBEILAGEN, der bereits erfaßt wurde, jetzt vom Server holen und in Datensatzwurzel aufnehmen
-                        szTT = Split(sNS(a), "*")
+                        szMengePLU = Split(szEintraege(a), "*")
                         ' The lookup uses the primary key of dtBeilagen with the PLU from the
                         ' entry.
-                        [oR] = dtBeilagen.Rows.Find(szTT(1))
+                        [oR] = dtBeilagen.Rows.Find(szMengePLU(1))
                         If [oR] Is Nothing Then
                             MsgBox("Dieses Gericht konnte nicht gefunden werden. Prüfen Sie, ob Sie eine gültige PLU eingegeben haben oder verwenden Sie die Speisekarte.", MsgBoxStyle.Information + MsgBoxStyle.OkCancel, "Systemmeldung GKMobil")
                             ' Leaving here keeps the entries already written before the unknown
@@ -524,10 +524,10 @@ Partial Public Class frmKasse
                             Exit Sub
                         Else
                             ' Nun jetzt die Bestellung als Beilage erzeugen, zugehörige Order-Zeile holen
-                            bO = New clsOrder
-                            With bO
-                                .PLU = szTT(1)
-                                .Menge = szTT(0)
+                            oBeilage = New clsOrder
+                            With oBeilage
+                                .PLU = szMengePLU(1)
+                                .Menge = szMengePLU(0)
                                 .Gast = g_Kasse.Gast
                                 ' A side dish is never stored with guest 0; it falls back to guest
                                 ' 1.
@@ -539,10 +539,10 @@ Partial Public Class frmKasse
                                 .IsBeilage = "TRUE"
                                 ' Secure write of PDASeite
                                 .GewaehlteOption = ""
-                                .PDAID = PDABestellung(bO, "B") ' Speichert und gibt die PDA-ID zurück
+                                .PDAID = PDABestellung(oBeilage, "B") ' Speichert und gibt die PDA-ID zurück
                                 Protokoll("Index-Position des Hauptgerichtes : " & SelOrder.LvwIndex, False, 0)
                                 ' Am Index der aktuellen Bestellung teilen und einfügen, bis LoaderTimer übernehmen kann.
-                                lvwOrder.Items.Insert(SelOrder.LvwIndex + 1, FillViewOrder(bO))
+                                lvwOrder.Items.Insert(SelOrder.LvwIndex + 1, FillViewOrder(oBeilage))
                                 Protokoll(" .... Beilage sofort angezeigt in lvwOrder   " & .Name, False, 0)
 
                             End With

@@ -72,7 +72,7 @@ Partial Public Class frmKasse
     Friend WithEvents pGuest As System.Windows.Forms.Panel
     Friend WithEvents cmdOther As System.Windows.Forms.Button
     Friend WithEvents cmdSet As System.Windows.Forms.Button
-    Friend WithEvents pGG As System.Windows.Forms.Panel
+    Friend WithEvents pGangGast As System.Windows.Forms.Panel
     Friend WithEvents txtGang As System.Windows.Forms.TextBox
     Friend WithEvents txtGuest As System.Windows.Forms.TextBox
     Friend WithEvents cmdGang As System.Windows.Forms.Button
