@@ -16,10 +16,8 @@ Partial Public Class frmKasse
             ' or 0 (not connected).
             pBSynchron.Image = GlobaleVars.aSynchronImages(System.Math.Abs(CInt(WLAN.PDAServer_KomplettOkay)))
             Try
-                Dim sStelle As String = Nothing
                 Dim bShowTotal As Boolean = False
                 If Not WLAN Is Nothing AndAlso WLAN.PDAServer_KomplettOkay Then
-                    sStelle = "T"
                     bShowTotal = True
                 End If
                 ' While nWithOutServerID is above zero, Total stays disabled even with a good
@@ -61,8 +59,6 @@ Partial Public Class frmKasse
 
 
     Private Sub cmdTotal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTotal.Click
-        Dim SelOrder As New clsOrder
-
         Try
             If lvwOrder.Items.Count = 0 Then Exit Sub
             For Each Listeneintrag As ListViewItem In lvwOrder.Items
@@ -102,7 +98,6 @@ Partial Public Class frmKasse
             ' This Finally also runs on the early Exit Sub paths above, so Total is re-enabled
             ' even when nothing was billed. The timer recomputes the state on its next tick.
             cmdTotal.Enabled = True
-            SelOrder = Nothing
         End Try
     End Sub
 
@@ -199,7 +194,6 @@ Partial Public Class frmKasse
         Dim oGerichtOrder As clsOrder 'Sammelgericht
         Dim sGewaehlteOption As String = ""
         Dim sMoeglicheOptionen As String = ""
-        Dim llPID As Long = 0
 
         Dim bZurBestellungWechseln As Boolean = False
         Try
@@ -212,15 +206,12 @@ Partial Public Class frmKasse
             ' A non-numeric quantity box leaves the default of 1.
             If IsNumeric(Me.txtAnzahl.Text) Then nMengeBuf = CInt(Me.txtAnzahl.Text)
             'Je nach UserProperty von Artikel vielleicht eher 1764 => 1 * 21 * 12
-            nMengeOrderID = nMengeBuf * 1  'nMenge der Funktionsparameter spielt derzeit keine Rolle
+            nMengeOrderID = nMengeBuf  'nMenge der Funktionsparameter spielt derzeit keine Rolle
             oGerichtOrder = New clsOrder(strPLU)
             oGerichtOrder.Menge = nMengeOrderID
             oGerichtOrder.MustUseBeilage = bBeilagenZwang
             oGerichtOrder.OptionenExist = bOptionenExist
 
-            ' orderColl is the same collection as cShortCutOrders. Setting orderColl to Nothing
-            ' later only drops this local reference.
-            Dim orderColl As Microsoft.VisualBasic.Collection = cShortCutOrders ' War vorher eine lokale Variable
             ' Dishes with sides or options are written to the database at once, one per click. All
             ' other dishes are collected in cShortCutOrders, keyed by PLU.
             If bBeilagenZwang Or bOptionenExist Then
@@ -249,23 +240,21 @@ Partial Public Class frmKasse
                         If Len(sMoeglicheOptionen) > 0 Then
                             Call Protokoll(Space(30) & "KASSE.cmdEnter Artikel mit Optionen " & sMoeglicheOptionen, False, 0)
                             sGewaehlteOption = sMoeglicheOptionen
-                            Dim froKO As frmKasseOptionen = Me.frmKO
-                            froKO.InOptionen = sMoeglicheOptionen
+                            frmKO.InOptionen = sMoeglicheOptionen
                             Cursor.Current = Cursors.Default
                             ' OutOption is cleared before showing the form. A dialog that sets
                             ' nothing therefore leaves the order with an empty option string, not
                             ' the offered options.
-                            froKO.OutOption = "" ' vorm Betreten
+                            frmKO.OutOption = "" ' vorm Betreten
                             bNoReload = True 'sonst liest lvwClick wegen Zustandswechsel neu ein
                             bChangedOptionen = True 'A Fonds perdu ==> wird in lvwClick genullt
                             ' vorher in cmdEnter
-                            froKO.ShowDialog()
+                            frmKO.ShowDialog()
 
                             Call Protokoll("---------------------  nach ShowDialog Optionen  -----------------", False, 0)
                             ' Anders als bei Beilage hier
                             ' Wir speichern jetzt schon, da 2 Hauptgerichte auswählbar
-                            sGewaehlteOption = froKO.OutOption
-                            froKO = Nothing
+                            sGewaehlteOption = frmKO.OutOption
                         End If
                     End If
                 End If
@@ -291,8 +280,6 @@ Partial Public Class frmKasse
                     Call Protokoll(" .. Hauptgericht sofort angezeigt in lvwOrder  " & oGerichtOrder.Name, False, 0)
                     ' Index 0 puts the newest booking at the top of the list.
                     lvwOrder.Items.Insert(0, FillViewOrder(oGerichtOrder))
-                    llPID = g_Last.PdaID
-                    If g_Last.ServerID <> 0 Then llPID = g_Last.ServerID
                     'aktuell selektiertes Item in ListView
                     Cursor.Current = Cursors.Default
                     ' zunächst auf leer stellen und dann neuester Wert in Me.SelOrder
@@ -308,16 +295,15 @@ Partial Public Class frmKasse
                 ' A repeated PLU adds the new quantity to the collected entry, and the newly built
                 ' order is dropped. For example, 2 then 3 of the same PLU gives one entry with
                 ' Menge 5.
-                If orderColl.Contains(strPLU) Then
+                If cShortCutOrders.Contains(strPLU) Then
                     Call Protokoll("      => Anzahl wird erhöht", False, 0)
-                    oGerichtOrderExistBefore = CType(orderColl.Item(strPLU), clsOrder)
+                    oGerichtOrderExistBefore = CType(cShortCutOrders.Item(strPLU), clsOrder)
                     oGerichtOrderExistBefore.Menge += oGerichtOrder.Menge
                 Else
                     Call Protokoll("      => neuer Eintrag", False, 0)
-                    orderColl.Add(oGerichtOrder, strPLU)
+                    cShortCutOrders.Add(oGerichtOrder, strPLU)
                 End If
             End If
-            orderColl = Nothing
             If bZurBestellungWechseln Then
                 Me.TabControl1.SelectedIndex = 0
             End If
@@ -467,8 +453,6 @@ Partial Public Class frmKasse
 
     Private Sub cmdRabatt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRabatt.Click
         Dim fRabatt As frmKasseRabatt
-        Dim nValue As Integer = 0 '0 = Ohne Rabatt  1 =  Betrag  2 = Pozentsatz
-        Dim nMode As Int16 '0 = Totalpreis   1 = Mehrwertsteuer
         Dim sTabelle As String = "bestellung"
         Dim sRabattRec As String = ""
         Try

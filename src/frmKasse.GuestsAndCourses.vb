@@ -86,7 +86,6 @@ Partial Public Class frmKasse
                         Try
                             ' Errors in this block are swallowed, so the confirmation and the
                             ' local deletes below still run, with szStornoArtikel left empty.
-                            nResult = 0
                             DT = DB.ExecSQL("SELECT Name, Tisch, Anzahl FROM bestellung WHERE SOrderID = " & _IDOkay & ";", "KASSE.TCP_Storno.ReceiveData ")
                             If DT.Rows.Count > 0 Then
                                 szStornoArtikel = vbCrLf & DT.Rows(0)(2).ToString & " * " & DT.Rows(0)(0).ToString
@@ -120,7 +119,6 @@ Partial Public Class frmKasse
                         End If
 
                         ' nun noch die Ursprungsbestellung löschen
-                        nResult = 0
                         nResult = DB.ExecSQLNonQuery("DELETE FROM bestellung WHERE Tisch = '" & Replace(g_Kasse.Tisch, "'", "''") & "' AND StationID = " & g_Kasse.StationID &
                                                          " AND ID = " & nPDAID, "KASSE.TCP_Storno.ReceiveData ")
                         If cLogLevel.LogEXTRAS Then

@@ -116,7 +116,7 @@ Partial Public Class frmKasse
         Dim nWL As WLANControl
         Dim f As Font
         Dim i As Integer
-        Dim nHeight, nRest As Integer
+        Dim nHeight As Integer
         Dim tp As TabControl.TabPageCollection
 
         Try
@@ -141,7 +141,6 @@ Partial Public Class frmKasse
             ' start at 2, 81, 160 and so on. Without bCalculate, _GY keeps its fixed 74-pixel
             ' rows.
             nHeight = CInt(nX / 8)
-            nRest = CInt(nX / 8 - nHeight)
             For i = 0 To 7
                 If bCalculate Then
                     _GY(i) = 2 + nHeight * i

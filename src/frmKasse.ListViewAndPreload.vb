@@ -109,7 +109,6 @@ Partial Public Class frmKasse
     End Sub
 
     Private Sub bwPreLoad_DoWork(sender As Object, e As OpenNETCF.ComponentModel.DoWorkEventArgs)
-        Dim ex As Exception
         Try
             ' VB "/" divides as Double and the Integer assignment rounds. With nX = 480 and _nF =
             ' 2: (60 - 1) / 2 = 29.5, minus 1 is 28.5, times 2 gives 57.
@@ -160,8 +159,7 @@ Partial Public Class frmKasse
 
         Catch exc As Exception
             ' Errors are only logged, and RunWorkerCompleted still runs afterwards.
-            ex = exc
-            Protokoll("KASSE.bwPreLoad_DoWork " & ex.Message, True, 0)
+            Protokoll("KASSE.bwPreLoad_DoWork " & exc.Message, True, 0)
         End Try
     End Sub
 

@@ -225,8 +225,7 @@ Partial Public Class frmKasse
                      Replace(.Preis.ToString, ",", ".") & ", " & Replace(.Mwst.ToString, ",", ".") & ", " & .Drucker & ", '" & SqlText(.GewaehlteOption) & "', '" & SqlText(.GewaehlteBeilagen) & "', 0, '" & DBDatum() & "','" & SqlText(.Gang) & "', " & .Gast & ", " & g_Kasse.PersonalID & ");"
 
                 End If
-                Dim aff As Integer = 0
-                aff = DB.ExecSQLNonQuery(szSQl, "KASSEPDABestellung ")
+                Dim aff As Integer = DB.ExecSQLNonQuery(szSQl, "KASSEPDABestellung ")
                 If aff <= 0 Then
                     MsgBox("Bestellung(en) konnte(n) nicht gespeichert werden.")
                 Else
@@ -285,8 +284,6 @@ Partial Public Class frmKasse
         Dim drA() As DataRow = Nothing
         Dim drAR As DataRow = Nothing
         Dim cOrder As New clsOrder
-        Dim nMengeFuerJeden As Integer = 1
-        Dim sw As New Stopwatch()
         Dim szMoeglicheOptionen As String = ""
         Try
             If Not cShortCutOrders Is Nothing Then
@@ -414,10 +411,7 @@ Partial Public Class frmKasse
 
 
     Private Sub bwLoadOrders_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
-        Dim nGast As Integer = 0 'immer alle anzeigen
-        Dim bGlichGast As Boolean = False
-        Dim szO As String = ""
-        Dim nCountRow As Integer = 0
+        Dim nGast As Integer
         Dim sw As New Stopwatch
         Dim szSQLGaeste As String = ""
         Dim dt As New DataTable
@@ -448,8 +442,7 @@ Partial Public Class frmKasse
                 szSQLGaeste = szSQLGaeste & "AND Gast = " & g_Kasse.Gast & "  GROUP BY Gast;"
             End If
 
-            ' With exactly one guest nGast ends as that guest; with none or several it stays -1
-            ' and bGlichGast is True.
+            ' With exactly one guest nGast ends as that guest; with none or several it stays -1.
             nGast = -1
 
             dt = DB.ExecSQL(szSQLGaeste, "KASSEbwLoadOrders_DoWork ")
@@ -462,17 +455,9 @@ Partial Public Class frmKasse
             If nAnzahlGaeste > 1 Then nGast = -1
 
 
-            If nGast = -1 Then
-                bGlichGast = True
-            Else
-                bGlichGast = False
-            End If
-
-
             Dim dr As DataRow
 
             Dim cO As clsOrder
-            Dim nID As Long
             Try
                 dt = DB.ExecSQL(szSQl, "KASSEbwLoadOrders_DoWork ")
                 For Each dr In dt.Rows
@@ -487,9 +472,6 @@ Partial Public Class frmKasse
                     End If
 
                     cListViewItems.Add(FillViewOrder(cO))
-
-                    nID = g_Last.PdaID
-                    If g_Last.ServerID <> 0 Then nID = g_Last.ServerID
 
                     ' Side dishes are loaded only for orders that have Beilage text.
                     If Len(dr("Beilage").ToString) > 0 Then

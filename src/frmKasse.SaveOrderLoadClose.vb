@@ -118,7 +118,6 @@ Partial Public Class frmKasse
                     Dim bFound As Boolean = False
                     Dim tmpOrder As clsOrder
                     Dim nAnzahl As Integer = 1
-                    Dim nMengeOrderIDBak As Integer = 0
 
                     ' For any other text txtAnzahl keeps its value. If that value is not numeric,
                     ' CInt below throws and the outer Catch logs it.
@@ -171,7 +170,6 @@ Partial Public Class frmKasse
                         ' The order is already sent, so its row is left alone. A new booking with
                         ' Menge = nAnzahl is created, and the old side dishes are copied onto it
                         ' below.
-                        nMengeOrderIDBak = CInt(tmpOrder.PDAID)
                         ' Bestellte Order ist schon gesendet.
                         tmpOrder.Menge = nAnzahl
                         Dim nID As Long = PDABestellung(tmpOrder)
@@ -181,7 +179,6 @@ Partial Public Class frmKasse
                             ' nID > 0 and the order has chosen side dishes.
                             dtArtikel = DB.ExecSQL("SELECT PLU, Anzahl, Name, IsSending, SOrderID, Preis, ID, BeilageZurOrderID, Druck, MengeOrderID, Gast FROM bestellungbeilagen WHERE BeilageZurOrderID = " & CStr(tmpOrder.PDAID) & ";", "KASSE.cmdEnter.Click")
                             Dim tmpSubOrder As New clsOrder
-                            Dim l As Long
                             For Each r As DataRow In dtArtikel.Rows
                                 tmpSubOrder.LoadFromDtR(r, True)
 
@@ -190,7 +187,7 @@ Partial Public Class frmKasse
                                     .MengeOrderID = nAnzahl
                                 End With
 
-                                l = PDABestellung(tmpSubOrder, "B")
+                                PDABestellung(tmpSubOrder, "B")
                             Next
                         End If
                     End If
@@ -263,8 +260,6 @@ Partial Public Class frmKasse
                             ' reload fills the list.
                             lvwOrder.Items.Insert(0, FillViewOrder(AddOrder))
                             'Aktualisierung des zuletzt selektierten Artikels (-> Deaktivierung der + muss immer in der Revision von Sending passieren)
-                            Dim _pdaid As Long = g_Last.PdaID
-                            If g_Last.ServerID <> 0 Then _pdaid = g_Last.ServerID
 
                             Protokoll(" .. Hauptgericht sofort angezeigt in lvwOrder  " & AddOrder.Name)
                             SelOrder = AddOrder

@@ -8,7 +8,6 @@ Partial Public Class frmKasse
 
     Dim CurrentArtikel As ShortCut
     Dim nLineIndex, I As Integer
-    Dim bIsGroup As Boolean = False
 
     Dim nWidth As Integer = CInt(75 / _nF)
     Dim nStartX As Integer
@@ -23,8 +22,6 @@ Partial Public Class frmKasse
       With pcmdArtikel
         .SuspendLayout()
         .Controls.Clear()
-
-        OpenNETCF.Diagnostics.Stopwatch.StartNew()
 
         ' (2) BUTTON CREATION (ONE AT A TIME)
         For I = 0 To 31
@@ -83,9 +80,7 @@ Partial Public Class frmKasse
 
     Dim nWidth As Integer = CInt(72 / _nF)
 
-    Dim sw As New OpenNETCF.Diagnostics.Stopwatch
     Try
-      sw.Start()
       ' (1) CREATE SHAPES
       If (ShortCutGroupPoints Is Nothing) Then ShortCutGroupPoints = Kurven("S", True, 0, CInt(nHeightShortCutArtikel - 4 / _nF))
 
@@ -295,8 +290,6 @@ Partial Public Class frmKasse
   End Sub
   Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
 
-    Dim nTick As Long = Environment.TickCount
-
     Dim I As Integer
 
     Try
@@ -456,10 +449,8 @@ Partial Public Class frmKasse
 
     ' Wahl eines Gerichtes über die Karte
     Try
-      AddOrder = New clsOrder()
       ' Column 1 is the hidden PLU column.
       txtPLU.Text = CStr(GEGericht.Item(GEGericht.CurrentCell.RowNumber, 1))
-      AddOrder.PLU = txtPLU.Text
 
       cmdEnter_Click(sender, e)
 

@@ -131,10 +131,8 @@ Partial Public Class frmKasse
                     Exit Sub
                 End If
                 ' Anzeigen der Sicherheitsmeldung 
-                Dim lResult As Long = MsgBox("Möchten Sie diesen Artikel wirklich stornieren?", _
-                    MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Artikel-Storno")
-
-                If lResult = MsgBoxResult.No Then Exit Sub
+                If MsgBox("Möchten Sie diesen Artikel wirklich stornieren?", _
+                    MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Artikel-Storno") = MsgBoxResult.No Then Exit Sub
 
                 ' Optisch in der Liste setzen
                 lvwOrder.Items(lvwOrder.SelectedIndices(0)).ImageIndex = 1
@@ -238,7 +236,6 @@ Partial Public Class frmKasse
             End With
         Catch ex As Exception
             Protokoll("KASSE.SendNextOrderBon " & ex.Message, False, 0)
-            szNextOrderBon = ""
         End Try
     End Sub
 
@@ -410,7 +407,6 @@ Partial Public Class frmKasse
 
     Private Sub StartBeilagenAuswahl(Optional ByVal bZwang As Boolean = False)
         Dim sz As String = ""
-        Dim dtList As New DataTable 'Lokale Liste der Daten
         Dim swStart As New OpenNETCF.Diagnostics.Stopwatch
 
         Try
@@ -448,7 +444,6 @@ Partial Public Class frmKasse
             End With
 
             Cursor.Current = Cursors.Default
-            sz = SelOrder.MoeglicheBeilagen
             'Modal
             With frmBO
                 .bBeilage = True
@@ -477,7 +472,6 @@ Partial Public Class frmKasse
             Protokoll("KASSE.StartBeilagenAuswahl " & ex.Message, True, 0)
         Finally
             Protokoll(Now & "   Speichern der Beilagen ist nach " & swStart.ElapsedMilliseconds & " ms nach Schließen erledigt ", False, 3)
-            dtList = Nothing
             If bShowAllMemoryTests Then MemoryTest(True, "  nach Beilagenfenster  ")
 
             Cursor.Current = Cursors.Default
