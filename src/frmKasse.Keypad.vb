@@ -36,9 +36,6 @@ Partial Public Class frmKasse
     Private nZ As Integer = Me.Height - 3
 
     Private nHeightShortCutArtikel As Integer = 69
-    Private nHeightPfeile As Integer = 60
-
-    Private TabControlHeight(2), TabPageHeight(2) As Integer
 
     Private nKorrektHeightLvwOrder As Long = 0
     Private nKorrektTopGastPanel As Single = 0
@@ -82,7 +79,6 @@ Partial Public Class frmKasse
     ''' The upper bound is 31, giving 32 shortcut slots.
     ''' </summary>
     Private Artikel(31) As ShortCut
-    Private GerichtDoubleClicked As Boolean = False
 
 #End Region
 
@@ -104,8 +100,6 @@ Partial Public Class frmKasse
 #Region " Constructor "
     Private colorNormal As Color = Color.FromArgb(255, 255, 255)
     Private colorWait As Color = Color.FromArgb(255, 255, 189)
-    Private bLoaded As Boolean = False
-    Private nSelIndex As Integer = 0
     Private SelOrder As New clsOrder
 
     Private nW(3) As Integer

@@ -99,11 +99,6 @@ Partial Public Class frmKasse
 #Region "Deklaration"
 
     ' Kassen formular Offen / nicht freigegeben
-    Const _TestAusschriften As Boolean = True ' Ausschriften an Angestellten zum testen
-    ''' <summary>
-    ''' As a Const, switching the log off or on needs a rebuild, not a setting.
-    ''' </summary>
-    Const _OrderLog As Boolean = True ' die _orderlog_%-log.xml generieren?
 
     'Steuerung Kasse........................................................................
 
@@ -122,17 +117,13 @@ Partial Public Class frmKasse
     Private drO As DataRow
     Private dtKarte As DataTable
     Private dtWarengruppen As DataTable
-    Private LastSelectIndex As Long                  ' Anzahl der verbundenen Sätze.
-    Private LastSelItem As ListViewItem              ' letzter angeklickter Artikel (untenn Sätze)
 
     ' Shortcuts
     Private nShortCutPageNumber As Integer           ' Page der Shortcuts aktuell
     Private nGroupPageNumber As Integer
     Private GroupIndex As Integer                    ' Index aus Array Gruppen
-    Private ClickPoint As Point
 
     Private g_Last As LastSelect
-    Private clsLB_Kasse As clsLoadOrders
     Private frmKO As frmKasseOptionen
     Private frmBO As frmKasseBeilagen
     Private frmT As frmKasseTotal
@@ -144,8 +135,6 @@ Partial Public Class frmKasse
     Private bwLoadOrders As BackgroundWorker
     Private bwPreLoad As BackgroundWorker
 
-    Const _cK As String = "KASSE"
-    Const _cG As String = "TCP_Gast"
     Const _cE As String = "KASSE.cmdEnter"
 
 #End Region 'Deklaration
