@@ -70,12 +70,12 @@ Partial Public Class frmKasse
                         ' Alle Stornos erstellt
                         TCP_Storno.Close()                      ' Client schließen, da die IPEndPoints immer unterschiedlich sind, muss immer neu erzeugt werden
 
-                        ' The text needs at least one "#", and field 1 must be numeric. UCase
-                        ' leaves it a string that is converted to Long, so anything else throws,
+                        ' The text needs at least one "#", and field 1 must be numeric. The
+                        ' string is converted to Long, so anything else throws,
                         ' the loop ends and any further messages stay in szInMess.
                         szFelder = MsgText.Split("#")
                         ' Sofern die Meldung vom Server korrekt empfangen, kann Nachricht in Server-DB gelöscht werden
-                        _IDOkay = UCase(szFelder(1))      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
+                        _IDOkay = szFelder(1)      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
 
                         If cLogLevel.LogEXTRAS Then
                             Protokoll("KASSE.TCP_Storno.ReceiveData  Stornos ordentlich erledigt für die ID " & _IDOkay & " => kann gelöscht werden")

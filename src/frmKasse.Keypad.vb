@@ -407,7 +407,7 @@ Partial Public Class frmKasse
         txtPLU.SelectAll()
     End Sub
     Private Sub cmdKomma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdKomma.Click
-        txtPLU.Text &= (CChar(","))
+        txtPLU.Text &= ","
         txtPLU.SelectAll()
     End Sub
 

@@ -71,7 +71,7 @@ Partial Public Class frmKasse
                         .PLU = strPLU
                         .Menge = nMenge
                         .Name = frm.ArtikelName
-                        .Drucker = CInt(frm.Drucker)
+                        .Drucker = frm.Drucker
                         .Mwst = frm.Steuersatz
                         .Gast = g_Kasse.Gast
                         ' Guest 0 is never stored; it is booked as guest 1.

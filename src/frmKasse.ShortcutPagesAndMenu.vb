@@ -268,9 +268,9 @@ Partial Public Class frmKasse
       End If
       If bIsDown Then
         ' Groups page in steps of 8. With UpG at 8, down gives 16 and up gives 0.
-        nGroupIndex = CInt(PfeilUpG.GroupIndex + 8)
+        nGroupIndex = PfeilUpG.GroupIndex + 8
       Else
-        nGroupIndex = CInt(PfeilUpG.GroupIndex - 8)
+        nGroupIndex = PfeilUpG.GroupIndex - 8
       End If
       ' Paging up from the first page stays at 0.
       If nGroupIndex < 0 Then nGroupIndex = 0

@@ -530,7 +530,7 @@ Partial Public Class frmKasse
                                 Protokoll(" .... Beilage sofort ID   " & SelOrder.PDAID, False, 0)
                                 .BeilagezurOrderID = SelOrder.PDAID
                                 .MengeOrderID = SelOrder.MengeOrderID
-                                .IsBeilage = "TRUE"
+                                .IsBeilage = True
                                 ' Secure write of PDASeite
                                 .GewaehlteOption = ""
                                 .PDAID = PDABestellung(oBeilage, "B") ' Speichert und gibt die PDA-ID zurück
