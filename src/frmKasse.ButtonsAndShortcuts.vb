@@ -67,7 +67,7 @@ Partial Public Class frmKasse
                 If Not g_App.Demo AndAlso CType(Listeneintrag.Tag, clsOrder).ServerID = 0 Then Exit Sub
             Next
             If Not g_Kasse.P_RK Then
-                Call MsgBox(" S i e  dürfen keine Gäste abrechnen.", 0 + 64 + 1, "  Fehlende Rechte ...  ")
+                Call MsgBox(" S i e  dürfen keine Gäste abrechnen.", MBoxInfo, "  Fehlende Rechte ...  ")
                 Exit Sub
             End If
 
@@ -228,7 +228,7 @@ Partial Public Class frmKasse
                 If drArray.Length = 0 Then Exit Sub
                 drArtikel = drArray(0)
                 If drArtikel.Item("ArtikelBeilage") = "TRUE" Then
-                    Call MsgBox("Eine Beilage kann nicht direkt gebucht werden.", 0 + 64 + 1, "Systemmeldung GKMobil")
+                    Call MsgBox("Eine Beilage kann nicht direkt gebucht werden.", MBoxInfo, "Systemmeldung GKMobil")
                     Exit Sub
                 End If
                 'Optionen gleich nebenbei testen :
@@ -274,7 +274,7 @@ Partial Public Class frmKasse
                     If g_Kasse.Gast = 0 Then .Gast = 1
                     .Gang = drArtikel.Item("Gang").ToString
                     .MustUseBeilage = bBeilagenZwang
-                    .Drucker = 0
+                    .Drucker = System_Printers.spNothing
                     .Mwst = 0
                     .PDAID = PDABestellung(oGerichtOrder, "") 'Insert der Bestellung
                     Call Protokoll(" .. Hauptgericht sofort angezeigt in lvwOrder  " & oGerichtOrder.Name, False, 0)
@@ -458,11 +458,11 @@ Partial Public Class frmKasse
         Try
             ' Demo mode and missing discount rights both end the click before any dialog opens.
             If g_App.Demo Then
-                Call MsgBox("In der Demo-Version können Sie derzeit keine Rabatt vergeben.", 0 + 64 + 1, "Demo-Version")
+                Call MsgBox("In der Demo-Version können Sie derzeit keine Rabatt vergeben.", MBoxInfo, "Demo-Version")
                 Exit Sub
             End If
             If g_Kasse.P_RR = False Then 'Menüsperre
-                Call MsgBox(" S i e  dürfen keine Rabatte vergeben.", 0 + 64 + 1, "  Fehlende Rechte ...  ")
+                Call MsgBox(" S i e  dürfen keine Rabatte vergeben.", MBoxInfo, "  Fehlende Rechte ...  ")
                 Exit Sub
             End If
 

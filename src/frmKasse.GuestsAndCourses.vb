@@ -25,7 +25,7 @@ Partial Public Class frmKasse
         Dim Antwort As String = "Fehler beim Storno."
         Dim szStornoArtikel As String = ""
 
-        Dim msgStyle As MsgBoxStyle = 16
+        Dim msgStyle As MsgBoxStyle = MsgBoxStyle.Critical
         Dim nResult As Integer = 0
         Dim DT As New DataTable
 
@@ -101,9 +101,9 @@ Partial Public Class frmKasse
                             ' Datenbank hat einen Fehler ausgelöst
                         End Try
 
-                        ' 64 is MsgBoxStyle.Information. Only this case shows a box, so the
+                        ' Only this case shows a box, so the
                         ' default style and the error text in Antwort are not displayed.
-                        msgStyle = 64
+                        msgStyle = MsgBoxStyle.Information
                         Antwort = "Storno korrekt erstellt" & szStornoArtikel
 
                         If WLAN.ShowInfos Then
@@ -569,8 +569,8 @@ Partial Public Class frmKasse
                         ' Once bRechteSperreTischZugriff is set, later calls skip the box but
                         ' still deactivate the buttons.
                         If Not bRechteSperreTischZugriff Then
-                            ' 65 is OKCancel plus Information, and the answer is not read.
-                            MsgBox(" S i e  dürfen keine fremden Tische bedienen.", 65, "  Fehlende Rechte ...  ")
+                            ' MBoxInfo is OKCancel plus Information, and the answer is not read.
+                            MsgBox(" S i e  dürfen keine fremden Tische bedienen.", MBoxInfo, "  Fehlende Rechte ...  ")
                         End If
 
                         If cLogLevel.LogEXTRAS Then

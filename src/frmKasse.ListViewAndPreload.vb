@@ -45,11 +45,11 @@ Partial Public Class frmKasse
                 Me.lvwOrder.SuspendLayout()
                 Me.lvwOrder.BackColor = Me.colorNormal
                 Me.lvwOrder.ResumeLayout()
-                Protokoll("ShowListViewOrder  0 DS vorhanden => lvwOrder.BackColor = colorNormal", False, 3)
+                Protokoll("ShowListViewOrder  0 DS vorhanden => lvwOrder.BackColor = colorNormal", False, LogArt.Orders)
                 Exit Sub
             End If
 
-            Protokoll("SHOWLISTVIEWORDER :    Collection zum Nachladen enthält " & cListViewItems.Count & " Items", False, 4)
+            Protokoll("SHOWLISTVIEWORDER :    Collection zum Nachladen enthält " & cListViewItems.Count & " Items", False, LogArt.Dplg)
             ' Nur als interner Abgleich / Prüfung
             If cListViewItems.Count <> nCountServerOrders + nCountNewOrders + nCountNoSend Then
                 Thread.Sleep(300)
@@ -83,7 +83,7 @@ Partial Public Class frmKasse
             ' colour.
             cListViewItems.Clear()
             lvw.BackColor = Me.colorNormal
-            Protokoll("ShowListViewOrder  " & nI & " DS vorhanden => lvwOrder.BackColor = colorNormal", False, 3)
+            Protokoll("ShowListViewOrder  " & nI & " DS vorhanden => lvwOrder.BackColor = colorNormal", False, LogArt.Orders)
 
             lvw.ResumeLayout()
             lvw = Nothing
@@ -91,7 +91,7 @@ Partial Public Class frmKasse
             Protokoll("KASSE.ShowListViewOrder " & ex.Message, True, 0)
         Finally
             bReloadWorking = False
-            Protokoll("SHOWLISTVIEWORDER :  Anzeige der  " & nI & "  Bestellungen nach " & sw.ElapsedMilliseconds & " ms beendet" & vbCrLf, False, 4)
+            Protokoll("SHOWLISTVIEWORDER :  Anzeige der  " & nI & "  Bestellungen nach " & sw.ElapsedMilliseconds & " ms beendet" & vbCrLf, False, LogArt.Dplg)
         End Try
 
     End Sub

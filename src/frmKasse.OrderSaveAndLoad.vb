@@ -348,7 +348,7 @@ Partial Public Class frmKasse
                         If Not IsDBNull(drAR(5)) Then
                             .MustUseBeilage = drAR(5).ToString
                         End If
-                        .Drucker = 0
+                        .Drucker = System_Printers.spNothing
                         .Mwst = 0.0R
                         ' Each unit is stored as its own row: Menge 3 gives three rows with Anzahl
                         ' 1, each with its own PDAID.
@@ -489,7 +489,7 @@ Partial Public Class frmKasse
                 ' disabled.
                 e.Result = nWithOutServerID + 1
             End Try
-            Protokoll(" # # # #  Nachladen der " & dt.Rows.Count & " Bestellungen nach " & sw.ElapsedMilliseconds & " ms beendet => Anzeige kann erfolgen    " & Now, False, 3)
+            Protokoll(" # # # #  Nachladen der " & dt.Rows.Count & " Bestellungen nach " & sw.ElapsedMilliseconds & " ms beendet => Anzeige kann erfolgen    " & Now, False, LogArt.Orders)
 
         Catch ex As Exception
             Protokoll("KASSEbwLoadOrders_DoWork  Fehler beim Anzeigen der Bestellungen " & ex.ToString, True)

@@ -252,7 +252,7 @@ Partial Public Class frmKasse
                             If g_Kasse.Gast = 0 Then .Gast = 1
                             .Gang = drArtikel.Item(6).ToString
                             If Not IsDBNull(drArtikel.Item(5)) Then .MustUseBeilage = CBool(drArtikel.Item(5).ToString)
-                            .Drucker = 0
+                            .Drucker = System_Printers.spNothing
                             .Mwst = 0
                             .PDAID = PDABestellung(AddOrder)
                             Protokoll(Space(50) & "PDAID der neuen Bestellung " & CStr(.PDAID))
