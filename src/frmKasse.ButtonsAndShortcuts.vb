@@ -33,7 +33,7 @@ Partial Public Class frmKasse
                 ' Offline, Set stays usable only for a selected order with ServerID 0, meaning it
                 ' has no server ID yet.
                 If Not bShowTotal AndAlso Not SelOrder Is Nothing AndAlso SelOrder.ServerID = 0 Then cmdSet.Enabled = True
-                pBSynchron.Enabled = bShowTotal 'H3925
+                pBSynchron.Enabled = bShowTotal
             Catch ex As Exception
                 Call Protokoll("KASSE.TimerKasse.Tick " & ex.Message, True, 0)
             End Try

@@ -16,14 +16,14 @@ Partial Public Class frmKasse
     Dim sw As New OpenNETCF.Diagnostics.Stopwatch
     Try
       sw.Start()
-      ' (1) CREATE SHAPES
+      ' CREATE SHAPES
       If (ShortCutPoints Is Nothing) Then ShortCutPoints = Kurven("S", False, 0, CInt(nHeightShortCutArtikel - 4 / _nF))
 
       With pcmdArtikel
         .SuspendLayout()
         .Controls.Clear()
 
-        ' (2) BUTTON CREATION (ONE AT A TIME)
+        ' BUTTON CREATION (ONE AT A TIME)
         For I = 0 To 31
           Select Case I
           Case 00 To 03 : nLineIndex = 0 : nStartX = 1
@@ -63,7 +63,7 @@ Partial Public Class frmKasse
       sw.Stop()
       Protokoll("LoadShortCutsButton dauert insgesamt " & sw.ElapsedMilliseconds & " ms")
 
-      ' (3) CLEAN-UP
+      ' CLEAN-UP
       CurrentArtikel = Nothing
 
       ' This is in Finally so the SuspendLayout above is always balanced, even when button
@@ -81,7 +81,7 @@ Partial Public Class frmKasse
     Dim nWidth As Integer = CInt(72 / _nF)
 
     Try
-      ' (1) CREATE SHAPES
+      ' CREATE SHAPES
       If (ShortCutGroupPoints Is Nothing) Then ShortCutGroupPoints = Kurven("S", True, 0, CInt(nHeightShortCutArtikel - 4 / _nF))
 
       With pGroups
@@ -109,7 +109,7 @@ Partial Public Class frmKasse
       Protokoll("KASSE.LoadShortCutsGroup " & ex.ToString, True)
     Finally
       pGroups.ResumeLayout()
-      ' (3) CLEAN-UP
+      ' CLEAN-UP
       CurrentArtikel = Nothing
       Cursor.Current = Cursors.Default
     End Try
@@ -131,7 +131,7 @@ Partial Public Class frmKasse
         .SuspendLayout()
         With .Controls
           .Clear()
-          ' (2) ADD UP AND DOWN ARROWS
+          ' ADD UP AND DOWN ARROWS
           PfeilUp = New Pfeil()
           With PfeilUp
             .Name = "UP"
@@ -172,7 +172,7 @@ Partial Public Class frmKasse
         .SuspendLayout()
         With .Controls
           .Clear()
-          ' (2) ADD UP AND DOWN ARROWS
+          ' ADD UP AND DOWN ARROWS
           PfeilUpG = New Pfeil()
           With PfeilUpG
             .Name = "UpG"
@@ -389,7 +389,7 @@ Partial Public Class frmKasse
     Dim ColGruppenBez As DataGridTextBoxColumn
 
     Try
-      ' (1) TAB-Style generieren
+      ' TAB-Style generieren
       TStyleKarte = New DataGridTableStyle
       ColKartePLU = New DataGridTextBoxColumn
       ColKarteName = New DataGridTextBoxColumn
@@ -405,7 +405,7 @@ Partial Public Class frmKasse
       ColKartePLU.Width = 0
       ColKartePLU.MappingName = "PLU"
 
-      ' (5) Spalten TAB-Style hinzufügen
+      ' Spalten TAB-Style hinzufügen
       With TStyleKarte.GridColumnStyles
         .Add(ColKarteName)
         .Add(ColKartePLU)
