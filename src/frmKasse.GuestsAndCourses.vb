@@ -70,9 +70,9 @@ Partial Public Class frmKasse
                         ' Alle Stornos erstellt
                         TCP_Storno.Close()                      ' Client schließen, da die IPEndPoints immer unterschiedlich sind, muss immer neu erzeugt werden
 
-                        ' The text needs at least one "#", and field 1 must be numeric. The
-                        ' string is converted to Long, so anything else throws,
-                        ' the loop ends and any further messages stay in szInMess.
+                        ' The text needs at least one "#", and field 1 must be numeric. The string
+                        ' is converted to Long, so anything else throws, the loop ends and any
+                        ' further messages stay in szInMess.
                         szFelder = MsgText.Split("#")
                         ' Sofern die Meldung vom Server korrekt empfangen, kann Nachricht in Server-DB gelöscht werden
                         _IDOkay = szFelder(1)      ' die zwischengespeicherte Nachrichten-ID wiederherstellen
@@ -101,8 +101,8 @@ Partial Public Class frmKasse
                             ' Datenbank hat einen Fehler ausgelöst
                         End Try
 
-                        ' Only this case shows a box, so the
-                        ' default style and the error text in Antwort are not displayed.
+                        ' Only this case shows a box, so the default style and the error text in
+                        ' Antwort are not displayed.
                         msgStyle = MsgBoxStyle.Information
                         Antwort = "Storno korrekt erstellt" & szStornoArtikel
 

@@ -98,8 +98,6 @@ Partial Public Class frmKasse
 
 #Region "Deklaration"
 
-    ' Kassen formular Offen / nicht freigegeben
-
     'Steuerung Kasse........................................................................
 
 #Region "Deklaration 6 Spalten"
