@@ -106,7 +106,6 @@ Public Class clsSendOrder
         End Get
     End Property
 
-    Private Beginn2 As Integer = 0
     ''' <summary>
     ''' Counts sends aborted because side dishes were missing; it is reset only when the limit is
     ''' passed.
@@ -412,7 +411,7 @@ Public Class clsSendOrder
         Dim x As Integer = 0
         ' Status 3 marks sent rows, 4 in demo mode; a failure reply sets 6 either way, since that
         ' check comes after the demo check.
-        Dim new_SendStatus As Integer = 3           '!!!!                #002              HL60  0^1
+        Dim new_SendStatus As Integer = 3
         Dim sSign As String = "#"
         Dim szLog As String = ""
         Dim nID As Long = 0

@@ -97,7 +97,6 @@ Public Class clsSendRechnungen
         Dim nEndePos As Integer = 0
         Dim aFelder() As String = Nothing
         Dim sMeldungsNummer As String = ""
-        Dim b As Boolean = False
         Try
             ' Data may arrive split across events, so it is buffered until a terminator appears.
             ' After the loop only an unterminated tail remains.
