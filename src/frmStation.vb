@@ -368,7 +368,7 @@ Public Class frmStation
 
     Private Function LoadStations() As Boolean
         Dim StationenRow As DataRow, nStations As Integer = 0
-        Dim nLabelHoehe As Single = 0, nStreifenHoehe As Single, nBildHoehe As Single, nLabelBreite As Single, cStationW As Single
+        Dim nLabelHoehe As Single = 0, nStreifenHoehe As Single, nBildHoehe As Single, nLabelBreite As Single, nBildBreite As Single
         Dim tL As Single
         Dim cStation As String = "", StationID As Long = 0
         Dim Sta As clsStation = Nothing, pBStartStation As PictureBox = Nothing
@@ -376,7 +376,7 @@ Public Class frmStation
 
         ' With _nF = 1 a station picture is 47 x 55. The Single values are rounded to whole pixels
         ' when Size takes them.
-        cStationW = 47 / GlobaleVars._nF
+        nBildBreite = 47 / GlobaleVars._nF
         nBildHoehe = 55 / GlobaleVars._nF
 
         nTickCount = Environment.TickCount
@@ -415,7 +415,7 @@ Public Class frmStation
                     .Image = My.Resources.Station
 
                     .SizeMode = PictureBoxSizeMode.StretchImage
-                    .Size = New Size(cStationW, nBildHoehe)           ' 
+                    .Size = New Size(nBildBreite, nBildHoehe)           ' 
 
                     cStation = StationenRow("StationName").ToString
                     StationID = CLng(StationenRow("StationID"))
@@ -497,9 +497,9 @@ Public Class frmStation
 
             LoadStations = True
 
-            ' If no row matches StartStation, pBStartStation still refers to the first station, and that one
-            ' is selected. StationClick then sets the g_Kasse station fields from the station it
-            ' is given.
+            ' If no row matches StartStation, pBStartStation still refers to the first station,
+            ' and that one is selected. StationClick then sets the g_Kasse station fields from
+            ' the station it is given.
             If pBStartStation Is Nothing Then
                 pBStartStation = pBStation
             End If
