@@ -1,7 +1,6 @@
 Imports System.Threading
 Imports System.Threading.Thread
 Imports System.Drawing.Brushes
-Imports OpenNETCF.IO.Serial
 
 Imports System.Data.SqlServerCe
 Imports System.ComponentModel

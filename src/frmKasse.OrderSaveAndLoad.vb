@@ -1,12 +1,8 @@
 Imports OpenNETCF
-Imports OpenNETCF.Windows.Forms
 Imports System.Runtime.InteropServices
-Imports OpenNETCF.IO
-Imports OpenNETCF.IO.Serial
 Imports System.Data
 Imports System.Data.SqlServerCe
 Imports System.Threading
-Imports OpenNETCF.Threading
 Imports System.Drawing
 Imports OpenNETCF.ComponentModel
 Imports OpenNETCF.Diagnostics
