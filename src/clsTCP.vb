@@ -52,8 +52,9 @@ Public Class clsTCP
 #End Region
 
     ''' <summary>
-    ''' Both lock objects are Shared, so every instance uses the same locks. _propertySyncObj guards the
-    ''' properties. _socketSyncObj serializes Poll, Available, Send and Close across all instances.
+    ''' Both lock objects are Shared, so every instance uses the same locks. _propertySyncObj guards
+    ''' the properties. _socketSyncObj serializes Poll, Available, Send and Close across all
+    ''' instances.
     ''' </summary>
     Private Shared _propertySyncObj As New ArrayList
     Private Shared _socketSyncObj As New ArrayList

@@ -311,8 +311,8 @@ Partial Public Class frmKasse
                     szMoeglicheOptionen = ""
                     If Not IsDBNull(drAR(4).ToString) Then
                         szMoeglicheOptionen = Trim(drAR(4).ToString)
-                        ' Only dishes with option text show the option dialog. szGewaehlteOption then holds the
-                        ' chosen option.
+                        ' Only dishes with option text show the option dialog.
+                        ' szGewaehlteOption then holds the chosen option.
                         If Len(szMoeglicheOptionen) > 0 Then
                             szGewaehlteOption = szMoeglicheOptionen
                             With frmKO
